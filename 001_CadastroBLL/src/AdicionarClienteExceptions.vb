@@ -1,0 +1,15 @@
+''' <summary>
+''' Signals a failed client insert; constructors mirror the standard Exception ones.
+''' </summary>
+Public Class AdicionarClienteExceptions
+    Inherits Exception
+    Public Sub New()
+
+    End Sub
+    Public Sub New(message As String)
+        MyBase.New(message)
+    End Sub
+    Public Sub New(message As String, inner As Exception)
+        MyBase.New(message, inner)
+    End Sub
+End Class

@@ -1,0 +1,15 @@
+''' <summary>
+''' Thrown when adding a GrupoSubGrupoSecao fails; message and inner optional.
+''' </summary>
+Public Class AdicionarGrupoSubGrupoSecaoExceptions
+    Inherits Exception
+    Public Sub New()
+
+    End Sub
+    Public Sub New(message As String)
+        MyBase.New(message)
+    End Sub
+    Public Sub New(message As String, inner As Exception)
+        MyBase.New(message, inner)
+    End Sub
+End Class

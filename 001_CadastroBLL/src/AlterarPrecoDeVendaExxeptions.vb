@@ -1,0 +1,15 @@
+''' <summary>
+''' Signals a failed sale price update; the name is spelled as it stands.
+''' </summary>
+Public Class AlterarPrecoDeVendaExxeptions
+    Inherits Exception
+    Public Sub New()
+
+    End Sub
+    Public Sub New(message As String)
+        MyBase.New(message)
+    End Sub
+    Public Sub New(message As String, inner As Exception)
+        MyBase.New(message, inner)
+    End Sub
+End Class

@@ -1,0 +1,15 @@
+''' <summary>
+''' Thrown when deleting a Fornecedor fails; message and inner cause optional.
+''' </summary>
+Public Class ExcluirFornecedorExceptions
+    Inherits Exception
+    Public Sub New()
+
+    End Sub
+    Public Sub New(message As String)
+        MyBase.New(message)
+    End Sub
+    Public Sub New(message As String, inner As Exception)
+        MyBase.New(message, inner)
+    End Sub
+End Class

@@ -1,0 +1,15 @@
+''' <summary>
+''' Signals a failed BIProdutos_1 read; message and inner cause are optional.
+''' </summary>
+Public Class ObterBIProdutos_1Exceptions
+    Inherits Exception
+    Public Sub New()
+
+    End Sub
+    Public Sub New(message As String)
+        MyBase.New(message)
+    End Sub
+    Public Sub New(message As String, inner As Exception)
+        MyBase.New(message, inner)
+    End Sub
+End Class

@@ -1,0 +1,15 @@
+''' <summary>
+''' Signals failure reading the IBGE code; the name is spelled as it stands.
+''' </summary>
+Public Class ObterCodigoIBGEExceprions
+    Inherits Exception
+    Public Sub New()
+
+    End Sub
+    Public Sub New(message As String)
+        MyBase.New(message)
+    End Sub
+    Public Sub New(message As String, inner As Exception)
+        MyBase.New(message, inner)
+    End Sub
+End Class

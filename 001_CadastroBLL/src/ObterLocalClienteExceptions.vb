@@ -1,0 +1,15 @@
+''' <summary>
+''' Signals failure reading a client location; message and inner cause optional.
+''' </summary>
+Public Class ObterLocalClienteExceptions
+    Inherits Exception
+    Public Sub New()
+
+    End Sub
+    Public Sub New(message As String)
+        MyBase.New(message)
+    End Sub
+    Public Sub New(message As String, inner As Exception)
+        MyBase.New(message, inner)
+    End Sub
+End Class

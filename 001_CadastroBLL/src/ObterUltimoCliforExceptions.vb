@@ -1,0 +1,15 @@
+''' <summary>
+''' Signals failure reading the last Clifor record; message and inner optional.
+''' </summary>
+Public Class ObterUltimoCliforExceptions
+    Inherits Exception
+    Public Sub New()
+
+    End Sub
+    Public Sub New(message As String)
+        MyBase.New(message)
+    End Sub
+    Public Sub New(message As String, inner As Exception)
+        MyBase.New(message, inner)
+    End Sub
+End Class

@@ -1,0 +1,4 @@
+Partial Class frmInstalador
+    Inherits MetroFramework.Forms.MetroForm
+
+End Class

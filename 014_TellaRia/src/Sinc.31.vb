@@ -1,0 +1,196 @@
+Imports Key.Entidades
+Imports Key.LOG
+Imports Newtonsoft.Json
+Imports Newtonsoft.Json.Linq
+Imports System.Net
+Imports System.Net.Http
+Imports System.Net.Http.Headers
+Imports RestSharp
+
+
+Partial Public Class Sinc
+
+
+    Public Async Function Adiciona_Produtos_BULK(bodystr) As Task
+
+        retornoBulk = False
+
+        Try
+            tonomeiodeumaconversacombubble = True
+            If temInternet = False Then
+                Dim conectado As Boolean = Await CheckForInternetConnectionAsync()
+                If conectado = False Then
+                    retorno = False
+                    Exit Function
+                End If
+            End If
+
+            Dim versaoUrl As String = ""
+
+            If versaoTeste = True Then
+                versaoUrl = "version-test/"
+            End If
+            Dim options = New RestClientOptions("https://app.cloudvendor.example/") With {
+                          .MaxTimeout = -1
+                          }
+            Dim client = New RestClient(options)
+            Dim request = New RestRequest("https://app.cloudvendor.example/" & versaoUrl & "api/1.1/obj/produto/bulk", Method.Post)
+            request.AddHeader("Authorization", "Bearer YOUR_API_TOKEN")
+            request.AddHeader("Content-Type", "text/plain")
+
+            request.AddParameter("text/plain", JsonConvert.SerializeObject(bodystr).Replace("[", "").Replace("]", "").Replace("},{", "}" & vbNewLine & "{"), ParameterType.RequestBody)
+
+            sreponsea = Await client.ExecuteAsync(request)
+
+            Try
+
+                If sreponsea.IsSuccessful Then
+
+                    If sreponsea.Content.Contains("error") Then
+                        retornoBulk = False
+                    Else
+                        retornoBulk = True
+
+                        Dim ret2 = Await AtualizaProdutosSINC("UPDATE(SELECT TOP 200 SINC ,Cprod From PRODUTO Where Sinc = False  Order By CProd ASC) As a SET a.SINC = true")
+                    End If
+                End If
+
+                Await TestCorrect()
+            Catch ex As Exception
+
+            End Try
+        Catch ex As Exception
+            _log = New KeyLog()
+            Wait.BLL.Wait.Close()
+            Dim origemLogErro = "Erros Adiciona_Produtos_BULK SINC"
+            msgLog = "Erro no processo " & vbNewLine & strResponse & vbNewLine & vbNewLine & ex.Message & vbNewLine & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(DateTime.Now, DateFormat.GeneralDate)
+            _log.Log("C:\SISTEMA\LOG\", msgLog, origemLogErro)
+            _log = Nothing
+        End Try
+        tonomeiodeumaconversacombubble = False
+    End Function
+
+
+    Public Async Function Adiciona_AReceber_BULK(bodystr) As Task
+
+        retornoBulk = False
+
+        Try
+            tonomeiodeumaconversacombubble = True
+            If temInternet = False Then
+                Dim conectado As Boolean = Await CheckForInternetConnectionAsync()
+                If conectado = False Then
+                    retorno = False
+                    Exit Function
+                End If
+            End If
+
+            Dim versaoUrl As String = ""
+
+            If versaoTeste = True Then
+                versaoUrl = "version-test/"
+            End If
+            Dim options = New RestClientOptions("https://app.cloudvendor.example/") With {
+                          .MaxTimeout = -1
+                          }
+            Dim client = New RestClient(options)
+            Dim request = New RestRequest("https://app.cloudvendor.example/" & versaoUrl & "api/1.1/obj/areceber_erp/bulk", Method.Post)
+            request.AddHeader("Authorization", "Bearer YOUR_API_TOKEN")
+            request.AddHeader("Content-Type", "text/plain")
+
+            request.AddParameter("text/plain", JsonConvert.SerializeObject(bodystr).Replace("[", "").Replace("]", "").Replace("},{", "}" & vbNewLine & "{"), ParameterType.RequestBody)
+
+            sreponsea = Await client.ExecuteAsync(request)
+            Me.strResponse = Me.sreponsea.Content
+            Try
+
+                If sreponsea.IsSuccessful Then
+
+                    If sreponsea.Content.Contains("error") Then
+                        retornoBulk = False
+                    Else
+                        retornoBulk = True
+
+                        Dim ret2 = Await AtualizaAreceberSINC("UPDATE(SELECT TOP 200 Areceber.SINC ,Areceber.ID From Areceber Where (Areceber.Sinc = False  and Areceber.CClifor > 0 and isdate(ARECEBER.dvenc)=true and isdate(ARECEBER.dmov)=true and ARECEBER.valor >0) Order By Areceber.ID ASC) As a SET a.SINC = true")
+                    End If
+                End If
+
+                Await TestCorrect()
+            Catch ex As Exception
+
+            End Try
+        Catch ex As Exception
+            _log = New KeyLog()
+            Wait.BLL.Wait.Close()
+            Dim origemLogErro = "Erros Adiciona_AReceber_BULK SINC"
+            msgLog = "Erro no processo " & vbNewLine & strResponse & vbNewLine & vbNewLine & ex.Message & vbNewLine & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(DateTime.Now, DateFormat.GeneralDate)
+            _log.Log("C:\SISTEMA\LOG\", msgLog, origemLogErro)
+            _log = Nothing
+        End Try
+        tonomeiodeumaconversacombubble = False
+    End Function
+
+
+    Public Async Function Adiciona_Recebidas_BULK(bodystr) As Task
+
+        '/api/1.1/obj/recebidas_erp/bulk
+
+        retornoBulk = False
+
+        Try
+            tonomeiodeumaconversacombubble = True
+            If temInternet = False Then
+                Dim conectado As Boolean = Await CheckForInternetConnectionAsync()
+                If conectado = False Then
+                    retorno = False
+                    Exit Function
+                End If
+            End If
+
+            Dim versaoUrl As String = ""
+
+            If versaoTeste = True Then
+                versaoUrl = "version-test/"
+            End If
+            Dim options = New RestClientOptions("https://app.cloudvendor.example/") With {
+                          .MaxTimeout = -1
+                          }
+            Dim client = New RestClient(options)
+            Dim request = New RestRequest("https://app.cloudvendor.example/" & versaoUrl & "api/1.1/obj/recebidas_erp/bulk", Method.Post)
+            request.AddHeader("Authorization", "Bearer YOUR_API_TOKEN")
+            request.AddHeader("Content-Type", "text/plain")
+
+            request.AddParameter("text/plain", JsonConvert.SerializeObject(bodystr).Replace("[", "").Replace("]", "").Replace("},{", "}" & vbNewLine & "{"), ParameterType.RequestBody)
+
+            sreponsea = Await client.ExecuteAsync(request)
+            Me.strResponse = Me.sreponsea.Content
+            Try
+
+                If sreponsea.IsSuccessful Then
+
+                    If sreponsea.Content.Contains("error") Then
+                        retornoBulk = False
+                    Else
+                        retornoBulk = True
+
+                        Dim ret2 = Await AtualizaRecebidasSINC("UPDATE(SELECT TOP 200 CX_RECEBIDAS.SINC ,CX_RECEBIDAS.ID From CX_RECEBIDAS Where (CX_RECEBIDAS.Sinc = False and CX_RECEBIDAS.CCLifor > 0 and isdate(CX_RECEBIDAS.dvenc) =true and isdate(CX_RECEBIDAS.dmov) = true and CX_RECEBIDAS.valor >0) Order By CX_RECEBIDAS.ID ASC) As a SET a.SINC = true")
+                    End If
+                End If
+
+                Await TestCorrect()
+            Catch ex As Exception
+
+            End Try
+        Catch ex As Exception
+            _log = New KeyLog()
+            Wait.BLL.Wait.Close()
+            Dim origemLogErro = "Erros Adiciona_Recebidas_BULK SINC"
+            msgLog = "Erro no processo " & vbNewLine & strResponse & vbNewLine & vbNewLine & ex.Message & vbNewLine & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(DateTime.Now, DateFormat.GeneralDate)
+            _log.Log("C:\SISTEMA\LOG\", msgLog, origemLogErro)
+            _log = Nothing
+        End Try
+        tonomeiodeumaconversacombubble = False
+    End Function
+
+
+End Class

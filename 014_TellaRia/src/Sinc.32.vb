@@ -1,0 +1,239 @@
+Imports GENERIC.BLL
+Imports Wait.BLL
+Imports Key.LOG
+Imports MySql.Data.MySqlClient
+Imports Key.Entidades
+Imports GENERIC.BLL.BD
+Imports GENERIC.BLL.Clipboard
+Imports GENERIC.BLL.Cript
+Imports GENERIC.BLL.Mensagens
+Imports Newtonsoft.Json
+Imports Financeiro.BLL
+Imports System.IO.Compression
+Imports System.Net
+Imports Loguin.Entidades
+Imports RestSharp
+Imports System.Net.Http.Headers
+Imports Org.Brcode
+Imports QRCoder
+Imports pix_payload_generator.net.PayloadGenerator
+Imports pix_payload_generator.net
+
+Partial Public Class Sinc
+    ''' <summary>
+    ''' Sends one batch of payables to the bulk endpoint. Rows are marked as synchronized only after
+    ''' an accepted reply.
+    ''' </summary>
+    Public Async Function Adiciona_APagar_BULK(bodystr) As Task
+        ' Reset first, so callers read False unless this batch is accepted.
+        retornoBulk = False
+
+        Try
+            tonomeiodeumaconversacombubble = True
+            If Not temInternet Then
+                Dim ret = Await CheckForInternetConnectionAsync()
+                If ret = False Then
+                    ' retornoBulk is already False here, so with no connection nothing is sent or
+                    ' marked.
+                    retorno = False
+                    Return
+                End If
+            End If
+
+            Dim versao As String
+
+            versao = ""
+            ' The test environment is addressed by a path prefix on the same host.
+            If versaoTeste Then versao = "version-test/"
+
+
+            Dim optionsex As New RestClientOptions("https://app.sincapi.example/")
+            ' A value of -1 makes RestSharp wait without a time limit for the bulk reply.
+            optionsex.MaxTimeout = -1
+            Dim clientex = New RestClient(optionsex)
+            Dim requestex = New RestRequest("https://app.sincapi.example/" & versao & "api/1.1/obj/apagar_erp/bulk", Method.Post)
+            requestex.AddHeader("Authorization", "Bearer <API_TOKEN>")
+            requestex.AddHeader("Content-Type", "text/plain")
+            ' The bulk endpoint takes one JSON object per line instead of a JSON array. The array
+            ' brackets are stripped and each object goes on its own line, so [{"a":1},{"b":2}]
+            ' becomes {"a":1} and {"b":2} on two lines. Every "[" and "]" is removed, so field
+            ' values must not contain them.
+            Dim body = JsonConvert.SerializeObject(bodystr)
+            body = body.Replace("[", "")
+            body = body.Replace("]", "")
+            body = body.Replace("},{", "}" & vbCrLf & "{")
+
+            requestex.AddParameter("text/plain", body, ParameterType.RequestBody)
+            Me.sreponsea = Await clientex.ExecuteAsync(requestex)
+            strResponse = sreponsea.Content
+
+            Try
+                If Me.sreponsea.IsSuccessful Then
+                    ' A 2xx reply whose body contains "error" counts as rejected. retornoBulk
+                    ' stays False and no rows are marked, so the same rows go out in the next
+                    ' batch.
+                    If sreponsea.Content.Contains("error") Then
+                        Me.retornoBulk = False
+                    Else
+                        Me.retornoBulk = True
+                        ' This marks the first 200 unsynchronized payables by ascending ID, using
+                        ' the same filter as the batch. It only matches what was sent if bodystr
+                        ' came from that same query and no rows changed in between.
+                        Dim atualizou = Await AtualizaAreceberSINC("UPDATE(SELECT TOP 200 Apagar.SINC ,Apagar.ID From Apagar Where (Apagar.Sinc = False and Apagar.CClifor > 0 and isdate(Apagar.dvenc) =true and isdate(Apagar.dmov) =true and Apagar.valor >0) Order By Apagar.ID ASC) As a SET a.SINC = true")
+
+                    End If
+                End If
+                Await TestCorrect()
+            Catch ex As Exception
+
+            End Try
+        Catch ex As Exception
+            _log = New KeyLog
+            Wait.Close()
+            Dim title = "Erros Adiciona_APagar_BULK SINC"
+            msgLog = "Erro no processo " & vbCrLf & strResponse & vbCrLf & vbCrLf & ex.Message & vbCrLf & ex.StackTrace & "|" & System.Environment.UserName & "|" & FormatDateTime(Date.Now, DateFormat.GeneralDate)
+            _log.Log("C:\JOIN\LOG\", msgLog, title)
+            _log = Nothing
+
+        End Try
+        tonomeiodeumaconversacombubble = False
+
+    End Function
+    ''' <summary>
+    ''' Sends one batch of paid entries. It has the same flow and marking rule as
+    ''' Adiciona_APagar_BULK.
+    ''' </summary>
+    Public Async Function Adiciona_Pagas_BULK(bodystr) As Task
+        retornoBulk = False
+
+        Try
+            tonomeiodeumaconversacombubble = True
+            If Not temInternet Then
+                Dim ret = Await CheckForInternetConnectionAsync()
+                If ret = False Then
+                    retorno = False
+                    Return
+                End If
+            End If
+
+            Dim versao As String
+
+            versao = ""
+            If versaoTeste Then versao = "version-test/"
+
+
+            Dim optionsex As New RestClientOptions("https://app.sincapi.example/")
+            optionsex.MaxTimeout = -1
+            Dim clientex = New RestClient(optionsex)
+            Dim requestex = New RestRequest("https://app.sincapi.example/" & versao & "api/1.1/obj/pagas_erp/bulk", Method.Post)
+            requestex.AddHeader("Authorization", "Bearer <API_TOKEN>")
+            requestex.AddHeader("Content-Type", "text/plain")
+            Dim body = JsonConvert.SerializeObject(bodystr)
+            body = body.Replace("[", "")
+            body = body.Replace("]", "")
+            body = body.Replace("},{", "}" & vbCrLf & "{")
+
+            requestex.AddParameter("text/plain", body, ParameterType.RequestBody)
+            Me.sreponsea = Await clientex.ExecuteAsync(requestex)
+            strResponse = sreponsea.Content
+
+            Try
+                If Not Me.sreponsea.IsSuccessful Then
+                    If sreponsea.Content.Contains("success") Then
+
+                    End If
+                End If
+                If Me.sreponsea.IsSuccessful Then
+                    If sreponsea.Content.Contains("error") Then
+                        Me.retornoBulk = False
+                    Else
+                        Me.retornoBulk = True
+                        ' This marks the first 200 unsynchronized paid entries by ascending ID.
+                        ' bodystr must have been built from the same filter and order.
+                        Dim atualizou = Await AtualizaRecebidasSINC("UPDATE(SELECT TOP 200 CX_PAGAS.SINC ,CX_PAGAS.ID From CX_PAGAS Where (CX_PAGAS.Sinc = False and CX_PAGAS.CCLifor > 0 and IsDate(CX_PAGAS.dVenc)=true and isdate(CX_PAGAS.dmov) =true and CX_PAGAS.valor >0) Order By CX_PAGAS.ID ASC) As a SET a.SINC = true")
+
+                    End If
+                End If
+
+                Await TestCorrect()
+            Catch ex As Exception
+
+            End Try
+        Catch ex As Exception
+            _log = New KeyLog
+            Wait.Close()
+            Dim title = "Erros Adiciona_Pagas_BULK SINC"
+            msgLog = "Erro no processo " & vbCrLf & strResponse & vbCrLf & vbCrLf & ex.Message & vbCrLf & ex.StackTrace & "|" & System.Environment.UserName & "|" & FormatDateTime(Date.Now, DateFormat.GeneralDate)
+            _log.Log("C:\JOIN\LOG\", msgLog, title)
+            _log = Nothing
+
+        End Try
+        tonomeiodeumaconversacombubble = False
+
+    End Function
+    ''' <summary>
+    ''' Sends one batch of client addresses. It has the same flow as Adiciona_APagar_BULK.
+    ''' </summary>
+    Public Async Function Adiciona_CLI_LOCAL_BULK(bodystr) As Task
+        retornoBulk = False
+
+        Try
+            tonomeiodeumaconversacombubble = True
+            If Not temInternet Then
+                Dim ret = Await CheckForInternetConnectionAsync()
+                If ret = False Then
+                    retorno = False
+                    Return
+                End If
+            End If
+
+            Dim versao As String
+
+            versao = ""
+            If versaoTeste Then versao = "version-test/"
+
+
+            Dim optionsex As New RestClientOptions("https://app.sincapi.example/")
+            optionsex.MaxTimeout = -1
+            Dim clientex = New RestClient(optionsex)
+            Dim requestex = New RestRequest("https://app.sincapi.example/" & versao & "api/1.1/obj/enderecos_cliente/bulk", Method.Post)
+            requestex.AddHeader("Authorization", "Bearer <API_TOKEN>")
+            requestex.AddHeader("Content-Type", "text/plain")
+            Dim body = JsonConvert.SerializeObject(bodystr)
+            body = body.Replace("[", "")
+            body = body.Replace("]", "")
+            body = body.Replace("},{", "}" & vbCrLf & "{")
+
+            requestex.AddParameter("text/plain", body, ParameterType.RequestBody)
+            Me.sreponsea = Await clientex.ExecuteAsync(requestex)
+            strResponse = sreponsea.Content
+
+            Try
+                If Me.sreponsea.IsSuccessful Then
+                    If sreponsea.Content.Contains("error") Then
+                        Me.retornoBulk = False
+                    Else
+                        Me.retornoBulk = True
+                        ' Addresses are taken in clocal order with no filter except Sinc, so the
+                        ' batch must have been built the same way.
+                        Dim atualizou = Await AtualizaCli_LocalSINC("UPDATE(SELECT TOP 200 cli_local.SINC ,cli_local.clocal From cli_local Where cli_local.Sinc = False  Order By cli_local.clocal ASC) As a SET a.SINC = true")
+
+                    End If
+                End If
+                Await TestCorrect()
+            Catch ex As Exception
+
+            End Try
+        Catch ex As Exception
+            _log = New KeyLog
+            Wait.Close()
+            Dim title = "Erros Adiciona_CLI_LOCAL_BULK SINC"
+            msgLog = "Erro no processo " & vbCrLf & strResponse & vbCrLf & vbCrLf & ex.Message & vbCrLf & ex.StackTrace & "|" & System.Environment.UserName & "|" & FormatDateTime(Date.Now, DateFormat.GeneralDate)
+            _log.Log("C:\JOIN\LOG\", msgLog, title)
+            _log = Nothing
+
+        End Try
+        tonomeiodeumaconversacombubble = False
+
+    End Function
+End Class
