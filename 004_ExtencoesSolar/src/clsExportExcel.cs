@@ -186,7 +186,7 @@ namespace Extencoes_Solar
                                     // Row i of the grid lands on sheet row i + 2 because row 1
                                     // holds the headers. Per-cell failures are ignored so one bad
                                     // value does not stop the export.
-                                    wksh.Cells[(i + 2), (ColIdx + 1)].value = ElGrid.Rows[i].Cells[ColIdx].Value;
+                                    wksh.Cells[(i + 2), (ColIdx + 1)].Value = ElGrid.Rows[i].Cells[ColIdx].Value;
                                 }
                             }
                             catch (Exception ex) { }
