@@ -19,6 +19,7 @@ Friend Class CampoSolar
     Private ReadOnly campo As Control
     Private ReadOnly dados As ICampoSolar
     Private ReadOnly vazio As Func(Of Boolean)
+    Private focado As Boolean
     Private ReadOnly marca As New Label With {.Dock = DockStyle.Fill, .Visible = False,
         .TextAlign = ContentAlignment.MiddleLeft, .Cursor = Cursors.IBeam}
 
@@ -28,14 +29,8 @@ Friend Class CampoSolar
         Me.vazio = vazio
         campo.Controls.Add(marca)
         AddHandler marca.Click, Sub() campo.Focus()
-        AddHandler campo.Enter, Sub()
-                                    campo.BackColor = dados.MEUFocusColor
-                                    Atualizar()
-                                End Sub
-        AddHandler campo.Leave, Sub()
-                                    campo.BackColor = dados.MEULostFocusColor
-                                    Atualizar()
-                                End Sub
+        AddHandler campo.Enter, Sub() Realcar(True, dados.MEUFocusColor)
+        AddHandler campo.Leave, Sub() Realcar(False, dados.MEULostFocusColor)
         AddHandler campo.TextChanged, Sub() Atualizar()
         AddHandler campo.HandleCreated, Sub() Atualizar()
         AddHandler campo.KeyDown, AddressOf PassarFoco
@@ -47,7 +42,13 @@ Friend Class CampoSolar
         marca.ForeColor = dados.WaterMarkColor
         marca.BackColor = campo.BackColor
         marca.Font = campo.Font
-        marca.Visible = Not String.IsNullOrEmpty(dados.WaterMarkText) AndAlso Not campo.Focused AndAlso vazio()
+        marca.Visible = Not String.IsNullOrEmpty(dados.WaterMarkText) AndAlso Not focado AndAlso vazio()
+    End Sub
+
+    Private Sub Realcar(comFoco As Boolean, cor As Color)
+        focado = comFoco
+        campo.BackColor = cor
+        Atualizar()
     End Sub
 
     Private Sub PassarFoco(sender As Object, e As KeyEventArgs)
