@@ -67,7 +67,7 @@ Public Class Worksheet
 
     Public ReadOnly Property Rows As Range
         Get
-            Return New Range(folha, 0, 0, False)
+            Return Cells
         End Get
     End Property
 
