@@ -1,5 +1,5 @@
 -- Schema of the local database (Jet SQL, MS Access dialect).
--- One CREATE TABLE per table; each statement ends with a semicolon at the end of a line.
+-- One CREATE TABLE per table, each statement ending with a semicolon at the end of a line.
 -- Lines that start with two dashes are comments.
 -- Columns that the program adds by itself at run time (ALTER TABLE ... ADD COLUMN of the Sinc
 -- flags and of MANUTENCAO_MEU_VEIC.Quant) are not created here.
