@@ -8,7 +8,7 @@ Imports Key.Entidades
 ''' </summary>
 Public Class ObterAreceberVencido_VenceHoje_AvencerDao
     Dim dt As DataTable
-    Dim Command As New System.Data.OleDb.OleDbCommand
+    Dim Command As New OleDbCommand
     Dim _oledap As OleDb.OleDbDataAdapter = Nothing
 
     ''' <summary>
@@ -17,7 +17,7 @@ Public Class ObterAreceberVencido_VenceHoje_AvencerDao
     Public Function ObterAreceberVencido_VenceHoje_Avencer(Optional ByVal dataParametro As Date? = Nothing) As DataTable
         Try
             dt = Nothing
-            Command = New System.Data.OleDb.OleDbCommand
+            Command = New OleDbCommand
             Loguin.DAL.Conexao.Conectar()
             Command.Connection = Loguin.DAL.Conexao.connection
 

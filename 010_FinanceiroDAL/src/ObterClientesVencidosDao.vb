@@ -9,11 +9,11 @@ Public Class ObterClientesVencidosDao
 
     Dim Dt As DataTable
     Dim _oledap As OleDb.OleDbDataAdapter = Nothing
-    Dim Command As New System.Data.OleDb.OleDbCommand
+    Dim Command As New OleDbCommand
 
     Public Function ObterClientesVencidos(ByVal CClifor As Integer) As DataTable
         Try
-            Command = New System.Data.OleDb.OleDbCommand
+            Command = New OleDbCommand
             Loguin.DAL.Conexao.Conectar()
             Command.Connection = Loguin.DAL.Conexao.connection
 

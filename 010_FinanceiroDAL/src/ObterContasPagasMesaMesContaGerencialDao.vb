@@ -12,7 +12,7 @@ Imports Solar.Core
 ''' </summary>
 Public Class ObterContasPagasMesaMesContaGerencialDao
     Dim Dt As DataTable
-    Dim Command As New System.Data.OleDb.OleDbCommand
+    Dim Command As New OleDbCommand
     Dim da As OleDb.OleDbDataAdapter = Nothing
 
     ''' <summary>
@@ -25,7 +25,7 @@ Public Class ObterContasPagasMesaMesContaGerencialDao
                                                           , Optional ByVal agrupar As Boolean = False) As DataTable
         Try
             Dim mySQL_ = ""
-            Command = New System.Data.OleDb.OleDbCommand
+            Command = New OleDbCommand
 
             With Command
                 Call Loguin.DAL.Conexao.Conectar()

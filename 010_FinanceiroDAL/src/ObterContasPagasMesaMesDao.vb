@@ -11,7 +11,7 @@ Imports Solar.Core
 ''' </summary>
 Public Class ObterContasPagasMesaMesDao
     Dim Dt As DataTable
-    Dim Command As New System.Data.OleDb.OleDbCommand
+    Dim Command As New OleDbCommand
     Dim da As OleDb.OleDbDataAdapter = Nothing
 
     ''' <summary>
@@ -21,7 +21,7 @@ Public Class ObterContasPagasMesaMesDao
                                             , Optional porOnde As String = "DVenc") As DataTable
         Try
             Dim mySQL_ = ""
-            Command = New System.Data.OleDb.OleDbCommand
+            Command = New OleDbCommand
 
             With Command
                 Call Loguin.DAL.Conexao.Conectar()

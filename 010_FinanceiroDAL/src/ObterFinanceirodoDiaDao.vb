@@ -9,7 +9,7 @@ Public Class ObterFinanceirodoDiaDao
 
     Private Ds As DataSet
     Private _oledap As OleDb.OleDbDataAdapter = Nothing
-    Dim Command As New System.Data.OleDb.OleDbCommand
+    Dim Command As New OleDbCommand
 
     Public Function ObterFinanceiroDiaGraficos() As DataSet
         Try
@@ -19,7 +19,7 @@ Public Class ObterFinanceirodoDiaDao
             Dim DatInic As Date = CDate(DateValue(CDate(Date.Now.ToString)))
 
             Data = "#" & DatInic.ToString("MM/dd/yyyy") & "#"
-            Command = New System.Data.OleDb.OleDbCommand
+            Command = New OleDbCommand
             Loguin.DAL.Conexao.Conectar()
             Command.Connection = Loguin.DAL.Conexao.connection
 

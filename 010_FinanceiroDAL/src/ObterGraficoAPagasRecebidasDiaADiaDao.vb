@@ -13,7 +13,7 @@ Public Class ObterGraficoAPagasRecebidasDiaADiaDao
 
     Dim dt As DataTable
 
-    Dim Command As New System.Data.OleDb.OleDbCommand
+    Dim Command As New OleDbCommand
     Dim _oledap As OleDb.OleDbDataAdapter = Nothing
 
     ''' <summary>
@@ -22,7 +22,7 @@ Public Class ObterGraficoAPagasRecebidasDiaADiaDao
     Public Function ObterGraficoAPagasRecebidasDiaADia(Optional ByVal dataParametro As Date? = Nothing) As DataTable
         Try
             dt = Nothing
-            Command = New System.Data.OleDb.OleDbCommand
+            Command = New OleDbCommand
             Loguin.DAL.Conexao.Conectar()
             Command.Connection = Loguin.DAL.Conexao.connection
 

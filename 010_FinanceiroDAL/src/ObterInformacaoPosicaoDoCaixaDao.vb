@@ -7,7 +7,7 @@ Imports Key.Entidades
 ''' </summary>
 Public Class ObterInformacaoPosicaoDoCaixaDao
     Dim Dt As DataTable
-    Dim Command As New System.Data.OleDb.OleDbCommand
+    Dim Command As New OleDbCommand
     Dim _oledap As OleDb.OleDbDataAdapter = Nothing
 
     Public Function ObterInformacaoPosicaoDoCaixa() As DataTable
@@ -19,7 +19,7 @@ Public Class ObterInformacaoPosicaoDoCaixaDao
             ' a time part does not match.
             DiaAtual = "#" & DataAtual.ToString("MM/dd/yyyy") & "#"
 
-            Command = New System.Data.OleDb.OleDbCommand
+            Command = New OleDbCommand
             Loguin.DAL.Conexao.Conectar()
             Command.Connection = Loguin.DAL.Conexao.connection
 

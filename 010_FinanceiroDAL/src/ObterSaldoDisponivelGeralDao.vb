@@ -12,7 +12,7 @@ Public Class ObterSaldoDisponivelGeralDao
 
 
     Dim Ds As Data.DataSet
-    Private _oledap As System.Data.OleDb.OleDbDataAdapter = Nothing
+    Private _oledap As OleDbDataAdapter = Nothing
     Dim Command As OleDbCommand = New OleDbCommand
     
     ''' <summary>
