@@ -630,3 +630,21 @@ Public Class ObterRelacaoCX_BancoExceptions
         MyBase.New(message, inner)
     End Sub
 End Class
+''' <summary>
+''' AlterarAPagarBo throws this type, for a False result and for any DAO failure.
+''' </summary>
+Public Class AlterarAPagarExceptions
+    Inherits Exception
+    Public Sub New(ByVal message As String)
+        MyBase.New(message)
+    End Sub
+End Class
+''' <summary>
+''' AdicionarCX_COFREBo throws this type, for a False result and for any DAO failure.
+''' </summary>
+Public Class AdicionarCX_COFREExceptions
+    Inherits Exception
+    Public Sub New(ByVal message As String)
+        MyBase.New(message)
+    End Sub
+End Class

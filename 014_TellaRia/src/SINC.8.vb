@@ -51,7 +51,7 @@ Partial Public Class Sinc
             Dim SD As New Financeiro.BLL.ObterSaldoDisponivelGeralBo()
 
             ' Runs the database query off the calling thread so the form stays responsive.
-            dt = Await Task.Run(Function() SD.ObterSaldoDisponivelGeral())
+            dt = Await Task.Run(Function() SD.ObterSaldoDisponivelGeral(Date.Today))
 
             ' Each table is optional, and only its first row is read.
             If dt IsNot Nothing Then

@@ -35,7 +35,7 @@ Partial Public Class Sinc
                     Dim conexao As Integer = Val(row.Item("CBco").ToString)
                     Dim obterSaldoReceberPagar As New Financeiro.BLL.ObterSaldoDisponivelGeralBo
 
-                    dsGeral = Await Task(Of DataSet).Run(Function() obterSaldoReceberPagar.ObterSaldoDisponivelGeral(conexao))
+                    dsGeral = Await Task(Of DataSet).Run(Function() obterSaldoReceberPagar.ObterSaldoDisponivelGeral(Date.Today, conexao))
 
                     If Not dsGeral Is Nothing Then
                         If dsGeral.Tables("CX_BANCO") IsNot Nothing Then
