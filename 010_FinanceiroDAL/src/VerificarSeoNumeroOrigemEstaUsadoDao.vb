@@ -123,7 +123,7 @@ Public Class VerificarSeoNumeroOrigemEstaUsadoDao
                     ' example, if the digits end in "527", then 527 days are added to Now on the
                     ' next line. Which digits appear depends on the culture's date format.
                     Dim vIniHoraSeg = Right(PegaNUmerodeumaString(FormatDateTime(Date.Now(), vbGeneralDate).ToString()), 3)
-                    Dim vHoraSeg = PegaNUmerodeumaString(FormatDateTime(DateAdd("d", vIniHoraSeg, Now), DateFormat.LongTime))
+                    Dim vHoraSeg = PegaNUmerodeumaString(FormatDateTime(DateAdd("d", CDbl(vIniHoraSeg), Now), DateFormat.LongTime))
                     ' The time-of-day digits are multiplied by the embaralha_numeros result, and
                     ' only the last four characters of the product's text are kept. That value
                     ' becomes a number of seconds added to Now.
@@ -146,7 +146,7 @@ Public Class VerificarSeoNumeroOrigemEstaUsadoDao
             ElseIf strTabela.Trim = "CX_RECEBIDAS" Then
                 Do
                     Dim vIniHoraSeg = Right(PegaNUmerodeumaString(FormatDateTime(Date.Now(), vbGeneralDate).ToString()), 3)
-                    Dim vHoraSeg = PegaNUmerodeumaString(FormatDateTime(DateAdd("d", vIniHoraSeg, Now), DateFormat.LongTime))
+                    Dim vHoraSeg = PegaNUmerodeumaString(FormatDateTime(DateAdd("d", CDbl(vIniHoraSeg), Now), DateFormat.LongTime))
                     vHoraSeg = Right((CDbl(vHoraSeg) * Val(embaralha_numeros(CStr(7), False))).ToString(), 4)
                     Dim NomAnti As String = FormatDateTime(DateAdd("s", Val(vHoraSeg), Now), vbGeneralDate)
                     NomAnti = PegaNUmerodeumaString(NomAnti)
@@ -162,7 +162,7 @@ Public Class VerificarSeoNumeroOrigemEstaUsadoDao
             ElseIf strTabela.Trim = "ARECEBER" Then
                 Do
                     Dim vIniHoraSeg = Right(PegaNUmerodeumaString(FormatDateTime(Date.Now(), vbGeneralDate).ToString()), 3)
-                    Dim vHoraSeg = PegaNUmerodeumaString(FormatDateTime(DateAdd("d", vIniHoraSeg, Now), DateFormat.LongTime))
+                    Dim vHoraSeg = PegaNUmerodeumaString(FormatDateTime(DateAdd("d", CDbl(vIniHoraSeg), Now), DateFormat.LongTime))
                     vHoraSeg = Right((CDbl(vHoraSeg) * Val(embaralha_numeros(CStr(7), False))).ToString(), 4)
                     Dim NomAnti As String = FormatDateTime(DateAdd("s", Val(vHoraSeg), Now), vbGeneralDate)
                     NomAnti = PegaNUmerodeumaString(NomAnti)
@@ -178,7 +178,7 @@ Public Class VerificarSeoNumeroOrigemEstaUsadoDao
             ElseIf strTabela.Trim = "APAGAR" Then
                 Do
                     Dim vIniHoraSeg = Right(PegaNUmerodeumaString(FormatDateTime(Date.Now(), vbGeneralDate).ToString()), 3)
-                    Dim vHoraSeg = PegaNUmerodeumaString(FormatDateTime(DateAdd("d", vIniHoraSeg, Now), DateFormat.LongTime))
+                    Dim vHoraSeg = PegaNUmerodeumaString(FormatDateTime(DateAdd("d", CDbl(vIniHoraSeg), Now), DateFormat.LongTime))
                     vHoraSeg = Right((CDbl(vHoraSeg) * Val(embaralha_numeros(CStr(7), False))).ToString(), 4)
                     Dim NomAnti As String = FormatDateTime(DateAdd("s", Val(vHoraSeg), Now), vbGeneralDate)
                     NomAnti = PegaNUmerodeumaString(NomAnti)
@@ -194,7 +194,7 @@ Public Class VerificarSeoNumeroOrigemEstaUsadoDao
             ElseIf strTabela.Trim = "CX_CAIXA" Then
                 Do
                     Dim vIniHoraSeg = Right(PegaNUmerodeumaString(FormatDateTime(Date.Now(), vbGeneralDate).ToString()), 3)
-                    Dim vHoraSeg = PegaNUmerodeumaString(FormatDateTime(DateAdd("d", vIniHoraSeg, Now), DateFormat.LongTime))
+                    Dim vHoraSeg = PegaNUmerodeumaString(FormatDateTime(DateAdd("d", CDbl(vIniHoraSeg), Now), DateFormat.LongTime))
                     vHoraSeg = Right((CDbl(vHoraSeg) * Val(embaralha_numeros(CStr(7), False))).ToString(), 4)
                     Dim NomAnti As String = FormatDateTime(DateAdd("s", Val(vHoraSeg), Now), vbGeneralDate)
                     NomAnti = PegaNUmerodeumaString(NomAnti)
@@ -210,7 +210,7 @@ Public Class VerificarSeoNumeroOrigemEstaUsadoDao
             ElseIf strTabela.Trim = "CX_COFRE" Then
                 Do
                     Dim vIniHoraSeg = Right(PegaNUmerodeumaString(FormatDateTime(Date.Now(), vbGeneralDate).ToString()), 3)
-                    Dim vHoraSeg = PegaNUmerodeumaString(FormatDateTime(DateAdd("d", vIniHoraSeg, Now), DateFormat.LongTime))
+                    Dim vHoraSeg = PegaNUmerodeumaString(FormatDateTime(DateAdd("d", CDbl(vIniHoraSeg), Now), DateFormat.LongTime))
                     vHoraSeg = Right((CDbl(vHoraSeg) * Val(embaralha_numeros(CStr(7), False))).ToString(), 4)
                     Dim NomAnti As String = FormatDateTime(DateAdd("s", Val(vHoraSeg), Now), vbGeneralDate)
                     NomAnti = PegaNUmerodeumaString(NomAnti)
@@ -282,7 +282,7 @@ Public Class VerificarSeoNumeroOrigemEstaUsadoDao
             If strTabela.Trim = "CX_PAGAS" Then
                 Do
                     Dim vIniHoraSeg = Right(PegaNUmerodeumaString(FormatDateTime(Date.Now(), vbGeneralDate).ToString()), 3)
-                    Dim vHoraSeg = PegaNUmerodeumaString(FormatDateTime(DateAdd("d", vIniHoraSeg, Now), DateFormat.LongTime))
+                    Dim vHoraSeg = PegaNUmerodeumaString(FormatDateTime(DateAdd("d", CDbl(vIniHoraSeg), Now), DateFormat.LongTime))
                     vHoraSeg = Right((CDbl(vHoraSeg) * Val(embaralha_numeros(CStr(7), False))).ToString(), 4)
                     Dim NomAnti As String = FormatDateTime(DateAdd("s", Val(vHoraSeg), Now), vbGeneralDate)
                     NomAnti = PegaNUmerodeumaString(NomAnti)
@@ -300,7 +300,7 @@ Public Class VerificarSeoNumeroOrigemEstaUsadoDao
             ElseIf strTabela.Trim = "CX_RECEBIDAS" Then
                 Do
                     Dim vIniHoraSeg = Right(PegaNUmerodeumaString(FormatDateTime(Date.Now(), vbGeneralDate).ToString()), 3)
-                    Dim vHoraSeg = PegaNUmerodeumaString(FormatDateTime(DateAdd("d", vIniHoraSeg, Now), DateFormat.LongTime))
+                    Dim vHoraSeg = PegaNUmerodeumaString(FormatDateTime(DateAdd("d", CDbl(vIniHoraSeg), Now), DateFormat.LongTime))
                     vHoraSeg = Right((CDbl(vHoraSeg) * Val(embaralha_numeros(CStr(7), False))).ToString(), 4)
                     Dim NomAnti As String = FormatDateTime(DateAdd("s", Val(vHoraSeg), Now), vbGeneralDate)
                     NomAnti = PegaNUmerodeumaString(NomAnti)
@@ -316,7 +316,7 @@ Public Class VerificarSeoNumeroOrigemEstaUsadoDao
             ElseIf strTabela.Trim = "ARECEBER" Then
                 Do
                     Dim vIniHoraSeg = Right(PegaNUmerodeumaString(FormatDateTime(Date.Now(), vbGeneralDate).ToString()), 3)
-                    Dim vHoraSeg = PegaNUmerodeumaString(FormatDateTime(DateAdd("d", vIniHoraSeg, Now), DateFormat.LongTime))
+                    Dim vHoraSeg = PegaNUmerodeumaString(FormatDateTime(DateAdd("d", CDbl(vIniHoraSeg), Now), DateFormat.LongTime))
                     vHoraSeg = Right((CDbl(vHoraSeg) * Val(embaralha_numeros(CStr(7), False))).ToString(), 4)
                     Dim NomAnti As String = FormatDateTime(DateAdd("s", Val(vHoraSeg), Now), vbGeneralDate)
                     NomAnti = PegaNUmerodeumaString(NomAnti)
