@@ -1,7 +1,8 @@
 ''' <summary>
 ''' Lists payable titles (APAGAR) with the filters of the receivable list, whose first 28
 ''' parameters it shares. Every argument left at its default adds no filter, except that Bco and
-''' Origem2 both empty keep only titles with no Origem2, as in the receivable list.
+''' Origem2 both empty keep only titles with no Origem2, as in the receivable list. APAGAR has no
+''' remittance flag, so ComRemessa adds nothing here.
 ''' </summary>
 Public Class ObterRelacaoContasAPagarDao
 
@@ -14,7 +15,6 @@ Public Class ObterRelacaoContasAPagarDao
                           ' sooinicio makes it a prefix match instead of "contains".
                           If Doc.Trim <> "" Then f.Add(If(pegarLeft, "left(Apagar.Doc,9)", "Apagar.Doc") & " Like ?", If(sooinicio, "", "%") & Doc.Trim & "%")
                           If Saldo > 0 Then f.Add("Apagar.Saldo = ?", Saldo)
-                          If ComRemessa IsNot Nothing Then f.Add("Apagar.CF = ?", If(ComRemessa.Value, "S", "N"))
                           f.Igual("Apagar.COutro", CBanco)
                           f.GrupoDeContas(ContaAG, CContaAG, CConta, NConta)
                           f.Contem("Apagar.Origem1", Origem1)
