@@ -1,0 +1,8 @@
+Public Class ExcluirCentroDeCustosDao
+    Public _CX_CUSTO As CX_CUSTO
+
+    Public Function ExcluirCentroDeCustos() As Boolean
+        ComandoSimples.Executar("DELETE FROM CX_CUSTO WHERE CCusto=@p0", _CX_CUSTO.CCusto)
+        Return True
+    End Function
+End Class
