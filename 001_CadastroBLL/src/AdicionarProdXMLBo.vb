@@ -2,7 +2,7 @@ Imports Key
 
 Public Class AdicionarProdXMLBo
     Dim _novoProdXML As Cadastro.DAL.AdicionarProdXMLDao
-    Dim _prod_XML As Entidades.PRODUTO_XML
+    Public _prod_XML As Entidades.PRODUTO_XML
     ''' <summary>
     ''' Returns True or throws AdicionarProdXMLExceptions; it never returns False.
     ''' </summary>

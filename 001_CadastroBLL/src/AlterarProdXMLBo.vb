@@ -2,7 +2,7 @@ Imports Key
 
 Public Class AlterarProdXMLBo
     Dim _mudarProdXML As Cadastro.DAL.AlterarProdXMLDao
-    Dim _prod_XML As Entidades.PRODUTO_XML
+    Public _prod_XML As Entidades.PRODUTO_XML
     ''' <summary>
     ''' Returns True or throws AlterarProxXMLExceptions; it never returns False.
     ''' </summary>

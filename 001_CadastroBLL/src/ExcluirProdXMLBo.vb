@@ -2,7 +2,7 @@ Imports Key
 
 Public Class ExcluirProdXMLBo
     Dim _apagarProdXML As Cadastro.DAL.ExcluirProdXMLDao
-    Dim _prod_XML As Entidades.PRODUTO_XML
+    Public _prod_XML As Entidades.PRODUTO_XML
     ''' <summary>
     ''' Returns True or throws ExcluirProdXMLExceptions; it never returns False.
     ''' </summary>

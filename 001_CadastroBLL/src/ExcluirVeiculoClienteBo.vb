@@ -3,7 +3,7 @@ Imports Key
 
 Public Class ExcluirVeiculoClienteBo
     Dim _apagarVeiculo As Cadastro.DAL.ExcluirVeiculoClienteDao
-    Dim _veiculo As Entidades.VeiculosCliente
+    Public _veiculo As Entidades.VeiculosCliente
     ''' <summary>
     ''' Returns True or throws; it never returns False.
     ''' </summary>

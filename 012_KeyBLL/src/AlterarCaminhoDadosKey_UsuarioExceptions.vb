@@ -1,0 +1,3 @@
+Public Class AlterarCaminhoDadosKey_UsuarioExceptions
+    Inherits Exception
+End Class

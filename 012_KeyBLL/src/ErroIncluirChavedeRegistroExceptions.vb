@@ -1,0 +1,3 @@
+Public Class ErroIncluirChavedeRegistroExceptions
+    Inherits Exception
+End Class

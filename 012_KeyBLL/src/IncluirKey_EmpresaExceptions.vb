@@ -1,0 +1,3 @@
+Public Class IncluirKey_EmpresaExceptions
+    Inherits Exception
+End Class

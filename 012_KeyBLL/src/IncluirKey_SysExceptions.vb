@@ -1,0 +1,3 @@
+Public Class IncluirKey_SysExceptions
+    Inherits Exception
+End Class
