@@ -278,7 +278,7 @@ namespace Solar.Fiscal
 
                 // uf and cidade are concatenated unencoded. Spaces or accents rely on Uri escaping
                 // them.
-                string url = "https://viacep.com.br/ws/" + uf + "/" + cidade + "/json"; // versão json
+                string url = HostViaCep + "/ws/" + uf + "/" + cidade + "/json"; // versão json
                 Uri uri = new Uri(url);
 
                 HttpWebRequest request = (HttpWebRequest)WebRequest.Create(uri);
