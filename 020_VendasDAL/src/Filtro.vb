@@ -53,6 +53,6 @@ Friend Class Filtro
     End Function
 
     Function Consultar(sql As String, Optional ordem As String = "") As DataTable
-        Return Comandos.Consultar(sql & Where() & ordem, Valores.ToArray())
+        Return Loguin.DAL.ComandoSimples.Consultar(sql & Where() & ordem, Valores.ToArray())
     End Function
 End Class

@@ -1,3 +1,5 @@
+Imports Loguin.DAL
+
 ''' <summary>
 ''' The numbers of one kind of fiscal document, kept in a table of their own that the code creates
 ''' when it is missing: one row a number, Status 0 while the number is free, another status once
@@ -20,7 +22,7 @@ Public MustInherit Class NumeradorDao
     ''' </summary>
     Public Function TabelaExiste() As Boolean
         Try
-            Consultar("SELECT Count(*) FROM " & tabela)
+            ComandoSimples.Consultar("SELECT Count(*) FROM " & tabela)
             Return True
         Catch
         End Try
@@ -29,7 +31,7 @@ Public MustInherit Class NumeradorDao
     End Function
 
     Public Function CriarTabelaNFe() As Boolean
-        Executar("CREATE TABLE " & tabela & " (Numero INTEGER, Status INTEGER)")
+        ComandoSimples.Executar("CREATE TABLE " & tabela & " (Numero INTEGER, Status INTEGER)")
         Return True
     End Function
 
@@ -42,8 +44,10 @@ Public MustInherit Class NumeradorDao
             DefinirNumeroSequencia()
             apartirdDO = ultimoDoc + 1
         End If
-        Dim numeros = Enumerable.Range(apartirdDO, Loops).Select(Function(n) New Object() {n})
-        Return ExecutarVarios("INSERT INTO " & tabela & " (Numero, Status) VALUES (@p0, 0)", numeros) = Loops
+        For n = apartirdDO To apartirdDO + Loops - 1
+            ComandoSimples.Executar("INSERT INTO " & tabela & " (Numero, Status) VALUES (@p0, 0)", n)
+        Next
+        Return True
     End Function
 
     ''' <summary>
@@ -55,7 +59,7 @@ Public MustInherit Class NumeradorDao
     End Function
 
     Public Function RelacionaTodasNotasFiscais() As DataTable
-        Return Consultar("SELECT * FROM " & tabela & " ORDER BY Numero")
+        Return ComandoSimples.Consultar("SELECT * FROM " & tabela & " ORDER BY Numero")
     End Function
 
     ''' <summary>
@@ -70,11 +74,11 @@ Public MustInherit Class NumeradorDao
     ''' Removes the number from the table; False when it is not there.
     ''' </summary>
     Public Function ExcluirUltimoNumeroNR(numero As String) As Boolean
-        Return Executar("DELETE FROM " & tabela & " WHERE Numero = @p0", CInt(Val(numero))) > 0
+        Return ComandoSimples.Executar("DELETE FROM " & tabela & " WHERE Numero = @p0", CInt(Val(numero))) > 0
     End Function
 
     Protected Function ModificarStatus(numero As String, status As Integer) As Boolean
-        Return Executar("UPDATE " & tabela & " SET Status = @p0 WHERE Numero = @p1", status, CInt(Val(numero))) > 0
+        Return ComandoSimples.Executar("UPDATE " & tabela & " SET Status = @p0 WHERE Numero = @p1", status, CInt(Val(numero))) > 0
     End Function
 
     ''' <summary>
@@ -85,7 +89,7 @@ Public MustInherit Class NumeradorDao
     End Function
 
     Private Shared Function Numero(sql As String) As Integer
-        Dim valor = Consultar(sql).Rows(0)(0)
+        Dim valor = ComandoSimples.Consultar(sql).Rows(0)(0)
         Return If(IsDBNull(valor), 0, CInt(valor))
     End Function
 End Class

@@ -1,3 +1,5 @@
+Imports Loguin.DAL
+
 ''' <summary>
 ''' Reads the number of the last request stored in SOLICIT.
 ''' </summary>
@@ -8,7 +10,7 @@ Public Class ObterUltimoSolicitDao
     ''' none. Controls are zero-filled to one width, so the highest text is the highest number.
     ''' </summary>
     Public Function ObterUltimoSolicit() As String
-        Dim tabela = Consultar("SELECT Max(Controle) AS Ultimo FROM SOLICIT")
+        Dim tabela = ComandoSimples.Consultar("SELECT Max(Controle) AS Ultimo FROM SOLICIT")
         Dim ultimo = tabela.Rows(0)("Ultimo")
         If IsDBNull(ultimo) Then Return "0"
         Return Val(Mid(ultimo.ToString, 3)).ToString
