@@ -1185,3 +1185,28 @@ CREATE TABLE KEY_REG (
 
 ALTER TABLE KEY_EMPRESA ADD COLUMN CEmpr LONG;
 ALTER TABLE KEY_EMPRESA ADD COLUMN CCusto LONG;
+
+-- Vendas: tables only its data-access classes use (the NF-e, NFC-e and CT-e numbering tables
+-- CONTROLE_NFE, CONTROLE_NFCE and CONTROLE_CTE are created by the code when missing)
+
+CREATE TABLE SOLICIT (
+    ID COUNTER PRIMARY KEY,
+    Controle TEXT(10),
+    CUsuario LONG,
+    NUsuario TEXT(50),
+    Senha TEXT(50),
+    TipoRecado TEXT(50),
+    Recado MEMO,
+    Obs MEMO,
+    Doc TEXT(100),
+    Status YESNO,
+    NMaq TEXT(50)
+);
+
+CREATE TABLE PARTILHA_ICMS (
+    ID COUNTER PRIMARY KEY,
+    UFOrigem TEXT(2),
+    UFDestino TEXT(2),
+    Tipo_Pessoa TEXT(1),
+    Aplicar YESNO
+);

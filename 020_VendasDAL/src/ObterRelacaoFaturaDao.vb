@@ -107,7 +107,7 @@ Public Class ObterRelacaoFaturaDao
         If NFSe > 0 Then f.Add("V.VServ > ?", 0)
         f.Codigo("V.CVend", CVend)
         If GerouAreceberOuCaixa.HasValue Then f.Add("V.CX = ?", GerouAreceberOuCaixa.Value)
-        f.Texto("COI.Class", _Class, False)
+        f.Texto("COI.[_Class]", _Class, False)
         f.Codigo("V.CCoi", CCoi)
         f.Texto("COI.NCOI", NCOi, likes)
         f.Codigo("V.CCliFor", CClifor)
