@@ -60,11 +60,11 @@ Partial Public Class Sinc
                         raizVersao = "version-test"
                     End If
 
-                    Dim options = New RestClientOptions("https://app.erp-sync.example/")
+                    Dim options = New RestClientOptions(My.Settings.Url_app_erp_sync)
                     options.MaxTimeout = -1
                     Dim client = New RestClient(options)
-                    Dim request As New RestRequest("https://app.erp-sync.example/" & raizVersao & "/api/1.1/obj/enderecos_cliente/" & codigoApp, Method.Patch)
-                    request.AddHeader("Authorization", "Bearer YOUR_API_TOKEN")
+                    Dim request As New RestRequest(My.Settings.Url_app_erp_sync & raizVersao & "/api/1.1/obj/enderecos_cliente/" & codigoApp, Method.Patch)
+                    request.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken)
                     request.AlwaysMultipartFormData = True
 
                     Try
@@ -175,11 +175,11 @@ Partial Public Class Sinc
                 raizVersao = "version-test"
             End If
 
-            Dim options = New RestClientOptions("https://app.erp-sync.example/")
+            Dim options = New RestClientOptions(My.Settings.Url_app_erp_sync)
             options.MaxTimeout = -1
             Dim client = New RestClient(options)
-            Dim request As New RestRequest("https://app.erp-sync.example/" & raizVersao & "/api/1.1/obj/empresa/" & oIDdaEmpresaBubble, Method.Patch)
-            request.AddHeader("Authorization", "Bearer YOUR_API_TOKEN")
+            Dim request As New RestRequest(My.Settings.Url_app_erp_sync & raizVersao & "/api/1.1/obj/empresa/" & oIDdaEmpresaBubble, Method.Patch)
+            request.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken)
             request.AlwaysMultipartFormData = True
 
             Try

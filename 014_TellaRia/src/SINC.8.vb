@@ -226,11 +226,11 @@ Partial Public Class Sinc
                 versao = "version-test/"
             End If
 
-            Dim client As New RestClient(New RestClientOptions("https://app.backend.example/") With {.MaxTimeout = -1})
+            Dim client As New RestClient(New RestClientOptions(My.Settings.Url_app_backend) With {.MaxTimeout = -1})
 
-            Dim request As New RestRequest("https://app.backend.example/" & versao & "api/1.1/obj/saldos?constraints=[{""key"":""empresa"",""constraint_type"":""equals"",""value"":""" & oIDdaEmpresaBubble & """}]", Method.Get)
+            Dim request As New RestRequest(My.Settings.Url_app_backend & versao & "api/1.1/obj/saldos?constraints=[{""key"":""empresa"",""constraint_type"":""equals"",""value"":""" & oIDdaEmpresaBubble & """}]", Method.Get)
 
-            request.AddHeader("Authorization", "Bearer YOUR_API_TOKEN")
+            request.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken)
 
 
             Dim response = Await client.ExecuteAsync(request)
@@ -312,11 +312,11 @@ Partial Public Class Sinc
                 versao = "version-test/"
             End If
 
-            Dim client As New RestClient(New RestClientOptions("https://app.backend.example/") With {.MaxTimeout = -1})
+            Dim client As New RestClient(New RestClientOptions(My.Settings.Url_app_backend) With {.MaxTimeout = -1})
 
-            Dim request As New RestRequest("https://app.backend.example/" & versao & "api/1.1/obj/contas?constraints=[{""key"":""empresa"",""constraint_type"":""equals"",""value"":""" & oIDdaEmpresaBubble & """}]", Method.Get)
+            Dim request As New RestRequest(My.Settings.Url_app_backend & versao & "api/1.1/obj/contas?constraints=[{""key"":""empresa"",""constraint_type"":""equals"",""value"":""" & oIDdaEmpresaBubble & """}]", Method.Get)
 
-            request.AddHeader("Authorization", "Bearer YOUR_API_TOKEN")
+            request.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken)
 
 
             Dim response = Await client.ExecuteAsync(request)

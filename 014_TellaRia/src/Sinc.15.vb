@@ -48,15 +48,15 @@ Partial Public Class Sinc
                 url_peraversao = "version-test/"
             End If
 
-            Dim options = New RestClientOptions("https://app.sync-service.example/")
+            Dim options = New RestClientOptions(My.Settings.Url_app_sync_service)
             ' -1 removes the client timeout, so the await lasts as long as the server takes.
             options.MaxTimeout = -1
             Dim client = New RestClient(options)
             ' "text contains" can match several companies for a partial document. Only results(0)
             ' is ever read.
-            Dim request = New RestRequest("https://app.sync-service.example/" & url_peraversao & "api/1.1/obj/empresa?constraints=[{""key"":""cnpj_cpf"",""constraint_type"":""text contains"",""value"":""" & documento & """}]",
+            Dim request = New RestRequest(My.Settings.Url_app_sync_service & url_peraversao & "api/1.1/obj/empresa?constraints=[{""key"":""cnpj_cpf"",""constraint_type"":""text contains"",""value"":""" & documento & """}]",
             Method.Get)
-            request.AddHeader("Authorization", "Bearer YOUR_API_TOKEN")
+            request.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken)
             Dim response As RestResponse = Await client.ExecuteAsync(request)
 
             ' The raw body is kept so the catch block can log it.
@@ -221,12 +221,12 @@ Partial Public Class Sinc
                 url_peraversao = "version-test/"
             End If
 
-            Dim options = New RestClientOptions("https://app.sync-service.example/")
+            Dim options = New RestClientOptions(My.Settings.Url_app_sync_service)
             options.MaxTimeout = -1
             Dim client = New RestClient(options)
-            Dim request = New RestRequest("https://app.sync-service.example/" & url_peraversao & "api/1.1/obj/empresa?constraints=[{""key"":""cnpj_cpf"",""constraint_type"":""text contains"",""value"":""" & documento & """}]",
+            Dim request = New RestRequest(My.Settings.Url_app_sync_service & url_peraversao & "api/1.1/obj/empresa?constraints=[{""key"":""cnpj_cpf"",""constraint_type"":""text contains"",""value"":""" & documento & """}]",
             Method.Get)
-            request.AddHeader("Authorization", "Bearer YOUR_API_TOKEN")
+            request.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken)
             Dim response As RestResponse = Await client.ExecuteAsync(request)
 
             strResponse = response.Content

@@ -61,11 +61,11 @@ Partial Public Class Sinc
 
                     Dim versaoString = ""
                     If versaoTeste Then versaoString = "version-test"
-                    Dim options = New RestClientOptions("https://app.erpcloud.example/")
+                    Dim options = New RestClientOptions(My.Settings.Url_app_erpcloud)
                     options.MaxTimeout = -1
                     Dim client = New RestClient(options)
-                    Dim request = New RestRequest($"https://app.erpcloud.example/{versaoString}/api/1.1/obj/produto/{idjoin}", Method.Patch)
-                    request.AddHeader("Authorization", "Bearer YOUR_API_TOKEN")
+                    Dim request = New RestRequest($"{My.Settings.Url_app_erpcloud}{versaoString}/api/1.1/obj/produto/{idjoin}", Method.Patch)
+                    request.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken)
                     ' Fields go as multipart form parts. Each field below has its own Try, so a
                     ' missing or unparsable value drops only that field, without a log entry.
                     request.AlwaysMultipartFormData = True

@@ -49,8 +49,8 @@ Partial Public Class Sinc
             End If
 
             Dim client = New HttpClient()
-            Dim request = New HttpRequestMessage(HttpMethod.Get, "https://app.gestao.example/" & teste & "api/1.1/obj/atualizar_dados_empresa?constraints=[{""key"":""empresa"",""constraint_type"":""equals"",""value"":""" & oIDdaEmpresaBubble & """}]")
-            request.Headers.Add("Authorization", "Bearer YOUR_API_TOKEN")
+            Dim request = New HttpRequestMessage(HttpMethod.Get, My.Settings.Url_app_gestao & teste & "api/1.1/obj/atualizar_dados_empresa?constraints=[{""key"":""empresa"",""constraint_type"":""equals"",""value"":""" & oIDdaEmpresaBubble & """}]")
+            request.Headers.Add("Authorization", "Bearer " & My.Settings.ApiToken)
             Dim response = Await client.SendAsync(request)
             ' A non-2xx status throws here and goes to the Catch, so the method returns False.
             response.EnsureSuccessStatusCode()
@@ -120,12 +120,12 @@ Partial Public Class Sinc
                 teste = "version-test"
             End If
 
-            Dim Bubbleoptions As New RestClientOptions("https://app.gestao.example/")
+            Dim Bubbleoptions As New RestClientOptions(My.Settings.Url_app_gestao)
             Bubbleoptions.MaxTimeout = -1
             Dim restbb As New RestClient(Bubbleoptions)
 
-            Dim requestVertente = New RestRequest("https://app.gestao.example/" & teste & "/api/1.1/obj/atualizar_dados_empresa/" & _uid, Method.Patch)
-            requestVertente.AddHeader("Authorization", "Bearer YOUR_API_TOKEN")
+            Dim requestVertente = New RestRequest(My.Settings.Url_app_gestao & teste & "/api/1.1/obj/atualizar_dados_empresa/" & _uid, Method.Patch)
+            requestVertente.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken)
 
             ' The fields are sent as multipart form data, not as JSON.
             requestVertente.AlwaysMultipartFormData = True
@@ -185,12 +185,12 @@ Partial Public Class Sinc
                 teste = "version-test"
             End If
 
-            Dim Bubbleoptions As New RestClientOptions("https://app.gestao.example/")
+            Dim Bubbleoptions As New RestClientOptions(My.Settings.Url_app_gestao)
             Bubbleoptions.MaxTimeout = -1
             Dim restbb As New RestClient(Bubbleoptions)
 
-            Dim requestVertente = New RestRequest("https://app.gestao.example/" & teste & "/api/1.1/obj/empresa/" & oIDdaEmpresaBubble, Method.Patch)
-            requestVertente.AddHeader("Authorization", "Bearer YOUR_API_TOKEN")
+            Dim requestVertente = New RestRequest(My.Settings.Url_app_gestao & teste & "/api/1.1/obj/empresa/" & oIDdaEmpresaBubble, Method.Patch)
+            requestVertente.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken)
 
             requestVertente.AlwaysMultipartFormData = True
             Try

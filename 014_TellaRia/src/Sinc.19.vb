@@ -58,15 +58,15 @@ Partial Public Class Sinc
                 versaojoin = "version-test"
             End If
 
-            Dim options As New RestClientOptions("https://app.erp-sync.example/") With {
+            Dim options As New RestClientOptions(My.Settings.Url_app_erp_sync) With {
                 .MaxTimeout = -1
             }
 
             Dim client = New RestClient(options)
 
-            Dim request = New RestRequest("https://app.erp-sync.example/" + versaojoin + "/api/1.1/obj/empresa/" + oIDdaEmpresaBubble, Method.Patch)
+            Dim request = New RestRequest(My.Settings.Url_app_erp_sync + versaojoin + "/api/1.1/obj/empresa/" + oIDdaEmpresaBubble, Method.Patch)
 
-            request.AddHeader("Authorization", "Bearer <API_TOKEN>")
+            request.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken2)
 
             ' Fields are sent as multipart form data, not as a JSON body.
             request.AlwaysMultipartFormData = True
@@ -137,15 +137,15 @@ Partial Public Class Sinc
                 versaojoin = "version-test"
             End If
 
-            Dim options As New RestClientOptions("https://app.erp-sync.example/") With {
+            Dim options As New RestClientOptions(My.Settings.Url_app_erp_sync) With {
                 .MaxTimeout = -1
             }
 
             Dim client = New RestClient(options)
 
-            Dim request = New RestRequest("https://app.erp-sync.example/" + versaojoin + "/api/1.1/obj/empresa/" + oIDdaEmpresaBubble, Method.Patch)
+            Dim request = New RestRequest(My.Settings.Url_app_erp_sync + versaojoin + "/api/1.1/obj/empresa/" + oIDdaEmpresaBubble, Method.Patch)
 
-            request.AddHeader("Authorization", "Bearer <API_TOKEN>")
+            request.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken2)
 
             request.AlwaysMultipartFormData = True
 
@@ -212,15 +212,15 @@ Partial Public Class Sinc
                 versaojoin = "version-test"
             End If
 
-            Dim options As New RestClientOptions("https://app.erp-sync.example/") With {
+            Dim options As New RestClientOptions(My.Settings.Url_app_erp_sync) With {
                 .MaxTimeout = -1
             }
 
             Dim client = New RestClient(options)
 
-            Dim request = New RestRequest("https://app.erp-sync.example/" + versaojoin + "/api/1.1/obj/empresa/" + oIDdaEmpresaBubble, Method.Patch)
+            Dim request = New RestRequest(My.Settings.Url_app_erp_sync + versaojoin + "/api/1.1/obj/empresa/" + oIDdaEmpresaBubble, Method.Patch)
 
-            request.AddHeader("Authorization", "Bearer <API_TOKEN>")
+            request.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken2)
 
             request.AlwaysMultipartFormData = True
 

@@ -24,8 +24,8 @@ Partial Public Class Sinc
             ' Applied on every run, before the internet check.
             Dim pastaMYSQL As String = IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location.Trim.ToUpper)
             If pastaMYSQL.Contains("\SOLAR.MENU\BIN\DEBUG") Then
-                ipservidorMYSQL = "192.168.88.179"
-                portansql = "3306"
+                ipservidorMYSQL = My.Settings.MysqlIpDebug
+                portansql = My.Settings.MysqlPortaDebug
             End If
             If Not temInternet Then
                 Dim resultnetInternet As Boolean = Await CheckForInternetConnectionAsync()
@@ -89,7 +89,7 @@ Partial Public Class Sinc
                     End Using
 
                     ' -1 sets no time limit, so a stalled call holds up the remaining rows.
-                    Dim options = New RestClientOptions("https://app.sinc-service.example/") With {
+                    Dim options = New RestClientOptions(My.Settings.Url_app_sinc_service) With {
                                     .MaxTimeout = -1
                                     }
                     Dim iduNicoBubble = CStr(row.Item("id_bubble"))
@@ -97,8 +97,8 @@ Partial Public Class Sinc
                     'apaga na tabela areceber baixa do bubble
                     If Not temRegisto Then
                         Dim client = New RestClient(options)
-                        Dim request = New RestRequest("https://app.sinc-service.example/" & prefix_version & "api/1.1/obj/areceber_erp/" & iduNicoBubble, Method.Delete)
-                        request.AddHeader("Authorization", "Bearer YOUR_API_TOKEN")
+                        Dim request = New RestRequest(My.Settings.Url_app_sinc_service & prefix_version & "api/1.1/obj/areceber_erp/" & iduNicoBubble, Method.Delete)
+                        request.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken)
                         Dim response As RestResponse = Await client.ExecuteAsync(request)
                     End If
 
@@ -106,8 +106,8 @@ Partial Public Class Sinc
                     ' as a multipart field.
                     If temRegisto Then
                         Dim client = New RestClient(options)
-                        Dim request = New RestRequest("https://app.sinc-service.example/" & prefix_version & "/api/1.1/obj/areceber_erp/" & iduNicoBubble, Method.Patch)
-                        request.AddHeader("Authorization", "Bearer YOUR_API_TOKEN")
+                        Dim request = New RestRequest(My.Settings.Url_app_sinc_service & prefix_version & "/api/1.1/obj/areceber_erp/" & iduNicoBubble, Method.Patch)
+                        request.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken)
                         request.AlwaysMultipartFormData = True
                         Try
                             request.AddParameter("sinc", False)

@@ -34,14 +34,14 @@ Partial Public Class Sinc
 
             ' A MaxTimeout of -1 removes the client timeout, so the await lasts as long as the
             ' server takes.
-            Dim options2 As New RestClientOptions("https://app.orbita.example/") With {
+            Dim options2 As New RestClientOptions(My.Settings.Url_app_orbita) With {
             .MaxTimeout = -1
         }
             Dim userClient As New RestClient(options2)
 
 
-            Dim postUserRequest As New RestRequest("https://app.orbita.example/" & versao_Bubble & "/api/1.1/obj/empresa/" & oIDdaEmpresaBubble, Method.Patch)
-            postUserRequest.AddHeader("Authorization", "Bearer YOUR_API_TOKEN")
+            Dim postUserRequest As New RestRequest(My.Settings.Url_app_orbita & versao_Bubble & "/api/1.1/obj/empresa/" & oIDdaEmpresaBubble, Method.Patch)
+            postUserRequest.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken)
             postUserRequest.AlwaysMultipartFormData = True
             Try
                 ' The value is cut to its first 30 characters. If this throws, the PATCH still
@@ -122,14 +122,14 @@ Partial Public Class Sinc
                         Dim versao_Bubble As String = ""
                         If versaoTeste = True Then versao_Bubble = "version-test"
 
-                        Dim options2 As New RestClientOptions("https://app.orbita.example/") With {
+                        Dim options2 As New RestClientOptions(My.Settings.Url_app_orbita) With {
                          .MaxTimeout = -1
                         }
                         Dim userClient As New RestClient(options2)
 
 
-                        Dim postUserRequest As New RestRequest("https://app.orbita.example/" & versao_Bubble & "/api/1.1/obj/pessoas/" & idPessoa, Method.Patch)
-                        postUserRequest.AddHeader("Authorization", "Bearer YOUR_API_TOKEN")
+                        Dim postUserRequest As New RestRequest(My.Settings.Url_app_orbita & versao_Bubble & "/api/1.1/obj/pessoas/" & idPessoa, Method.Patch)
+                        postUserRequest.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken)
                         postUserRequest.AlwaysMultipartFormData = True
                         Try
                             Dim data As String = oDadosAtualizar("ultima_negociacao").ToString

@@ -48,12 +48,12 @@ Partial Public Class Sinc
                     If versaoTeste Then
                         tipoAmbiente = "version-test"
                     End If
-                    Dim options = New RestClientOptions("https://app.erp-cloud.example/") With {
+                    Dim options = New RestClientOptions(My.Settings.Url_app_erp_cloud) With {
               .MaxTimeout = -1
             }
                     Dim client = New RestClient(options)
-                    Dim request = New RestRequest("https://app.erp-cloud.example/" & tipoAmbiente & "/api/1.1/obj/plano_de_contas/" & id, Method.Patch)
-                    request.AddHeader("Authorization", "Bearer YOUR_API_TOKEN")
+                    Dim request = New RestRequest(My.Settings.Url_app_erp_cloud & tipoAmbiente & "/api/1.1/obj/plano_de_contas/" & id, Method.Patch)
+                    request.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken)
                     request.AlwaysMultipartFormData = True
 
                     Try

@@ -133,15 +133,15 @@ Partial Public Class Sinc
 
                         ' A MaxTimeout of -1 disables the RestSharp timeout, so a stalled server
                         ' blocks this row indefinitely.
-                        Dim Options As New RestClientOptions("https://app.erpsync.example/") With {
+                        Dim Options As New RestClientOptions(My.Settings.Url_app_erpsync) With {
                            .MaxTimeout = -1
                        }
                         Dim client As New RestClient(Options)
 
 
-                        Dim request As New RestRequest("https://app.erpsync.example/" + pasta + "/api/1.1/obj/apagar_erp/" + idFInanceiro, Method.Patch)
+                        Dim request As New RestRequest(My.Settings.Url_app_erpsync + pasta + "/api/1.1/obj/apagar_erp/" + idFInanceiro, Method.Patch)
 
-                        request.AddHeader("Authorization", "Bearer YOUR_API_TOKEN_HERE")
+                        request.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken3)
                         ' Every field is sent as multipart form data, not JSON.
                         request.AlwaysMultipartFormData = True
 

@@ -49,13 +49,13 @@ Partial Public Class Sinc
                 Else
                     tipoAmbiente = ""
                 End If
-                Dim options As New RestClientOptions("https://app.erp-service.example/")
+                Dim options As New RestClientOptions(My.Settings.Url_app_erp_service)
                 ' -1 removes the request timeout, so a call can wait as long as the server takes.
                 options.MaxTimeout = -1
                 Dim client As New RestClient(options)
                 ' In test mode the version-test segment is put before the API path.
-                Dim request As New RestRequest("https://app.erp-service.example/" & tipoAmbiente & "/api/1.1/obj/pessoas/" & idBubble, Method.Patch)
-                request.AddHeader("Authorization", "Bearer YOUR_API_TOKEN")
+                Dim request As New RestRequest(My.Settings.Url_app_erp_service & tipoAmbiente & "/api/1.1/obj/pessoas/" & idBubble, Method.Patch)
+                request.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken)
                 request.AlwaysMultipartFormData = True
                 ' A missing column throws here and is swallowed, so that field is left out of the
                 ' PATCH.
@@ -97,7 +97,7 @@ Partial Public Class Sinc
             End If
             Await ConsultaProduto_PorCODIGO_e_EMPRESA(Cprod)
 
-            Dim options As New RestClientOptions("https://app.erp-service.example/")
+            Dim options As New RestClientOptions(My.Settings.Url_app_erp_service)
             options.MaxTimeout = -1
             Dim tipoAmbiente As String = ""
             If versaoTeste = True Then
@@ -108,8 +108,8 @@ Partial Public Class Sinc
             Dim client As New RestClient(options)
             ' results(0) must exist. An empty result throws here and ends up in the log, not in a
             ' DELETE.
-            Dim request As New RestRequest("https://app.erp-service.example/" & tipoAmbiente & "api/1.1/obj/produto/" & desSerealizaProduto.response.results(0)._id, Method.Delete)
-            request.AddHeader("Authorization", "Bearer YOUR_API_TOKEN")
+            Dim request As New RestRequest(My.Settings.Url_app_erp_service & tipoAmbiente & "api/1.1/obj/produto/" & desSerealizaProduto.response.results(0)._id, Method.Delete)
+            request.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken)
             Dim response As RestResponse = Await client.ExecuteAsync(request)
             Console.WriteLine(CInt(response.StatusCode))
 
@@ -136,8 +136,8 @@ Partial Public Class Sinc
             ' The path is upper-cased, so this match ignores case. Only a debug build redirects
             ' MySQL to this server and port.
             If dirDaExecucao.Contains("\SOLAR.MENU\BIN\DEBUG") Then
-                Sinc.ipservidorMYSQL = "192.168.88.179"
-                Sinc.portansql = "3306"
+                Sinc.ipservidorMYSQL = My.Settings.MysqlIpDebug
+                Sinc.portansql = My.Settings.MysqlPortaDebug
             End If
 
             If Not temInternet Then
@@ -195,7 +195,7 @@ Partial Public Class Sinc
                 lines4 = cmd2.ExecuteNonQuery()
             End Using
 
-            Dim options As New RestClientOptions("https://app.erp-service.example/")
+            Dim options As New RestClientOptions(My.Settings.Url_app_erp_service)
             options.MaxTimeout = -1
             Dim idDoBubbleS As String = id_bubble
 
@@ -203,14 +203,14 @@ Partial Public Class Sinc
             ' deleted. Otherwise it is kept and patched with sinc set to False.
             If _temqueatualizar = False Then
                 Dim client As New RestClient(options)
-                Dim request As New RestRequest("https://app.erp-service.example/" & tipoAmbiente & "api/1.1/obj/areceber_erp/" & idDoBubbleS, Method.Delete)
-                request.AddHeader("Authorization", "Bearer YOUR_API_TOKEN")
+                Dim request As New RestRequest(My.Settings.Url_app_erp_service & tipoAmbiente & "api/1.1/obj/areceber_erp/" & idDoBubbleS, Method.Delete)
+                request.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken)
                 Dim response2 As RestResponse = Await client.ExecuteAsync(request)
             End If
             If _temqueatualizar = True Then
                 Dim client As New RestClient(options)
-                Dim request As New RestRequest("https://app.erp-service.example/" & tipoAmbiente & "/api/1.1/obj/areceber_erp/" & idDoBubbleS, Method.Patch)
-                request.AddHeader("Authorization", "Bearer YOUR_API_TOKEN")
+                Dim request As New RestRequest(My.Settings.Url_app_erp_service & tipoAmbiente & "/api/1.1/obj/areceber_erp/" & idDoBubbleS, Method.Patch)
+                request.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken)
                 request.AlwaysMultipartFormData = True
                 Try
                     request.AddParameter("sinc", False, True)

@@ -24,8 +24,8 @@ Partial Public Class Sinc
             If Not temInternet Then
                 Dim pastaMYSQL As String = IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location.Trim.ToUpper)
                 If pastaMYSQL.Contains("\SOLAR.MENU\BIN\DEBUG") Then
-                    ipservidorMYSQL = "192.168.88.179"
-                    portansql = "3306"
+                    ipservidorMYSQL = My.Settings.MysqlIpDebug
+                    portansql = My.Settings.MysqlPortaDebug
                 End If
                 Dim resultnetInternet As Boolean = Await CheckForInternetConnectionAsync()
                 If resultnetInternet = False Then
@@ -83,7 +83,7 @@ Partial Public Class Sinc
             End Using
 
             ' -1 sets no time limit, so a stalled remote call keeps this method waiting.
-            Dim options = New RestClientOptions("https://app.sinc-service.example/") With {
+            Dim options = New RestClientOptions(My.Settings.Url_app_sinc_service) With {
                                 .MaxTimeout = -1
                                 }
             Dim iduNicoBubble = id_Bubble
@@ -91,8 +91,8 @@ Partial Public Class Sinc
             'apaga na tabela apagar baixa do bubble
             If Not temRegisto Then
                 Dim client = New RestClient(options)
-                Dim request = New RestRequest("https://app.sinc-service.example/" & prefix_version & "api/1.1/obj/apagar_erp/" & iduNicoBubble, Method.Delete)
-                request.AddHeader("Authorization", "Bearer YOUR_API_TOKEN")
+                Dim request = New RestRequest(My.Settings.Url_app_sinc_service & prefix_version & "api/1.1/obj/apagar_erp/" & iduNicoBubble, Method.Delete)
+                request.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken)
                 Dim response As RestResponse = Await client.ExecuteAsync(request)
             End If
 
@@ -100,8 +100,8 @@ Partial Public Class Sinc
             ' sinc flag is cleared.
             If temRegisto Then
                 Dim client = New RestClient(options)
-                Dim request = New RestRequest("https://app.sinc-service.example/" & prefix_version & "/api/1.1/obj/apagar_erp/" & iduNicoBubble, Method.Patch)
-                request.AddHeader("Authorization", "Bearer YOUR_API_TOKEN")
+                Dim request = New RestRequest(My.Settings.Url_app_sinc_service & prefix_version & "/api/1.1/obj/apagar_erp/" & iduNicoBubble, Method.Patch)
+                request.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken)
                 ' Sends sinc=false as a multipart form field.
                 request.AlwaysMultipartFormData = True
                 Try

@@ -22,8 +22,8 @@ Partial Public Class Sinc
                 ' Running from the debug build folder points the MySQL connection at a different
                 ' server and port.
                 If pp.Contains("\SOLAR.MENU\BIN\DEBUG") Then
-                    ipservidorMYSQL = "192.168.88.179"
-                    portansql = "3306"
+                    ipservidorMYSQL = My.Settings.MysqlIpDebug
+                    portansql = My.Settings.MysqlPortaDebug
 
                 End If
 
@@ -103,7 +103,7 @@ Partial Public Class Sinc
                     End Using
 
                     ' MaxTimeout of -1 leaves the requests without a time limit.
-                    Dim options As New RestClientOptions("https://erp-sync.example/") With {
+                    Dim options As New RestClientOptions(My.Settings.Url_erp_sync) With {
                        .MaxTimeout = -1
                        }
 
@@ -114,8 +114,8 @@ Partial Public Class Sinc
                     If Not is_apagarerp Then
 
                         Dim client As New RestClient(options)
-                        Dim request As New RestRequest("https://erp-sync.example/" & versaoTeste_texto & "api/1.1/obj/apagar_erp/" & _id_bubble, Method.Delete)
-                        request.AddHeader("Authorization", "Bearer YOUR_API_TOKEN")
+                        Dim request As New RestRequest(My.Settings.Url_erp_sync & versaoTeste_texto & "api/1.1/obj/apagar_erp/" & _id_bubble, Method.Delete)
+                        request.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken)
                         Dim response As RestResponse = Await client.ExecuteAsync(request)
 
                     End If
@@ -124,8 +124,8 @@ Partial Public Class Sinc
                     If is_apagarerp Then
 
                         Dim client As New RestClient(options)
-                        Dim request As New RestRequest("https://erp-sync.example/" & versaoTeste_texto & "api/1.1/obj/apagar_erp/" & _id_bubble, Method.Patch)
-                        request.AddHeader("Authorization", "Bearer YOUR_API_TOKEN")
+                        Dim request As New RestRequest(My.Settings.Url_erp_sync & versaoTeste_texto & "api/1.1/obj/apagar_erp/" & _id_bubble, Method.Patch)
+                        request.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken)
                         request.AlwaysMultipartFormData = True
 
                         Try
@@ -232,7 +232,7 @@ Partial Public Class Sinc
             End Try
 
 
-            Dim options As New RestClientOptions("https://erp-sync.example/") With {
+            Dim options As New RestClientOptions(My.Settings.Url_erp_sync) With {
                            .MaxTimeout = -1
                            }
 
@@ -248,8 +248,8 @@ Partial Public Class Sinc
 
 
             Dim client As New RestClient(options)
-            Dim request As New RestRequest("https://erp-sync.example/" & versaoTeste_texto & "api/1.1/obj/areceber_erp/" & desSerealizaAreceber.response.results(0)._id, Method.Delete)
-            request.AddHeader("Authorization", "Bearer YOUR_API_TOKEN")
+            Dim request As New RestRequest(My.Settings.Url_erp_sync & versaoTeste_texto & "api/1.1/obj/areceber_erp/" & desSerealizaAreceber.response.results(0)._id, Method.Delete)
+            request.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken)
             Dim response As RestResponse = Await client.ExecuteAsync(request)
 
 ' TestCorrect also runs when nothing was found to delete.

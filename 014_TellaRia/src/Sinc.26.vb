@@ -69,7 +69,7 @@ pulo:
                     tonomeiodeumaconversacombubble = False
                     GoTo testar
                 End Try
-                Dim options = New RestClientOptions("https://app.erp-cloud.example/")
+                Dim options = New RestClientOptions(My.Settings.Url_app_erp_cloud)
                 options.MaxTimeout = -1
 
                 Dim vVR As String = ""
@@ -78,8 +78,8 @@ pulo:
                 End If
 
                 Dim client = New RestClient(options)
-                Dim request = New RestRequest("https://app.erp-cloud.example/" & vVR & "api/1.1/obj/apagar_erp/" & desSerealizaApagar.response.results(0)._id, Method.Delete)
-                request.AddHeader("Authorization", "Bearer <API_TOKEN>")
+                Dim request = New RestRequest(My.Settings.Url_app_erp_cloud & vVR & "api/1.1/obj/apagar_erp/" & desSerealizaApagar.response.results(0)._id, Method.Delete)
+                request.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken2)
 
                 Dim response As RestResponse = Await client.ExecuteAsync(request)
 
@@ -137,7 +137,7 @@ testar:
                 tonomeiodeumaconversacombubble = False
                 GoTo testar
             End Try
-            Dim options = New RestClientOptions("https://app.erp-cloud.example/")
+            Dim options = New RestClientOptions(My.Settings.Url_app_erp_cloud)
             options.MaxTimeout = -1
 
             Dim vVR As String = ""
@@ -146,8 +146,8 @@ testar:
             End If
 
             Dim client = New RestClient(options)
-            Dim request = New RestRequest("https://app.erp-cloud.example/" & vVR & "api/1.1/obj/enderecos_cliente/" & desSerealizaenderecos_cliente.response.results(0)._id, Method.Delete)
-            request.AddHeader("Authorization", "Bearer <API_TOKEN>")
+            Dim request = New RestRequest(My.Settings.Url_app_erp_cloud & vVR & "api/1.1/obj/enderecos_cliente/" & desSerealizaenderecos_cliente.response.results(0)._id, Method.Delete)
+            request.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken2)
 
             Dim response As RestResponse = Await client.ExecuteAsync(request)
 

@@ -25,7 +25,7 @@ Partial Public Class Sinc
             Await ConsultaPlanoDeContas_PorCConta_e_EMPRESA(CConta)
 
             ' A MaxTimeout of -1 means RestSharp waits without a time limit.
-            Dim options = New RestClientOptions("https://app.example/") With {
+            Dim options = New RestClientOptions(My.Settings.Url_app) With {
                 .MaxTimeout = -1
             }
             Dim verTeste = ""
@@ -35,8 +35,8 @@ Partial Public Class Sinc
             Dim client = New RestClient(options)
             ' The record id comes from the first result of the lookup above. If the lookup
             ' returned no results, this indexing throws, the catch logs it, and no delete is sent.
-            Dim request = New RestRequest("https://app.example/" & verTeste & "api/1.1/obj/plano_de_contas/" & desSerealizaPlanodeContas.response.results(0)._id, Method.Delete)
-            request.AddHeader("Authorization", "Bearer <API_TOKEN>")
+            Dim request = New RestRequest(My.Settings.Url_app & verTeste & "api/1.1/obj/plano_de_contas/" & desSerealizaPlanodeContas.response.results(0)._id, Method.Delete)
+            request.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken2)
             Dim response As RestResponse = Await client.ExecuteAsync(request)
             ' ExecuteAsync does not throw on HTTP error codes. The status is only written to the
             ' console, so a failed delete still reaches TestCorrect.
@@ -74,8 +74,8 @@ Partial Public Class Sinc
             Dim client As New HttpClient()
             ' Matches codigo AND empresa, with both values sent as strings. For example, Cprod 15
             ' gives "value":"15".
-            Dim request As New HttpRequestMessage(HttpMethod.Get, "https://app.example/" & verTeste & "api/1.1/obj/produto?constraints=[{""key"":""codigo"",""constraint_type"":""equals"",""value"":""" & Cprod & """},{""key"":""empresa"",""constraint_type"":""equals"",""value"":""" & oIDdaEmpresaBubble & """}]")
-            request.Headers.Add("Authorization", "Bearer <API_TOKEN>")
+            Dim request As New HttpRequestMessage(HttpMethod.Get, My.Settings.Url_app & verTeste & "api/1.1/obj/produto?constraints=[{""key"":""codigo"",""constraint_type"":""equals"",""value"":""" & Cprod & """},{""key"":""empresa"",""constraint_type"":""equals"",""value"":""" & oIDdaEmpresaBubble & """}]")
+            request.Headers.Add("Authorization", "Bearer " & My.Settings.ApiToken2)
 
             Dim response As HttpResponseMessage = Await client.SendAsync(request)
 
@@ -138,8 +138,8 @@ Partial Public Class Sinc
             End If
 
             Dim client As New HttpClient()
-            Dim request As New HttpRequestMessage(HttpMethod.Get, "https://app.example/" & verTeste & "api/1.1/obj/enderecos_cliente?constraints=[{""key"":""clocal"",""constraint_type"":""equals"",""value"":""" & clocal & """},{""key"":""empresa"",""constraint_type"":""equals"",""value"":""" & oIDdaEmpresaBubble & """}]")
-            request.Headers.Add("Authorization", "Bearer <API_TOKEN>")
+            Dim request As New HttpRequestMessage(HttpMethod.Get, My.Settings.Url_app & verTeste & "api/1.1/obj/enderecos_cliente?constraints=[{""key"":""clocal"",""constraint_type"":""equals"",""value"":""" & clocal & """},{""key"":""empresa"",""constraint_type"":""equals"",""value"":""" & oIDdaEmpresaBubble & """}]")
+            request.Headers.Add("Authorization", "Bearer " & My.Settings.ApiToken2)
 
             Dim response As HttpResponseMessage = Await client.SendAsync(request)
             response.EnsureSuccessStatusCode()

@@ -55,18 +55,18 @@ Partial Public Class Sinc
             If DOC.Trim = "" And ID > 0 Then
                 ' Every query also filters on empresa, so only records of the current company are
                 ' returned.
-                request = New HttpRequestMessage(HttpMethod.[Get], "https://app.sincservice.example/" & strUrlVersionTest & "api/1.1/obj/pagas_erp?constraints=[{""key"":""id_recebidas"",""constraint_type"":""equals"",""value"":""" & ID & """},{""key"":""empresa"",""constraint_type"":""equals"",""value"":""" & oIDdaEmpresaBubble & """}]")
+                request = New HttpRequestMessage(HttpMethod.[Get], My.Settings.Url_app_sincservice & strUrlVersionTest & "api/1.1/obj/pagas_erp?constraints=[{""key"":""id_recebidas"",""constraint_type"":""equals"",""value"":""" & ID & """},{""key"":""empresa"",""constraint_type"":""equals"",""value"":""" & oIDdaEmpresaBubble & """}]")
             Else
                 If DOC.Trim <> "" Then
-                    request = New HttpRequestMessage(HttpMethod.[Get], "https://app.sincservice.example/" & strUrlVersionTest & "api/1.1/obj/pagas_erp?constraints=[{""key"":""documento"",""constraint_type"":""equals"",""value"":""" & DOC & """},{""key"":""empresa"",""constraint_type"":""equals"",""value"":""" & oIDdaEmpresaBubble & """}]")
+                    request = New HttpRequestMessage(HttpMethod.[Get], My.Settings.Url_app_sincservice & strUrlVersionTest & "api/1.1/obj/pagas_erp?constraints=[{""key"":""documento"",""constraint_type"":""equals"",""value"":""" & DOC & """},{""key"":""empresa"",""constraint_type"":""equals"",""value"":""" & oIDdaEmpresaBubble & """}]")
                 Else
                     If idBubble.Trim <> "" Then
-                        request = New HttpRequestMessage(HttpMethod.[Get], "https://app.sincservice.example/" & strUrlVersionTest & "api/1.1/obj/pagas_erp?constraints=[{""key"":""_id"",""constraint_type"":""equals"",""value"":""" & idBubble & """},{""key"":""empresa"",""constraint_type"":""equals"",""value"":""" & oIDdaEmpresaBubble & """}]")
+                        request = New HttpRequestMessage(HttpMethod.[Get], My.Settings.Url_app_sincservice & strUrlVersionTest & "api/1.1/obj/pagas_erp?constraints=[{""key"":""_id"",""constraint_type"":""equals"",""value"":""" & idBubble & """},{""key"":""empresa"",""constraint_type"":""equals"",""value"":""" & oIDdaEmpresaBubble & """}]")
                     End If
                 End If
             End If
 
-            request.Headers.Add("Authorization", "Bearer YOUR_API_TOKEN")
+            request.Headers.Add("Authorization", "Bearer " & My.Settings.ApiToken)
 
             Dim response As HttpResponseMessage = Await Client.SendAsync(request)
             ' Non-2xx responses throw here, so they end up in the log rather than returning
@@ -142,13 +142,13 @@ Partial Public Class Sinc
             ' Any CClifor above zero searches by code and ignores NClifor. Otherwise the name is
             ' matched, even when it is blank.
             If CClifor > 0 Then
-                request = New HttpRequestMessage(HttpMethod.[Get], "https://app.sincservice.example/" & strUrlVersionTest & "api/1.1/obj/pessoas?constraints=[{""key"":""cclifor"",""constraint_type"":""equals"",""value"":""" & CClifor & """},{""key"":""empresa"",""constraint_type"":""equals"",""value"":""" & oIDdaEmpresaBubble & """}]")
+                request = New HttpRequestMessage(HttpMethod.[Get], My.Settings.Url_app_sincservice & strUrlVersionTest & "api/1.1/obj/pessoas?constraints=[{""key"":""cclifor"",""constraint_type"":""equals"",""value"":""" & CClifor & """},{""key"":""empresa"",""constraint_type"":""equals"",""value"":""" & oIDdaEmpresaBubble & """}]")
             Else
-                request = New HttpRequestMessage(HttpMethod.[Get], "https://app.sincservice.example/" & strUrlVersionTest & "api/1.1/obj/pessoas?constraints=[{""key"":""nclifor"",""constraint_type"":""equals"",""value"":""" & NClifor & """},{""key"":""empresa"",""constraint_type"":""equals"",""value"":""" & oIDdaEmpresaBubble & """}]")
+                request = New HttpRequestMessage(HttpMethod.[Get], My.Settings.Url_app_sincservice & strUrlVersionTest & "api/1.1/obj/pessoas?constraints=[{""key"":""nclifor"",""constraint_type"":""equals"",""value"":""" & NClifor & """},{""key"":""empresa"",""constraint_type"":""equals"",""value"":""" & oIDdaEmpresaBubble & """}]")
             End If
 
 
-            request.Headers.Add("Authorization", "Bearer YOUR_API_TOKEN")
+            request.Headers.Add("Authorization", "Bearer " & My.Settings.ApiToken)
 
             Dim response As HttpResponseMessage = Await Client.SendAsync(request)
             response.EnsureSuccessStatusCode()
@@ -207,9 +207,9 @@ Partial Public Class Sinc
             Dim Client As New HttpClient()
             Dim request As HttpRequestMessage
 
-            request = New HttpRequestMessage(HttpMethod.[Get], "https://app.sincservice.example/" & strUrlVersionTest & "api/1.1/obj/plano_de_contas?constraints=[{""key"":""cconta"",""constraint_type"":""equals"",""value"":""" & CConta & """},{""key"":""empresa"",""constraint_type"":""equals"",""value"":""" & oIDdaEmpresaBubble & """}]")
+            request = New HttpRequestMessage(HttpMethod.[Get], My.Settings.Url_app_sincservice & strUrlVersionTest & "api/1.1/obj/plano_de_contas?constraints=[{""key"":""cconta"",""constraint_type"":""equals"",""value"":""" & CConta & """},{""key"":""empresa"",""constraint_type"":""equals"",""value"":""" & oIDdaEmpresaBubble & """}]")
 
-            request.Headers.Add("Authorization", "Bearer YOUR_API_TOKEN")
+            request.Headers.Add("Authorization", "Bearer " & My.Settings.ApiToken)
 
             Dim response As HttpResponseMessage = Await Client.SendAsync(request)
             response.EnsureSuccessStatusCode()

@@ -39,8 +39,8 @@ Partial Public Class Sinc
 
             Dim httpClient1 As New System.Net.Http.HttpClient()
             ' A record must match both the logged company's CGC and the given company id.
-            Dim rqst1 As New HttpRequestMessage(HttpMethod.Get, $"https://app.erpcloud.example/{Rota}api/1.1/obj/areceber_erp?constraints=[{{""key"":""cpf_cnpj_cliente"",""constraint_type"":""equals"",""value"":""{DadosEmpresaLogada.CGC.ToString()}""}},{{""key"":""empresa"",""constraint_type"":""equals"",""value"":""{oiddaempresa}""}}]")
-            rqst1.Headers.Add("Authorization", "Bearer YOUR_API_TOKEN")
+            Dim rqst1 As New HttpRequestMessage(HttpMethod.Get, $"{My.Settings.Url_app_erpcloud}{Rota}api/1.1/obj/areceber_erp?constraints=[{{""key"":""cpf_cnpj_cliente"",""constraint_type"":""equals"",""value"":""{DadosEmpresaLogada.CGC.ToString()}""}},{{""key"":""empresa"",""constraint_type"":""equals"",""value"":""{oiddaempresa}""}}]")
+            rqst1.Headers.Add("Authorization", "Bearer " & My.Settings.ApiToken)
 
             Dim result1 As HttpResponseMessage = Await httpClient1.SendAsync(rqst1)
             ' Any status outside 2xx throws here and goes to the Catch. The OK test below turns
@@ -111,8 +111,8 @@ Partial Public Class Sinc
 
             Dim httpClient1 As New System.Net.Http.HttpClient()
             ' This filters on the CGC alone, with no company id, unlike the receivables query.
-            Dim rqst1 As New HttpRequestMessage(HttpMethod.Get, $"https://app.erpcloud.example/{Rota}api/1.1/obj/apagar_erp?constraints=[{{""key"":""cpf_cnpj_cliente"",""constraint_type"":""equals"",""value"":""{DadosEmpresaLogada.CGC.ToString()}""}}]")
-            rqst1.Headers.Add("Authorization", "Bearer YOUR_API_TOKEN")
+            Dim rqst1 As New HttpRequestMessage(HttpMethod.Get, $"{My.Settings.Url_app_erpcloud}{Rota}api/1.1/obj/apagar_erp?constraints=[{{""key"":""cpf_cnpj_cliente"",""constraint_type"":""equals"",""value"":""{DadosEmpresaLogada.CGC.ToString()}""}}]")
+            rqst1.Headers.Add("Authorization", "Bearer " & My.Settings.ApiToken)
 
             Dim result1 As HttpResponseMessage = Await httpClient1.SendAsync(rqst1)
             result1.EnsureSuccessStatusCode()
@@ -172,8 +172,8 @@ Partial Public Class Sinc
             Dim httpClient1 As New System.Net.Http.HttpClient()
             ' Only records whose atualizar field equals CStr(True), which is "True", and that
             ' match the logged company's CGC are returned.
-            Dim rqst1 As New HttpRequestMessage(HttpMethod.Get, $"https://app.erpcloud.example/{Rota}api/1.1/obj/atualizar_dados_empresa?constraints=[{{""key"":""atualizar"",""constraint_type"":""equals"",""value"":""{CStr(True)}""}},{{""key"":""cpf_cnpj_empresa"",""constraint_type"":""equals"",""value"":""{DadosEmpresaLogada.CGC.ToString()}""}}]")
-            rqst1.Headers.Add("Authorization", "Bearer YOUR_API_TOKEN")
+            Dim rqst1 As New HttpRequestMessage(HttpMethod.Get, $"{My.Settings.Url_app_erpcloud}{Rota}api/1.1/obj/atualizar_dados_empresa?constraints=[{{""key"":""atualizar"",""constraint_type"":""equals"",""value"":""{CStr(True)}""}},{{""key"":""cpf_cnpj_empresa"",""constraint_type"":""equals"",""value"":""{DadosEmpresaLogada.CGC.ToString()}""}}]")
+            rqst1.Headers.Add("Authorization", "Bearer " & My.Settings.ApiToken)
 
             Dim result1 As HttpResponseMessage = Await httpClient1.SendAsync(rqst1)
             result1.EnsureSuccessStatusCode()

@@ -51,9 +51,9 @@ Partial Public Class Sinc
             ' Requests only receivables flagged sinc_no_servidor that belong to company
             ' oIDdaEmpresaBubble. The Boolean True is concatenated into the query as the text
             ' "True".
-            Dim requestMessage As New HttpRequestMessage(HttpMethod.Get, "https://app.erp-sync.example/" & pastaWeb & "api/1.1/obj/areceber_erp?constraints=[{""key"":""sinc_no_servidor"",""constraint_type"":""equals"",""value"":""" & True & """},{""key"":""empresa"",""constraint_type"":""equals"",""value"":""" & oIDdaEmpresaBubble & """}]")
+            Dim requestMessage As New HttpRequestMessage(HttpMethod.Get, My.Settings.Url_app_erp_sync & pastaWeb & "api/1.1/obj/areceber_erp?constraints=[{""key"":""sinc_no_servidor"",""constraint_type"":""equals"",""value"":""" & True & """},{""key"":""empresa"",""constraint_type"":""equals"",""value"":""" & oIDdaEmpresaBubble & """}]")
 
-            requestMessage.Headers.Add("Authorization", "Bearer YOUR_API_TOKEN")
+            requestMessage.Headers.Add("Authorization", "Bearer " & My.Settings.ApiToken)
 
             Dim hr = Await httpClient.SendAsync(requestMessage)
 
@@ -157,9 +157,9 @@ Partial Public Class Sinc
             End If
 
             Dim httpClient As New HttpClient()
-            Dim requestMessage As New HttpRequestMessage(HttpMethod.Get, "https://app.erp-sync.example/" & pastaWeb & "api/1.1/obj/pessoas?constraints=[{""key"":""sinc_no_servidor"",""constraint_type"":""equals"",""value"":""" & True & """},{""key"":""empresa"",""constraint_type"":""equals"",""value"":""" & oIDdaEmpresaBubble & """}]")
+            Dim requestMessage As New HttpRequestMessage(HttpMethod.Get, My.Settings.Url_app_erp_sync & pastaWeb & "api/1.1/obj/pessoas?constraints=[{""key"":""sinc_no_servidor"",""constraint_type"":""equals"",""value"":""" & True & """},{""key"":""empresa"",""constraint_type"":""equals"",""value"":""" & oIDdaEmpresaBubble & """}]")
 
-            requestMessage.Headers.Add("Authorization", "Bearer YOUR_API_TOKEN")
+            requestMessage.Headers.Add("Authorization", "Bearer " & My.Settings.ApiToken)
 
             Dim hr = Await httpClient.SendAsync(requestMessage)
 
@@ -252,9 +252,9 @@ Partial Public Class Sinc
             End If
 
             Dim httpClient As New HttpClient()
-            Dim requestMessage As New HttpRequestMessage(HttpMethod.Get, "https://app.erp-sync.example/" & pastaWeb & "api/1.1/obj/apagar_erp?constraints=[{""key"":""sinc_no_servidor"",""constraint_type"":""equals"",""value"":""" & True & """},{""key"":""empresa"",""constraint_type"":""equals"",""value"":""" & oIDdaEmpresaBubble & """}]")
+            Dim requestMessage As New HttpRequestMessage(HttpMethod.Get, My.Settings.Url_app_erp_sync & pastaWeb & "api/1.1/obj/apagar_erp?constraints=[{""key"":""sinc_no_servidor"",""constraint_type"":""equals"",""value"":""" & True & """},{""key"":""empresa"",""constraint_type"":""equals"",""value"":""" & oIDdaEmpresaBubble & """}]")
 
-            requestMessage.Headers.Add("Authorization", "Bearer YOUR_API_TOKEN")
+            requestMessage.Headers.Add("Authorization", "Bearer " & My.Settings.ApiToken)
 
             Dim hr = Await httpClient.SendAsync(requestMessage)
 

@@ -30,12 +30,12 @@ Partial Public Class Sinc
             If versaoTeste = True Then
                 versaoUrl = "version-test/"
             End If
-            Dim options = New RestClientOptions("https://app.cloudvendor.example/") With {
+            Dim options = New RestClientOptions(My.Settings.Url_app_cloudvendor) With {
                           .MaxTimeout = -1
                           }
             Dim client = New RestClient(options)
-            Dim request = New RestRequest("https://app.cloudvendor.example/" & versaoUrl & "api/1.1/obj/produto/bulk", Method.Post)
-            request.AddHeader("Authorization", "Bearer YOUR_API_TOKEN")
+            Dim request = New RestRequest(My.Settings.Url_app_cloudvendor & versaoUrl & "api/1.1/obj/produto/bulk", Method.Post)
+            request.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken)
             request.AddHeader("Content-Type", "text/plain")
 
             request.AddParameter("text/plain", JsonConvert.SerializeObject(bodystr).Replace("[", "").Replace("]", "").Replace("},{", "}" & vbNewLine & "{"), ParameterType.RequestBody)
@@ -90,12 +90,12 @@ Partial Public Class Sinc
             If versaoTeste = True Then
                 versaoUrl = "version-test/"
             End If
-            Dim options = New RestClientOptions("https://app.cloudvendor.example/") With {
+            Dim options = New RestClientOptions(My.Settings.Url_app_cloudvendor) With {
                           .MaxTimeout = -1
                           }
             Dim client = New RestClient(options)
-            Dim request = New RestRequest("https://app.cloudvendor.example/" & versaoUrl & "api/1.1/obj/areceber_erp/bulk", Method.Post)
-            request.AddHeader("Authorization", "Bearer YOUR_API_TOKEN")
+            Dim request = New RestRequest(My.Settings.Url_app_cloudvendor & versaoUrl & "api/1.1/obj/areceber_erp/bulk", Method.Post)
+            request.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken)
             request.AddHeader("Content-Type", "text/plain")
 
             request.AddParameter("text/plain", JsonConvert.SerializeObject(bodystr).Replace("[", "").Replace("]", "").Replace("},{", "}" & vbNewLine & "{"), ParameterType.RequestBody)
@@ -152,12 +152,12 @@ Partial Public Class Sinc
             If versaoTeste = True Then
                 versaoUrl = "version-test/"
             End If
-            Dim options = New RestClientOptions("https://app.cloudvendor.example/") With {
+            Dim options = New RestClientOptions(My.Settings.Url_app_cloudvendor) With {
                           .MaxTimeout = -1
                           }
             Dim client = New RestClient(options)
-            Dim request = New RestRequest("https://app.cloudvendor.example/" & versaoUrl & "api/1.1/obj/recebidas_erp/bulk", Method.Post)
-            request.AddHeader("Authorization", "Bearer YOUR_API_TOKEN")
+            Dim request = New RestRequest(My.Settings.Url_app_cloudvendor & versaoUrl & "api/1.1/obj/recebidas_erp/bulk", Method.Post)
+            request.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken)
             request.AddHeader("Content-Type", "text/plain")
 
             request.AddParameter("text/plain", JsonConvert.SerializeObject(bodystr).Replace("[", "").Replace("]", "").Replace("},{", "}" & vbNewLine & "{"), ParameterType.RequestBody)

@@ -47,12 +47,12 @@ Partial Public Class Sinc
             If versaoTeste Then versao = "version-test/"
 
 
-            Dim optionsex As New RestClientOptions("https://app.sincapi.example/")
+            Dim optionsex As New RestClientOptions(My.Settings.Url_app_sincapi)
             ' A value of -1 makes RestSharp wait without a time limit for the bulk reply.
             optionsex.MaxTimeout = -1
             Dim clientex = New RestClient(optionsex)
-            Dim requestex = New RestRequest("https://app.sincapi.example/" & versao & "api/1.1/obj/apagar_erp/bulk", Method.Post)
-            requestex.AddHeader("Authorization", "Bearer <API_TOKEN>")
+            Dim requestex = New RestRequest(My.Settings.Url_app_sincapi & versao & "api/1.1/obj/apagar_erp/bulk", Method.Post)
+            requestex.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken2)
             requestex.AddHeader("Content-Type", "text/plain")
             ' The bulk endpoint takes one JSON object per line instead of a JSON array. The array
             ' brackets are stripped and each object goes on its own line, so [{"a":1},{"b":2}]
@@ -122,11 +122,11 @@ Partial Public Class Sinc
             If versaoTeste Then versao = "version-test/"
 
 
-            Dim optionsex As New RestClientOptions("https://app.sincapi.example/")
+            Dim optionsex As New RestClientOptions(My.Settings.Url_app_sincapi)
             optionsex.MaxTimeout = -1
             Dim clientex = New RestClient(optionsex)
-            Dim requestex = New RestRequest("https://app.sincapi.example/" & versao & "api/1.1/obj/pagas_erp/bulk", Method.Post)
-            requestex.AddHeader("Authorization", "Bearer <API_TOKEN>")
+            Dim requestex = New RestRequest(My.Settings.Url_app_sincapi & versao & "api/1.1/obj/pagas_erp/bulk", Method.Post)
+            requestex.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken2)
             requestex.AddHeader("Content-Type", "text/plain")
             Dim body = JsonConvert.SerializeObject(bodystr)
             body = body.Replace("[", "")
@@ -193,11 +193,11 @@ Partial Public Class Sinc
             If versaoTeste Then versao = "version-test/"
 
 
-            Dim optionsex As New RestClientOptions("https://app.sincapi.example/")
+            Dim optionsex As New RestClientOptions(My.Settings.Url_app_sincapi)
             optionsex.MaxTimeout = -1
             Dim clientex = New RestClient(optionsex)
-            Dim requestex = New RestRequest("https://app.sincapi.example/" & versao & "api/1.1/obj/enderecos_cliente/bulk", Method.Post)
-            requestex.AddHeader("Authorization", "Bearer <API_TOKEN>")
+            Dim requestex = New RestRequest(My.Settings.Url_app_sincapi & versao & "api/1.1/obj/enderecos_cliente/bulk", Method.Post)
+            requestex.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken2)
             requestex.AddHeader("Content-Type", "text/plain")
             Dim body = JsonConvert.SerializeObject(bodystr)
             body = body.Replace("[", "")

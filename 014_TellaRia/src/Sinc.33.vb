@@ -33,12 +33,12 @@ Partial Public Class Sinc
             Dim vers As String = ""
             If versaoTeste = True Then vers = "version-test/"
 
-            Dim options = New RestClientOptions("https://app.obralin.com.br/") With {
+            Dim options = New RestClientOptions(My.Settings.Url_app_obralin) With {
                     .MaxTimeout = -1
                 }
             Dim client = New RestClient(options)
-            Dim request = New RestRequest("https://app.obralin.com.br/" & vers & "api/1.1/obj/pessoas/bulk", Method.Post)
-            request.AddHeader("Authorization", "Bearer YOUR_API_TOKEN")
+            Dim request = New RestRequest(My.Settings.Url_app_obralin & vers & "api/1.1/obj/pessoas/bulk", Method.Post)
+            request.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken)
             request.AddHeader("Content-Type", "text/plain")
 
             ' Serializing the list gives a JSON array. Dropping the brackets and splitting objects
@@ -114,12 +114,12 @@ Partial Public Class Sinc
             Dim vers As String = ""
             If versaoTeste = True Then vers = "version-test/"
 
-            Dim options = New RestClientOptions("https://app.obralin.com.br/") With {
+            Dim options = New RestClientOptions(My.Settings.Url_app_obralin) With {
                     .MaxTimeout = -1
                 }
             Dim client = New RestClient(options)
-            Dim request = New RestRequest("https://app.obralin.com.br/" & vers & "api/1.1/obj/plano_de_contas/bulk", Method.Post)
-            request.AddHeader("Authorization", "Bearer YOUR_API_TOKEN")
+            Dim request = New RestRequest(My.Settings.Url_app_obralin & vers & "api/1.1/obj/plano_de_contas/bulk", Method.Post)
+            request.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken)
             request.AddHeader("Content-Type", "text/plain")
 
             Dim body = JsonConvert.SerializeObject(bodystr).Replace("[", "").Replace("]", "").Replace("},{", "}" & vbNewLine & "{")
@@ -178,13 +178,13 @@ Partial Public Class Sinc
 
             Dim vers As String = ""
             If versaoTeste = True Then vers = "version-test/"
-            Dim options = New RestClientOptions("https://app.obralin.com.br/") With {
+            Dim options = New RestClientOptions(My.Settings.Url_app_obralin) With {
                     .MaxTimeout = -1
                 }
             Dim client = New RestClient(options)
-            Dim request = New RestRequest("https://app.obralin.com.br/" & vers & "/api/1.1/obj/empresa?ativa=" & Empresa.ativa & "&cidade=" & Empresa.cidade & "&cnpj_cpf=" & Empresa.cnpj_cpf & "&email=" & Empresa.email & "&integrado_join=true&nome=" & Empresa.nome & "&plano=erp_basico&telefone=" & Empresa.telefone, Method.Post)
+            Dim request = New RestRequest(My.Settings.Url_app_obralin & vers & "/api/1.1/obj/empresa?ativa=" & Empresa.ativa & "&cidade=" & Empresa.cidade & "&cnpj_cpf=" & Empresa.cnpj_cpf & "&email=" & Empresa.email & "&integrado_join=true&nome=" & Empresa.nome & "&plano=erp_basico&telefone=" & Empresa.telefone, Method.Post)
 
-            request.AddHeader("Authorization", "Bearer YOUR_API_TOKEN")
+            request.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken)
             ' Forces multipart form data, so the fields go in the form body as well as in the
             ' query string.
             request.AlwaysMultipartFormData = True

@@ -40,15 +40,15 @@ Partial Public Class Sinc
             End If
 
             Dim optionsClient As RestClientOptions
-            optionsClient = New RestClientOptions("https://app.erp-sync.example/")
+            optionsClient = New RestClientOptions(My.Settings.Url_app_erp_sync)
             ' -1 sets no client timeout, so the await lasts until the server answers or the
             ' connection fails.
             optionsClient.MaxTimeout = -1
             Dim client As New RestClient(optionsClient)
             ' The request URL is absolute, so it is used instead of the base URL given in
             ' optionsClient.
-            Dim request As New RestRequest("https://apptest.erp-sync.example/" & urlJoin & "api/1.1/wf/user_sinc", Method.Post)
-            request.AddHeader("Authorization", "Bearer YOUR_API_TOKEN")
+            Dim request As New RestRequest(My.Settings.Url_apptest_erp_sync & urlJoin & "api/1.1/wf/user_sinc", Method.Post)
+            request.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken)
             ' Forces multipart form data, so user_join and empresa go as form fields.
             request.AlwaysMultipartFormData = True
             request.AddParameter("user_join", user_join)
@@ -109,13 +109,13 @@ Partial Public Class Sinc
             End If
 
             Dim optionsClient As RestClientOptions
-            optionsClient = New RestClientOptions("https://app.erp-sync.example/")
+            optionsClient = New RestClientOptions(My.Settings.Url_app_erp_sync)
             optionsClient.MaxTimeout = -1
             Dim client As New RestClient(optionsClient)
             ' Both constraints must match, the user and the company held in oIDdaEmpresaBubble,
             ' not a parameter of this function.
-            Dim request As New RestRequest("https://app.erp-sync.example/" & urlJoin & "api/1.1/obj/users_erp?constraints=[{""key"":""user_join"",""constraint_type"":""equals"",""value"":""" & user_join & """},{""key"":""empresa"",""constraint_type"":""equals"",""value"":""" & oIDdaEmpresaBubble & """}]", Method.Get)
-            request.AddHeader("Authorization", "Bearer YOUR_API_TOKEN")
+            Dim request As New RestRequest(My.Settings.Url_app_erp_sync & urlJoin & "api/1.1/obj/users_erp?constraints=[{""key"":""user_join"",""constraint_type"":""equals"",""value"":""" & user_join & """},{""key"":""empresa"",""constraint_type"":""equals"",""value"":""" & oIDdaEmpresaBubble & """}]", Method.Get)
+            request.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken)
 
             Dim response As RestResponse = Await client.ExecuteAsync(request)
             strResponse = response.Content

@@ -378,14 +378,14 @@ Partial Public Class Sinc
             If versaoTeste Then
                 urlx = "version-test/"
             End If
-            Dim optionz = New RestClientOptions("https://app.sistema.example/") With {
+            Dim optionz = New RestClientOptions(My.Settings.Url_app_sistema) With {
                 .MaxTimeout = -1
             }
             Dim client2 = New RestClient(optionz)
             ' This absolute URL is the one used. versaoTeste inserts "version-test/" so uploads go
             ' to the test environment.
-            Dim request = New RestRequest("https://app.sistema.example/" & urlx & "api/1.1/obj/produto/bulk", Method.Post)
-            request.AddHeader("Authorization", "Bearer YOUR_API_TOKEN")
+            Dim request = New RestRequest(My.Settings.Url_app_sistema & urlx & "api/1.1/obj/produto/bulk", Method.Post)
+            request.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken)
             request.AddHeader("Content-Type", "text/plain")
             Dim body As String = JsonConvert.SerializeObject(bodystr)
 

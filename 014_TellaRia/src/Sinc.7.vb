@@ -110,14 +110,14 @@ Partial Public Class Sinc
             Try
                 smtpClient.UseDefaultCredentials = False
                 smtpClient.Credentials = New Net.NetworkCredential(
-                "checkin@mail.example",
-                "SMTP_PASSWORD"
+                My.Settings.SmtpUsuario,
+                My.Settings.SmtpSenha
                 )
-                smtpClient.Port = 587
+                smtpClient.Port = My.Settings.SmtpPorta
                 ' With port 587, SmtpClient uses STARTTLS on a plain connection rather than
                 ' implicit TLS.
                 smtpClient.EnableSsl = True
-                smtpClient.Host = "smtp.hostinger.com.br"
+                smtpClient.Host = My.Settings.SmtpHost
                 Using mailMessage As New MailMessage()
                     mailMessage.From = New MailAddress("checkin@mail.example")
                     mailMessage.To.Add(destinatario)

@@ -31,11 +31,11 @@ Partial Public Class Sinc
             If versaoTeste = True Then
                 versao = "version-test/"
             End If
-            Dim options = New RestClientOptions("https://app.gestao.example/")
+            Dim options = New RestClientOptions(My.Settings.Url_app_gestao)
             options.MaxTimeout = -1
             Dim client = New RestClient(options)
-            Dim request = New RestRequest("https://app.gestao.example/" & versao & "api/1.1/obj/saldos", Method.Post)
-            request.AddHeader("Authorization", "Bearer <API_TOKEN>")
+            Dim request = New RestRequest(My.Settings.Url_app_gestao & versao & "api/1.1/obj/saldos", Method.Post)
+            request.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken2)
             request.AlwaysMultipartFormData = True
             request.AddParameter("bancos", bancos)
             request.AddParameter("bancos_provisao_pagamento", bancos_provisao_pagamento)
@@ -84,7 +84,7 @@ Partial Public Class Sinc
             If versaoTeste = True Then
                 versao = "version-test"
             End If
-            Dim options = New RestClientOptions("https://app.gestao.example/")
+            Dim options = New RestClientOptions(My.Settings.Url_app_gestao)
             options.MaxTimeout = -1
             ' A Nothing id becomes an empty string in the concatenation below, so the PATCH goes
             ' to ".../saldos/" with no object id.
@@ -92,8 +92,8 @@ Partial Public Class Sinc
             Dim client = New RestClient(options)
             ' The path starts with "/" because versao has no trailing slash. With the test flag
             ' this gives ".../version-test/api/1.1/obj/saldos/{id}".
-            Dim request = New RestRequest("https://app.gestao.example/" & versao & "/api/1.1/obj/saldos/" & idObjetoString, Method.Patch)
-            request.AddHeader("Authorization", "Bearer <API_TOKEN>")
+            Dim request = New RestRequest(My.Settings.Url_app_gestao & versao & "/api/1.1/obj/saldos/" & idObjetoString, Method.Patch)
+            request.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken2)
             request.AlwaysMultipartFormData = True
             request.AddParameter("bancos", bancos)
             request.AddParameter("bancos_provisao_pagamento", bancos_provisao_pagamento)
@@ -139,12 +139,12 @@ Partial Public Class Sinc
             If versaoTeste = True Then
                 versao = "version-test"
             End If
-            Dim options = New RestClientOptions("https://app.gestao.example/")
+            Dim options = New RestClientOptions(My.Settings.Url_app_gestao)
             options.MaxTimeout = -1
             Dim idObjetoString = CType(idBanco, String)
             Dim client = New RestClient(options)
-            Dim request = New RestRequest("https://app.gestao.example/" & versao & "/api/1.1/obj/contas/" & idObjetoString, Method.Patch)
-            request.AddHeader("Authorization", "Bearer <API_TOKEN>")
+            Dim request = New RestRequest(My.Settings.Url_app_gestao & versao & "/api/1.1/obj/contas/" & idObjetoString, Method.Patch)
+            request.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken2)
             request.AlwaysMultipartFormData = True
             request.AddParameter("saldo_conciliado", saldogeral)
             request.AddParameter("saldo_conciliar_credito", saldoprovcred)

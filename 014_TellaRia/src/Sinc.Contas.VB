@@ -123,13 +123,13 @@ Partial Public Class Sinc
                         Versao = "version-test"
                     End If
 
-                    Dim options = New RestClientOptions("https://app.example/") With {
+                    Dim options = New RestClientOptions(My.Settings.Url_app) With {
                        .MaxTimeout = -1
                    }
                     Dim client = New RestClient(options)
-                    Dim request = New RestRequest("https://app.example/" & Versao & "/api/1.1/obj/areceber_erp/" & os_Bubble, Method.Patch)
+                    Dim request = New RestRequest(My.Settings.Url_app & Versao & "/api/1.1/obj/areceber_erp/" & os_Bubble, Method.Patch)
 
-                    request.AddHeader("Authorization", "Bearer YOUR_API_KEY")
+                    request.AddHeader("Authorization", "Bearer " & My.Settings.ApiKey)
                     request.AlwaysMultipartFormData = True
 
                     Try

@@ -49,9 +49,9 @@ Public Class SupabaseHttpClient
 
     ' --- CONFIGURAÇÕES DO SUPABASE (PROJETO JOIN_APP) ---
     Private ReadOnly _httpClient As HttpClient
-    Private ReadOnly _baseUrl As String = "https://supabase-project.example"
+    Private ReadOnly _baseUrl As String = My.Settings.Url_supabase
 
-    Private ReadOnly _apiKey As String = "YOUR_SUPABASE_API_KEY"
+    Private ReadOnly _apiKey As String = My.Settings.SupabaseApiKey
     Public Shared _lblSituacaoJOIN_ As String = ""
     Public Shared _lblAvisoBloqueio_ As String = ""
     Public Shared _stringToQrCode_ As String = ""
