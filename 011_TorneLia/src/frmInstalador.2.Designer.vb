@@ -2223,7 +2223,7 @@ Partial Class frmInstalador
         Me.txtPortaMysql.Size = New System.Drawing.Size(95, 25)
         Me.txtPortaMysql.SizeHeight = 25
         Me.txtPortaMysql.TabIndex = 78118
-        Me.txtPortaMysql.Text = "33066"
+        Me.txtPortaMysql.Text = My.Settings.PortaMysql
         Me.txtPortaMysql.UF = Nothing
         Me.txtPortaMysql.WaterMarkColor = System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(128, Byte), Integer), CType(CType(128, Byte), Integer))
         Me.txtPortaMysql.WaterMarkOption = Solar.Core.SolarTextBox_.WaterMarkOP.Personalizado
@@ -2255,7 +2255,7 @@ Partial Class frmInstalador
         Me.txtIPMysql.Size = New System.Drawing.Size(95, 25)
         Me.txtIPMysql.SizeHeight = 25
         Me.txtIPMysql.TabIndex = 78116
-        Me.txtIPMysql.Text = "203.0.113.10"
+        Me.txtIPMysql.Text = My.Settings.IpServidorMysql
         Me.txtIPMysql.UF = Nothing
         Me.txtIPMysql.WaterMarkColor = System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(128, Byte), Integer), CType(CType(128, Byte), Integer))
         Me.txtIPMysql.WaterMarkOption = Solar.Core.SolarTextBox_.WaterMarkOP.Personalizado

@@ -429,20 +429,20 @@ Partial Public Class frmInstalador
                     If File.Exists("C" + ":\JOIN\JOIN.exe") Then
 
                     Else
-                        downloads.Enqueue("https://downloads.example/arquivos/JOIN.exe")
+                        downloads.Enqueue(My.Settings.UrlDownloads & "JOIN.exe")
                     End If
                 End If
             End If
 
             If chkAtualizacao.Checked Then
-                downloads.Enqueue("https://downloads.example/arquivos/Join.zip")
+                downloads.Enqueue(My.Settings.UrlDownloads & "Join.zip")
             Else
                 Dim oInfo2 As System.IO.FileInfo
                 oInfo2 = New System.IO.FileInfo("C" + ":\Join\Join.zip")
 
                 Try
                     If oInfo2.Length < 110000000 Then
-                        downloads.Enqueue("https://downloads.example/arquivos/Join.zip")
+                        downloads.Enqueue(My.Settings.UrlDownloads & "Join.zip")
                         chkAtualizacao.Checked = True
                         ControlaPanels(1)
                         Exit Sub
@@ -451,14 +451,14 @@ Partial Public Class frmInstalador
 
                         Else
                             chkAtualizacao.Checked = True
-                            downloads.Enqueue("https://downloads.example/arquivos/Join.zip")
+                            downloads.Enqueue(My.Settings.UrlDownloads & "Join.zip")
                             ControlaPanels(1)
                             Exit Sub
                         End If
 
                     End If
                 Catch ex As Exception
-                    downloads.Enqueue("https://downloads.example/arquivos/Join.zip")
+                    downloads.Enqueue(My.Settings.UrlDownloads & "Join.zip")
                     chkAtualizacao.Checked = True
                     ControlaPanels(1)
                     Exit Sub

@@ -332,7 +332,7 @@ Partial Public Class frmInstalador
     Private Sub MetroLabel15_Click(sender As Object, e As EventArgs) Handles MetroLabel15.Click
 
     End Sub
-    Private Sub picSai_Click(sender As Object, e As EventArgs) Handles picSai.Click
+    Private Sub picSai_Click(sender As Object, e As EventArgs) Handles ExitPictureBox.Click
         Me.pnComplete.Visible = 0
 
     End Sub

@@ -34,10 +34,10 @@ Partial Public Class frmInstalador
                 Dim versao As String = ""
                 If versaoTeste = True Then versao = "version-test/"
 
-                Dim options = New RestClientOptions("https://app.vendor.example/")
+                Dim options = New RestClientOptions(My.Settings.UrlApp)
                 options.MaxTimeout = -1
                 Dim client = New RestClient(options)
-                Dim request = New RestRequest("https://app.vendor.example/" & versao & "/api/1.1/obj/empresa?ativa=" & Empresa.ativa & "&cidade=" & Empresa.cidade & "&cnpj_cpf=" & Empresa.cnpj_cpf & "&email=" & Empresa.email & "&integrado_join=true&nome=" & Empresa.nome & "&plano=erp_basico&telefone=" & Empresa.telefone, Method.[Post])
+                Dim request = New RestRequest(My.Settings.UrlApp & versao & "/api/1.1/obj/empresa?ativa=" & Empresa.ativa & "&cidade=" & Empresa.cidade & "&cnpj_cpf=" & Empresa.cnpj_cpf & "&email=" & Empresa.email & "&integrado_join=true&nome=" & Empresa.nome & "&plano=erp_basico&telefone=" & Empresa.telefone, Method.[Post])
 
                 request.AddHeader("Authorization", "Bearer <API_TOKEN>")
                 ' The fields go in the multipart body as well as in the query string above.
@@ -92,14 +92,14 @@ Partial Public Class frmInstalador
                 ' versaoTeste sends requests to the test copy of the API under version-test/.
                 If versaoTeste = True Then versao = "version-test/"
 
-                Dim options = New RestClientOptions("https://app.vendor.example/")
+                Dim options = New RestClientOptions(My.Settings.UrlApp)
                 ' -1 disables the timeout, so the await can wait indefinitely on a stalled
                 ' server.
                 options.MaxTimeout = -1
                 Dim client = New RestClient(options)
                 ' The "text contains" constraint matches any record whose cnpj_cpf contains
                 ' documento, not only exact matches.
-                Dim request = New RestRequest("https://app.vendor.example/" & versao & "api/1.1/obj/empresa?constraints=[{""key"":""cnpj_cpf"",""constraint_type"":""text contains"",""value"":""" & documento & """}]", Method.[Get])
+                Dim request = New RestRequest(My.Settings.UrlApp & versao & "api/1.1/obj/empresa?constraints=[{""key"":""cnpj_cpf"",""constraint_type"":""text contains"",""value"":""" & documento & """}]", Method.[Get])
                 request.AddHeader("Authorization", "Bearer <API_TOKEN>")
 
                 Dim response = Await client.ExecuteAsync(request)
@@ -201,7 +201,7 @@ Partial Public Class frmInstalador
         ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
 
         ' O URL onde a API é consumida
-        Dim apiUrl = "https://www.receitaws.com.br/v1/cnpj/" & cnpj.Trim
+        Dim apiUrl = My.Settings.UrlConsultaCnpj & cnpj.Trim
 
         Try
             Using client As New HttpClient
@@ -245,6 +245,7 @@ Public Module Extensions
     ''' <param name="Control">The control.</param>
     ''' <param name="Method">The anonymous delegate.</param>
     ''' <param name="Parameters">Optional parameters for the method we'd like to pass.</param>
+    <System.Runtime.CompilerServices.Extension>
     Public Sub InvokeIfRequired(Control As System.Windows.Forms.Control, Method As [Delegate], ParamArray Parameters As Object())
         'No parameters? Assign null to allow the method be invoked without a parameter.
         If Parameters Is Nothing OrElse Parameters.Length = 0 Then

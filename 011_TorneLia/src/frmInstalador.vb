@@ -86,9 +86,9 @@ Partial Public Class frmInstalador
 
             ' SmtpClient with EnableSsl on port 587 upgrades the connection with STARTTLS rather
             ' than opening it as TLS.
-            SmtpServer.Port = 587
+            SmtpServer.Port = My.Settings.SmtpPorta
             SmtpServer.EnableSsl = True
-            SmtpServer.Host = "smtp.hostinger.com.br"
+            SmtpServer.Host = My.Settings.SmtpHost
 
             mail = New MailMessage()
             mail.From = New MailAddress("contato@empresa.example")
@@ -240,7 +240,7 @@ Partial Public Class frmInstalador
             ' Both dates are sent as strings in the current culture's format (GeneralDate and
             ' ShortDate). A machine with different regional settings therefore sends a different
             ' layout.
-            blResult = aFuncaoChave.IncluirEmpresa2020(txtxNome.Text.Trim, txtxFant.Text.Trim, txtxEnder.Text.Trim, txtxBairro.Text.Trim, MunicipalityTextBox.Text.Trim, txtUF.Text.Trim, txtCEP.Text.Trim, txtFone.Text.Trim, txtCNPJ_CPF.Text.Trim, txtxIE.Text.Trim, txtIBGE.Text.Trim, cboEmpresaSimples, txtEmail.Text.Trim, 1, diasvalidade, FormatDateTime(DateTime.Now, DateFormat.GeneralDate), 1, FormatDateTime(DateTime.Now, DateFormat.ShortDate), LinhaConexao, txtResponsavel.Text.Trim)
+            blResult = aFuncaoChave.IncluirEmpresa2020(txtxNome.Text.Trim, txtxFant.Text.Trim, txtxEnder.Text.Trim, txtxBairro.Text.Trim, MunicipalityTextBox.Text.Trim, txtUF.Text.Trim, txtCEP.Text.Trim, txtFone.Text.Trim, txtCNPJ_CPF.Text.Trim, txtxIE.Text.Trim, txtIBGE.Text.Trim, cboEmpresaSimples, txtEmail.Text.Trim, 1, diasvalidade, FormatDateTime(DateTime.Now, Microsoft.VisualBasic.DateFormat.GeneralDate), 1, FormatDateTime(DateTime.Now, Microsoft.VisualBasic.DateFormat.ShortDate), LinhaConexao, txtResponsavel.Text.Trim)
 
         Catch ex As Exception
             frmModalGlobal = New MetroMessageBox("Erro.", ex.Message, 6)
