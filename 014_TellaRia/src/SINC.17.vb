@@ -139,7 +139,7 @@ Partial Public Class Sinc
                  & strResponse & vbNewLine & vbNewLine _
                  & ex.Message & vbNewLine _
                  & ex.StackTrace & "|" _
-                 & Environment.UserName & "|" & FormatDateTime(Date.Now, DateFormat.GeneralDate)
+                 & Environment.UserName & "|" & FormatDateTime(Date.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
 
             _log.Log("C:\JOIN\LOG\", msgLog, operacao)
 
@@ -192,7 +192,7 @@ Partial Public Class Sinc
                 ' short time of now plus 4 hours. For example, 10:15 local gives "MM/dd/yyyy
                 ' 14:15".
                 Dim dataultimologinJoin As String = data.ToString("MM/dd/yyyy hh:mm:ss tt", CultureInfo.InvariantCulture).Replace("12:00:00 AM", "23:58")
-                Dim horaAcertadoUltimoLogindeAcesso As String = FormatDateTime(DateAdd("h", 4, Date.Now), DateFormat.ShortTime)
+                Dim horaAcertadoUltimoLogindeAcesso As String = FormatDateTime(DateAdd("h", 4, Date.Now), Microsoft.VisualBasic.DateFormat.ShortTime)
                 dataultimologinJoin = dataultimologinJoin.Replace("23:58", horaAcertadoUltimoLogindeAcesso)
 
                 request.AddParameter("ultima_conexao_join_erp", dataultimologinJoin, True)
@@ -220,7 +220,7 @@ Partial Public Class Sinc
                  & strResponse & vbNewLine & vbNewLine _
                  & ex.Message & vbNewLine _
                  & ex.StackTrace & "|" _
-                 & Environment.UserName & "|" & FormatDateTime(Date.Now, DateFormat.GeneralDate)
+                 & Environment.UserName & "|" & FormatDateTime(Date.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
 
             _log.Log("C:\JOIN\LOG\", msgLog, operacao)
 

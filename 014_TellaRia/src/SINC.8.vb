@@ -170,7 +170,7 @@ Partial Public Class Sinc
                 _log = New KeyLog()
                 Wait.BLL.Wait.Close()
                 Dim CurrentClass As String = "Erros SaldosGeral SINC"
-                msgLog = "Erro no processo " + vbNewLine + ex.Message + vbNewLine + ex.StackTrace + "|" & System.Environment.UserName & "|" & FormatDateTime(DateTime.Now, DateFormat.GeneralDate)
+                msgLog = "Erro no processo " + vbNewLine + ex.Message + vbNewLine + ex.StackTrace + "|" & System.Environment.UserName & "|" & FormatDateTime(DateTime.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
                 _log.Log("C:\JOIN\LOG\", msgLog, CurrentClass)
 
                 _log = Nothing
@@ -178,7 +178,7 @@ Partial Public Class Sinc
                 _log = New KeyLog()
                 Wait.BLL.Wait.Close()
                 Dim CurrentClass As String = "Erros SaldosGeral SINC"
-                msgLog = "Erro no processo " + vbNewLine + ex.Message + vbNewLine + ex.StackTrace + "|" & System.Environment.UserName & "|" & FormatDateTime(DateTime.Now, DateFormat.GeneralDate)
+                msgLog = "Erro no processo " + vbNewLine + ex.Message + vbNewLine + ex.StackTrace + "|" & System.Environment.UserName & "|" & FormatDateTime(DateTime.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
                 _log.Log("C:\JOIN\LOG\", msgLog, CurrentClass)
 
                 _log = Nothing
@@ -270,7 +270,7 @@ Partial Public Class Sinc
             _log = New KeyLog()
             Wait.BLL.Wait.Close()
             Dim CurrentClass As String = "Erros ObtemIDSaldosFluxo_BubbleAsync SINC"
-            msgLog = "Erro no processo " + vbNewLine + strResponse + vbNewLine + vbNewLine + ex.Message + vbNewLine + ex.StackTrace + "|" & System.Environment.UserName & "|" & FormatDateTime(DateTime.Now, DateFormat.GeneralDate)
+            msgLog = "Erro no processo " + vbNewLine + strResponse + vbNewLine + vbNewLine + ex.Message + vbNewLine + ex.StackTrace + "|" & System.Environment.UserName & "|" & FormatDateTime(DateTime.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
             _log.Log("C:\JOIN\LOG\", msgLog, CurrentClass)
 
             _log = Nothing
@@ -345,7 +345,7 @@ Partial Public Class Sinc
             _log = New KeyLog()
             Wait.BLL.Wait.Close()
             Dim CurrentClass As String = "Erros ObtemContas_BubbleAsync SINC"
-            msgLog = "Erro no processo " + vbNewLine + strResponse + vbNewLine + vbNewLine + ex.Message + vbNewLine + ex.StackTrace + "|" & System.Environment.UserName & "|" & FormatDateTime(DateTime.Now, DateFormat.GeneralDate)
+            msgLog = "Erro no processo " + vbNewLine + strResponse + vbNewLine + vbNewLine + ex.Message + vbNewLine + ex.StackTrace + "|" & System.Environment.UserName & "|" & FormatDateTime(DateTime.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
             _log.Log("C:\JOIN\LOG\", msgLog, CurrentClass)
 
             _log = Nothing

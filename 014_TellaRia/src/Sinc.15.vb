@@ -181,7 +181,7 @@ Partial Public Class Sinc
             Wait.BLL.Wait.Close()
             ' The log entry holds the raw response, the error, the stack, the Windows user and the
             ' time.
-            msgLog = "Erro no processo " & vbNewLine & strResponse & vbNewLine & vbNewLine & ex.Message & vbNewLine & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(Date.Now, DateFormat.GeneralDate)
+            msgLog = "Erro no processo " & vbNewLine & strResponse & vbNewLine & vbNewLine & ex.Message & vbNewLine & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(Date.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
             _log.Log("C:\JOIN\LOG\", msgLog, "Erros VerificaEmpresa_ExxisteAsync SINC")
             _log = Nothing
         End Try
@@ -257,7 +257,7 @@ Partial Public Class Sinc
         Catch ex As Exception
             _log = New KeyLog
             Wait.BLL.Wait.Close()
-            msgLog = "Erro no processo " & vbNewLine & strResponse & vbNewLine & vbNewLine & ex.Message & vbNewLine & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(Date.Now, DateFormat.GeneralDate)
+            msgLog = "Erro no processo " & vbNewLine & strResponse & vbNewLine & vbNewLine & ex.Message & vbNewLine & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(Date.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
             _log.Log("C:\JOIN\LOG\", msgLog, "Erros VerificaEmpresa_VersaoAPP_Desenvolvedor SINC")
             _log = Nothing
         End Try

@@ -188,7 +188,7 @@ Partial Public Class Sinc
                         vbNewLine & vbNewLine & ex.Message &
                         vbNewLine & ex.StackTrace &
                         "|" & Environment.UserName & "|" &
-                        FormatDateTime(DateTime.Now, DateFormat.GeneralDate)
+                        FormatDateTime(DateTime.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
             _log.Log("C:\ERPCLIENT\LOG\", msgLog, contexto)
             _log = Nothing
         End Try

@@ -82,7 +82,7 @@ Partial Public Class Sinc
             Wait.BLL.Wait.Close()
             Dim erro As String = "Erros Consulta_idSolicitacaoPorEmpresa SINC"
 
-            msgLog = "Erro no processo " & vbNewLine & strResponse & vbNewLine & vbNewLine & ex.Message & vbNewLine & ex.StackTrace & "|" & System.Environment.UserName & "|" & FormatDateTime(Date.Now, DateFormat.GeneralDate)
+            msgLog = "Erro no processo " & vbNewLine & strResponse & vbNewLine & vbNewLine & ex.Message & vbNewLine & ex.StackTrace & "|" & System.Environment.UserName & "|" & FormatDateTime(Date.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
             _log.Log("C:\JOIN\LOG\", msgLog, erro)
 
             _log = Nothing
@@ -153,7 +153,7 @@ Partial Public Class Sinc
             Wait.BLL.Wait.Close()
             Dim erro As String = "Erros Atualizo_como_atualizado_dadosEmpresa SINC"
 
-            msgLog = "Erro no processo " & vbNewLine & strResponse & vbNewLine & vbNewLine & ex.Message & vbNewLine & ex.StackTrace & "|" & System.Environment.UserName & "|" & FormatDateTime(Date.Now, DateFormat.GeneralDate)
+            msgLog = "Erro no processo " & vbNewLine & strResponse & vbNewLine & vbNewLine & ex.Message & vbNewLine & ex.StackTrace & "|" & System.Environment.UserName & "|" & FormatDateTime(Date.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
             _log.Log("C:\JOIN\LOG\", msgLog, erro)
 
             _log = Nothing
@@ -222,7 +222,7 @@ Partial Public Class Sinc
             Wait.BLL.Wait.Close()
             Dim erro As String = "Erros Atualizo_Carencia SINC"
 
-            msgLog = "Erro no processo " & vbNewLine & strResponse & vbNewLine & vbNewLine & ex.Message & vbNewLine & ex.StackTrace & "|" & System.Environment.UserName & "|" & FormatDateTime(Date.Now, DateFormat.GeneralDate)
+            msgLog = "Erro no processo " & vbNewLine & strResponse & vbNewLine & vbNewLine & ex.Message & vbNewLine & ex.StackTrace & "|" & System.Environment.UserName & "|" & FormatDateTime(Date.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
             _log.Log("C:\JOIN\LOG\", msgLog, erro)
 
             _log = Nothing

@@ -99,7 +99,7 @@ Partial Public Class Sinc
              ex.Message & vbCrLf &
              ex.StackTrace & "|" &
              Environment.UserName & "|" &
-             FormatDateTime(DateTime.Now, DateFormat.GeneralDate)
+             FormatDateTime(DateTime.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
 
             _log.Log("C:\JOIN\LOG\", msgLog, _ErroLog)
 
@@ -174,7 +174,7 @@ Partial Public Class Sinc
              ex.Message & vbCrLf &
              ex.StackTrace & "|" &
              Environment.UserName & "|" &
-             FormatDateTime(DateTime.Now, DateFormat.GeneralDate)
+             FormatDateTime(DateTime.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
 
             _log.Log("C:\JOIN\LOG\", msgLog, _ErroLog)
 
@@ -250,7 +250,7 @@ Partial Public Class Sinc
 
                     ' The midnight time is replaced with the current local time plus 4 hours in
                     ' short-time format, while the date stays the one passed in.
-                    Dim oHora As String = FormatDateTime(DateAdd("h", 4, Date.Now), DateFormat.ShortTime)
+                    Dim oHora As String = FormatDateTime(DateAdd("h", 4, Date.Now), Microsoft.VisualBasic.DateFormat.ShortTime)
 
                     newData = newData.Replace("23:58", oHora)
 
@@ -295,7 +295,7 @@ Partial Public Class Sinc
              ex.Message & vbCrLf &
              ex.StackTrace & "|" &
              Environment.UserName & "|" &
-             FormatDateTime(DateTime.Now, DateFormat.GeneralDate)
+             FormatDateTime(DateTime.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
 
             _log.Log("C:\JOIN\LOG\", msgLog, _ErroLog)
 

@@ -131,7 +131,7 @@ Partial Public Class Sinc
             Wait.BLL.Wait.Close()
 
             Dim funcao = "Erros Deletar_AreceberBubbleMysql SINC"
-            msgLog = "Erro no processo " & vbCrLf & strResponse & vbCrLf & vbCrLf & ex.Message & vbCrLf & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(Now, DateFormat.GeneralDate)
+            msgLog = "Erro no processo " & vbCrLf & strResponse & vbCrLf & vbCrLf & ex.Message & vbCrLf & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
             _log.Log("C:\JOIN\LOG\", msgLog, funcao)
             _log = Nothing
         End Try

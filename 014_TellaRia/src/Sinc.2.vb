@@ -26,9 +26,9 @@ Imports Financeiro.BLL
 Partial Public Class Sinc
 
 #Region "variaveis de Controle de Processo Geral Pix"
-    Dim dtCaixa As List(Of CX_CAIXA)
-    Dim dtBanco As List(Of CX_BANCO)
-    Dim dtCofre As List(Of CX_COFRE)
+    Dim dtCaixa As New List(Of CX_CAIXA)
+    Dim dtBanco As New List(Of CX_BANCO)
+    Dim dtCofre As New List(Of CX_COFRE)
 
     Public chegouaoFimdoFluxo As Boolean
 #End Region
@@ -267,7 +267,7 @@ Partial Public Class Sinc
                                 formapv = ""
                             End If
 
-                            dtBanco.Add(AddBoleto(Val(dtResultado.Rows(0).Item("ID").ToString()), dtResultado.Rows(0).Item("Doc").ToString(), Val(dtResultado.Rows(0).Item("Areceber.CCLifor").ToString()), data, FormatNumber(valor, 2), Val(dtResultado.Rows(0).Item("CConta").ToString()), dtResultado.Rows(0).Item("DVenc").ToString(), data, formapv, If(formapv = "", 1, 0), dtResultado, agrup, forma_rec, False, datos_app))
+                            dtBanco.Add(AddBoleto(Val(dtResultado.Rows(0).Item("ID").ToString()), dtResultado.Rows(0).Item("Doc").ToString(), Val(dtResultado.Rows(0).Item("Areceber.CCLifor").ToString()), data, FormatNumber(valor, 2), Val(dtResultado.Rows(0).Item("CConta").ToString()), data, formapv, If(formapv = "", 1, 0), dtResultado, agrup, forma_rec, False, datos_app))
 
                     End Select
 

@@ -63,7 +63,7 @@ Partial Public Class Sinc
             Dim msgTitulo As String = "Erros Atualizo_Versao_App_Desenvolvedor SINC"
             ' The entry holds the last stored response, the error and stack trace, then the
             ' Windows user and the time, separated by "|".
-            msgLog = "Erro no processo " & vbNewLine & Me.strResponse & vbNewLine & vbNewLine & ex.Message & vbNewLine & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(Date.Now, DateFormat.GeneralDate)
+            msgLog = "Erro no processo " & vbNewLine & Me.strResponse & vbNewLine & vbNewLine & ex.Message & vbNewLine & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(Date.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
             _log.Log("C:\ORBITA\LOG\", msgLog, msgTitulo)
             _log = Nothing
         End Try
@@ -173,7 +173,7 @@ Partial Public Class Sinc
                         End Try
 
                         Try
-                            postUserRequest.AddParameter("endereco", oDadosAtualizar("endereco"), True)
+                            postUserRequest.AddParameter("endereco", oDadosAtualizar("endereco").ToString, True)
                         Catch ex As Exception
                         End Try
 
@@ -239,7 +239,7 @@ Partial Public Class Sinc
 
             Wait.BLL.Wait.Close()
             Dim msgTitulo As String = "Erros AtualizarPessoa SINC"
-            msgLog = "Erro no processo " & vbNewLine & Me.strResponse & vbNewLine & vbNewLine & ex.Message & vbNewLine & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(Date.Now, DateFormat.GeneralDate)
+            msgLog = "Erro no processo " & vbNewLine & Me.strResponse & vbNewLine & vbNewLine & ex.Message & vbNewLine & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(Date.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
             _log.Log("C:\ORBITA\LOG\", msgLog, msgTitulo)
             _log = Nothing
         End Try

@@ -83,7 +83,7 @@ Partial Public Class Sinc
             _log = New Key.LOG.KeyLog
             Wait.BLL.Wait.Close()
             Dim tipoLog As String = "Erros AtualizarPlanodeContas SINC"
-            msgLog = "Erro no processo " & Chr(13) & Chr(10) & strResponse & Chr(13) & Chr(10) & Chr(13) & Chr(10) & ex.Message & Chr(13) & Chr(10) & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(Date.Now, DateFormat.GeneralDate)
+            msgLog = "Erro no processo " & Chr(13) & Chr(10) & strResponse & Chr(13) & Chr(10) & Chr(13) & Chr(10) & ex.Message & Chr(13) & Chr(10) & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(Date.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
             _log.Log("C:\JOIN\LOG\", msgLog, tipoLog)
             _log = Nothing
         End Try

@@ -151,7 +151,7 @@ Partial Public Class Sinc
                             ' Only the first 10 characters are kept, and they are parsed with the
                             ' current culture. A midnight value is formatted as "MM/dd/yyyy
                             ' 12:00:00 AM" and then rewritten to "MM/dd/yyyy 23:58".
-                            Dim _data As Date = Solar.Extencao.ExtencaoSolar.Left(_dataAjustada, 10)
+                            Dim _data As Date = Extencoes_Solar.Solar.Extencao.ExtencaoSolar.Left(_dataAjustada, 10)
                             Dim _dataString As String = _data.ToString("MM/dd/yyyy hh:mm:ss tt", System.Globalization.CultureInfo.InvariantCulture)
 
                             _dataString = _dataString.Replace("12:00:00 AM", "23:58")
@@ -163,7 +163,7 @@ Partial Public Class Sinc
 
                         Try
                             Dim _dataAjustada = rw("vencimento").ToString
-                            Dim _data As Date = Solar.Extencao.ExtencaoSolar.Left(_dataAjustada, 10)
+                            Dim _data As Date = Extencoes_Solar.Solar.Extencao.ExtencaoSolar.Left(_dataAjustada, 10)
                             Dim _dataString As String = _data.ToString("MM/dd/yyyy hh:mm:ss tt", System.Globalization.CultureInfo.InvariantCulture)
 
                             _dataString = _dataString.Replace("12:00:00 AM", "23:58")
@@ -268,7 +268,7 @@ Partial Public Class Sinc
                 _log = New KeyLog
                 Wait.BLL.Wait.Close()
                 Dim _pasta As String = "Erros AtualizarContasAPagar SINC"
-                msgLog = "Erro no processo " + vbNewLine + strResponse + vbNewLine + vbNewLine + ex.Message + vbNewLine + ex.StackTrace + "|" + Environment.UserName + "|" + FormatDateTime(Date.Now, DateFormat.GeneralDate)
+                msgLog = "Erro no processo " + vbNewLine + strResponse + vbNewLine + vbNewLine + ex.Message + vbNewLine + ex.StackTrace + "|" + Environment.UserName + "|" + FormatDateTime(Date.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
                 _log.Log("C:\ERPSYNC\LOG\", msgLog, _pasta)
                 _log = Nothing
             End Try

@@ -76,7 +76,7 @@ Partial Public Class Sinc
             _log = New KeyLog
             Wait.BLL.Wait.Close()
             Dim site As String = "Erros AtualizarContasAReceber SINC"
-            msgLog = "Erro no processo " + vbNewLine + strResponse + vbNewLine + vbNewLine + ex.Message & vbNewLine & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(Date.Now, DateFormat.GeneralDate)
+            msgLog = "Erro no processo " + vbNewLine + strResponse + vbNewLine + vbNewLine + ex.Message & vbNewLine & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(Date.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
             _log.Log("C:\ERP\LOG\", msgLog, site)
             _log = Nothing
         End Try
@@ -118,7 +118,7 @@ Partial Public Class Sinc
             _log = New KeyLog
             Wait.BLL.Wait.Close()
             Dim site As String = "Erros Deletar_produto_porID SINC"
-            msgLog = "Erro no processo " + vbNewLine + strResponse + vbNewLine + vbNewLine + ex.Message & vbNewLine & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(Date.Now, DateFormat.GeneralDate)
+            msgLog = "Erro no processo " + vbNewLine + strResponse + vbNewLine + vbNewLine + ex.Message & vbNewLine & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(Date.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
             _log.Log("C:\ERP\LOG\", msgLog, site)
             _log = Nothing
         End Try
@@ -227,7 +227,7 @@ Partial Public Class Sinc
             _log = New KeyLog
             Wait.BLL.Wait.Close()
             Dim site As String = "Erros Deletar_AreceberBubbleMysql SINC"
-            msgLog = "Erro no processo " + vbNewLine + strResponse + vbNewLine + vbNewLine + ex.Message & vbNewLine & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(Date.Now, DateFormat.GeneralDate)
+            msgLog = "Erro no processo " + vbNewLine + strResponse + vbNewLine + vbNewLine + ex.Message & vbNewLine & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(Date.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
             _log.Log("C:\ERP\LOG\", msgLog, site)
             _log = Nothing
         End Try

@@ -156,7 +156,7 @@ Partial Public Class Sinc
 
             Dim RotinaOrigem As String = "Erros Deletar_ApagarBubbleMysql SINC"
 
-            msgLog = "Erro no processo " & vbNewLine & strResponse & vbNewLine & vbNewLine & ex.Message & vbNewLine & ex.StackTrace & "|" & System.Environment.UserName & "|" & FormatDateTime(Date.Now, DateFormat.GeneralDate)
+            msgLog = "Erro no processo " & vbNewLine & strResponse & vbNewLine & vbNewLine & ex.Message & vbNewLine & ex.StackTrace & "|" & System.Environment.UserName & "|" & FormatDateTime(Date.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
 
             _log.Log("C:\JOIN\LOG\", msgLog, RotinaOrigem)
             _log = Nothing
@@ -263,7 +263,7 @@ Finalizar:
 
             Dim RotinaOrigem As String = "Erros Deletar_AreceberporID SINC"
 
-            msgLog = "Erro no processo " & vbNewLine & strResponse & vbNewLine & vbNewLine & ex.Message & vbNewLine & ex.StackTrace & "|" & System.Environment.UserName & "|" & FormatDateTime(Date.Now, DateFormat.GeneralDate)
+            msgLog = "Erro no processo " & vbNewLine & strResponse & vbNewLine & vbNewLine & ex.Message & vbNewLine & ex.StackTrace & "|" & System.Environment.UserName & "|" & FormatDateTime(Date.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
 
             _log.Log("C:\JOIN\LOG\", msgLog, RotinaOrigem)
             _log = Nothing

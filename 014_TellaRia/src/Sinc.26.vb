@@ -94,7 +94,7 @@ testar:
             _log = New KeyLog
             Wait.BLL.Wait.Close()
             Dim origem As String = "Erros Deletar_ApagarporID SINC"
-            msgLog = "Erro no processo " & vbCrLf & strResponse & vbCrLf & vbCrLf & ex.Message & vbCrLf & ex.StackTrace() & "|" & Environment.UserName & "|" & FormatDateTime(DateTime.Now, DateFormat.GeneralDate)
+            msgLog = "Erro no processo " & vbCrLf & strResponse & vbCrLf & vbCrLf & ex.Message & vbCrLf & ex.StackTrace() & "|" & Environment.UserName & "|" & FormatDateTime(DateTime.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
             _log.Log("C:\SISTEMA\LOG\", msgLog, origem)
             _log = Nothing
 
@@ -158,7 +158,7 @@ testar:
             _log = New KeyLog
             Wait.BLL.Wait.Close()
             Dim origem As String = "Erros Deletar_CLI_LOCAL_porID SINC"
-            msgLog = "Erro no processo " & vbCrLf & strResponse & vbCrLf & vbCrLf & ex.Message & vbCrLf & ex.StackTrace() & "|" & Environment.UserName & "|" & FormatDateTime(DateTime.Now, DateFormat.GeneralDate)
+            msgLog = "Erro no processo " & vbCrLf & strResponse & vbCrLf & vbCrLf & ex.Message & vbCrLf & ex.StackTrace() & "|" & Environment.UserName & "|" & FormatDateTime(DateTime.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
             _log.Log("C:\SISTEMA\LOG\", msgLog, origem)
             _log = Nothing
 

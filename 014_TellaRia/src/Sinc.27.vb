@@ -47,7 +47,7 @@ Partial Public Class Sinc
             Wait.BLL.Wait.Close()
 
             Dim msg = "Erros Deletar_PlanodeContasPorCConta SINC"
-            Me.msgLog = "Erro no processo " & vbNewLine & Me.strResponse & vbNewLine & vbNewLine & ex.Message & vbNewLine & ex.StackTrace & "|" & System.Environment.UserName & "|" & FormatDateTime(DateTime.Now, DateFormat.GeneralDate)
+            Me.msgLog = "Erro no processo " & vbNewLine & Me.strResponse & vbNewLine & vbNewLine & ex.Message & vbNewLine & ex.StackTrace & "|" & System.Environment.UserName & "|" & FormatDateTime(DateTime.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
             Me._log.Log("C:\SISTEMA\LOG\", Me.msgLog, msg)
             Me._log = Nothing
         End Try
@@ -108,7 +108,7 @@ Partial Public Class Sinc
             Wait.BLL.Wait.Close()
 
             Dim msg = "Erros ConsultaProduto_PorCODIGO_e_EMPRESA SINC"
-            Me.msgLog = "Erro no processo " & vbNewLine & Me.strResponse & vbNewLine & vbNewLine & ex.Message & vbNewLine & ex.StackTrace & "|" & System.Environment.UserName & "|" & FormatDateTime(DateTime.Now, DateFormat.GeneralDate)
+            Me.msgLog = "Erro no processo " & vbNewLine & Me.strResponse & vbNewLine & vbNewLine & ex.Message & vbNewLine & ex.StackTrace & "|" & System.Environment.UserName & "|" & FormatDateTime(DateTime.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
             Me._log.Log("C:\SISTEMA\LOG\", Me.msgLog, msg)
             Me._log = Nothing
         End Try
@@ -163,7 +163,7 @@ Partial Public Class Sinc
             Wait.BLL.Wait.Close()
 
             Dim msg = "Erros Consultacli_LOCAL_PorCODIGO_e_EMPRESA SINC"
-            Me.msgLog = "Erro no processo " & vbNewLine & Me.strResponse & vbNewLine & vbNewLine & ex.Message & vbNewLine & ex.StackTrace & "|" & System.Environment.UserName & "|" & FormatDateTime(DateTime.Now, DateFormat.GeneralDate)
+            Me.msgLog = "Erro no processo " & vbNewLine & Me.strResponse & vbNewLine & vbNewLine & ex.Message & vbNewLine & ex.StackTrace & "|" & System.Environment.UserName & "|" & FormatDateTime(DateTime.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
             Me._log.Log("C:\SISTEMA\LOG\", Me.msgLog, msg)
             Me._log = Nothing
         End Try

@@ -63,7 +63,7 @@ Partial Public Class Sinc
             _log = New KeyLog()
             Wait.BLL.Wait.Close()
             Dim origemLogErro = "Erros Adiciona_Produtos_BULK SINC"
-            msgLog = "Erro no processo " & vbNewLine & strResponse & vbNewLine & vbNewLine & ex.Message & vbNewLine & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(DateTime.Now, DateFormat.GeneralDate)
+            msgLog = "Erro no processo " & vbNewLine & strResponse & vbNewLine & vbNewLine & ex.Message & vbNewLine & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(DateTime.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
             _log.Log("C:\SISTEMA\LOG\", msgLog, origemLogErro)
             _log = Nothing
         End Try
@@ -123,7 +123,7 @@ Partial Public Class Sinc
             _log = New KeyLog()
             Wait.BLL.Wait.Close()
             Dim origemLogErro = "Erros Adiciona_AReceber_BULK SINC"
-            msgLog = "Erro no processo " & vbNewLine & strResponse & vbNewLine & vbNewLine & ex.Message & vbNewLine & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(DateTime.Now, DateFormat.GeneralDate)
+            msgLog = "Erro no processo " & vbNewLine & strResponse & vbNewLine & vbNewLine & ex.Message & vbNewLine & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(DateTime.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
             _log.Log("C:\SISTEMA\LOG\", msgLog, origemLogErro)
             _log = Nothing
         End Try
@@ -185,7 +185,7 @@ Partial Public Class Sinc
             _log = New KeyLog()
             Wait.BLL.Wait.Close()
             Dim origemLogErro = "Erros Adiciona_Recebidas_BULK SINC"
-            msgLog = "Erro no processo " & vbNewLine & strResponse & vbNewLine & vbNewLine & ex.Message & vbNewLine & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(DateTime.Now, DateFormat.GeneralDate)
+            msgLog = "Erro no processo " & vbNewLine & strResponse & vbNewLine & vbNewLine & ex.Message & vbNewLine & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(DateTime.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
             _log.Log("C:\SISTEMA\LOG\", msgLog, origemLogErro)
             _log = Nothing
         End Try

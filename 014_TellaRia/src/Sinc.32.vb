@@ -89,9 +89,9 @@ Partial Public Class Sinc
             End Try
         Catch ex As Exception
             _log = New KeyLog
-            Wait.Close()
+            Wait.BLL.Wait.Close()
             Dim title = "Erros Adiciona_APagar_BULK SINC"
-            msgLog = "Erro no processo " & vbCrLf & strResponse & vbCrLf & vbCrLf & ex.Message & vbCrLf & ex.StackTrace & "|" & System.Environment.UserName & "|" & FormatDateTime(Date.Now, DateFormat.GeneralDate)
+            msgLog = "Erro no processo " & vbCrLf & strResponse & vbCrLf & vbCrLf & ex.Message & vbCrLf & ex.StackTrace & "|" & System.Environment.UserName & "|" & FormatDateTime(Date.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
             _log.Log("C:\JOIN\LOG\", msgLog, title)
             _log = Nothing
 
@@ -161,9 +161,9 @@ Partial Public Class Sinc
             End Try
         Catch ex As Exception
             _log = New KeyLog
-            Wait.Close()
+            Wait.BLL.Wait.Close()
             Dim title = "Erros Adiciona_Pagas_BULK SINC"
-            msgLog = "Erro no processo " & vbCrLf & strResponse & vbCrLf & vbCrLf & ex.Message & vbCrLf & ex.StackTrace & "|" & System.Environment.UserName & "|" & FormatDateTime(Date.Now, DateFormat.GeneralDate)
+            msgLog = "Erro no processo " & vbCrLf & strResponse & vbCrLf & vbCrLf & ex.Message & vbCrLf & ex.StackTrace & "|" & System.Environment.UserName & "|" & FormatDateTime(Date.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
             _log.Log("C:\JOIN\LOG\", msgLog, title)
             _log = Nothing
 
@@ -226,9 +226,9 @@ Partial Public Class Sinc
             End Try
         Catch ex As Exception
             _log = New KeyLog
-            Wait.Close()
+            Wait.BLL.Wait.Close()
             Dim title = "Erros Adiciona_CLI_LOCAL_BULK SINC"
-            msgLog = "Erro no processo " & vbCrLf & strResponse & vbCrLf & vbCrLf & ex.Message & vbCrLf & ex.StackTrace & "|" & System.Environment.UserName & "|" & FormatDateTime(Date.Now, DateFormat.GeneralDate)
+            msgLog = "Erro no processo " & vbCrLf & strResponse & vbCrLf & vbCrLf & ex.Message & vbCrLf & ex.StackTrace & "|" & System.Environment.UserName & "|" & FormatDateTime(Date.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
             _log.Log("C:\JOIN\LOG\", msgLog, title)
             _log = Nothing
 

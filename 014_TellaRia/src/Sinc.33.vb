@@ -89,7 +89,7 @@ Partial Public Class Sinc
             Dim nomeProcesso As String = "Erros Adiciona_Pessoas_BULK SINC"
             ' Log entry holds the last response body, the message and stack trace, then the user
             ' and timestamp separated by "|".
-            msgLog = "Erro no processo " & vbNewLine & strResponse & vbNewLine & vbNewLine & ex.Message & vbNewLine & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(Date.Now, DateFormat.GeneralDate)
+            msgLog = "Erro no processo " & vbNewLine & strResponse & vbNewLine & vbNewLine & ex.Message & vbNewLine & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(Date.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
             _log.Log("C:\JOIN\LOG\", msgLog, nomeProcesso)
             _log = Nothing
         End Try
@@ -157,7 +157,7 @@ Partial Public Class Sinc
             _log = New KeyLog
             Wait.BLL.Wait.Close()
             Dim nomeProcesso As String = "Erros Adiciona_PlanodeContas_BULK SINC"
-            msgLog = "Erro no processo " & vbNewLine & strResponse & vbNewLine & vbNewLine & ex.Message & vbNewLine & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(Date.Now, DateFormat.GeneralDate)
+            msgLog = "Erro no processo " & vbNewLine & strResponse & vbNewLine & vbNewLine & ex.Message & vbNewLine & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(Date.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
             _log.Log("C:\JOIN\LOG\", msgLog, nomeProcesso)
             _log = Nothing
         End Try
@@ -214,7 +214,7 @@ Partial Public Class Sinc
             _log = New KeyLog
             Wait.BLL.Wait.Close()
             Dim nomeProcesso As String = "Erros AdicionarEmpresa SINC"
-            msgLog = "Erro no processo " & vbNewLine & strResponse & vbNewLine & vbNewLine & ex.Message & vbNewLine & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(Date.Now, DateFormat.GeneralDate)
+            msgLog = "Erro no processo " & vbNewLine & strResponse & vbNewLine & vbNewLine & ex.Message & vbNewLine & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(Date.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
             _log.Log("C:\JOIN\LOG\", msgLog, nomeProcesso)
             _log = Nothing
         End Try

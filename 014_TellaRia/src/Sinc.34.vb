@@ -69,7 +69,7 @@ Partial Public Class Sinc
             oTitulo = "Erros AdicionaUser_Sinc SINC"
             ' strResponse is set only by VerseoUsuario_podeSinc, so this log shows the response
             ' from the last permission check, not from this call.
-            msgLog = "Erro no processo " & vbNewLine & strResponse & vbNewLine & vbNewLine & erro.Message & vbNewLine & erro.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(Date.Now, DateFormat.GeneralDate)
+            msgLog = "Erro no processo " & vbNewLine & strResponse & vbNewLine & vbNewLine & erro.Message & vbNewLine & erro.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(Date.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
 
             _log.Log("C:\JOIN\LOG\", msgLog, oTitulo)
             _log = Nothing
@@ -149,7 +149,7 @@ Partial Public Class Sinc
             Dim erro As Exception = ex
             Dim oTitulo As String
             oTitulo = "Erros VerseoUsuario_podeSinc SINC"
-            msgLog = "Erro no processo " & vbNewLine & strResponse & vbNewLine & vbNewLine & erro.Message & vbNewLine & erro.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(Date.Now, DateFormat.GeneralDate)
+            msgLog = "Erro no processo " & vbNewLine & strResponse & vbNewLine & vbNewLine & erro.Message & vbNewLine & erro.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(Date.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
 
             _log.Log("C:\JOIN\LOG\", msgLog, oTitulo)
             _log = Nothing

@@ -98,7 +98,7 @@ Partial Public Class Sinc
                                 _log = New Key.LOG.KeyLog
                                 Wait.BLL.Wait.Close()
                                 Dim logRetorno As String = "Erros SincronismoPesadoPRODUTO SINC"
-                                msgLog = "Erro no processo " & vbCrLf & "" & strResponse & "" & vbCrLf & vbCrLf & "" & retornostrErroMysql & "" & vbCrLf & "|" & Environment.UserName & "|" & FormatDateTime(DateTime.Now, DateFormat.GeneralDate) & ""
+                                msgLog = "Erro no processo " & vbCrLf & "" & strResponse & "" & vbCrLf & vbCrLf & "" & retornostrErroMysql & "" & vbCrLf & "|" & Environment.UserName & "|" & FormatDateTime(DateTime.Now, Microsoft.VisualBasic.DateFormat.GeneralDate) & ""
                                 _log.Log("C:\JOIN\LOG\", msgLog, logRetorno)
                                 _log = Nothing
 
@@ -171,7 +171,7 @@ Partial Public Class Sinc
                                 _log = New Key.LOG.KeyLog
                                 Wait.BLL.Wait.Close()
                                 Dim logRetorno As String = "Erros SincronismoPesadoPLANODECONTAS SINC"
-                                msgLog = "Erro no processo " & vbCrLf & "" & strResponse & "" & vbCrLf & vbCrLf & "" & retornostrErroMysql & "" & vbCrLf & "|" & Environment.UserName & "|" & FormatDateTime(DateTime.Now, DateFormat.GeneralDate) & ""
+                                msgLog = "Erro no processo " & vbCrLf & "" & strResponse & "" & vbCrLf & vbCrLf & "" & retornostrErroMysql & "" & vbCrLf & "|" & Environment.UserName & "|" & FormatDateTime(DateTime.Now, Microsoft.VisualBasic.DateFormat.GeneralDate) & ""
                                 _log.Log("C:\JOIN\LOG\", msgLog, logRetorno)
                                 _log = Nothing
 
@@ -287,7 +287,7 @@ incluirCLI_LOCAL:
                                 _log = New Key.LOG.KeyLog
                                 Wait.BLL.Wait.Close()
                                 Dim logRetorno As String = "Erros SincronismoPesado SINC"
-                                msgLog = "Erro no processo " & vbCrLf & "" & strResponse & "" & vbCrLf & vbCrLf & "" & retornostrErroMysql & "" & vbCrLf & "|" & Environment.UserName & "|" & FormatDateTime(DateTime.Now, DateFormat.GeneralDate) & ""
+                                msgLog = "Erro no processo " & vbCrLf & "" & strResponse & "" & vbCrLf & vbCrLf & "" & retornostrErroMysql & "" & vbCrLf & "|" & Environment.UserName & "|" & FormatDateTime(DateTime.Now, Microsoft.VisualBasic.DateFormat.GeneralDate) & ""
                                 _log.Log("C:\JOIN\LOG\", msgLog, logRetorno)
                                 _log = Nothing
                                 retornoBulk = False
@@ -627,14 +627,14 @@ abrir:
                         ' The remote date text goes through FormatDateTime's implicit
                         ' String-to-Date conversion, so it must be parseable in the current
                         ' culture.
-                        Dim dvencimento As String = FormatDateTime(caixasbubble("vencimento").ToString.Trim, DateFormat.ShortDate)
+                        Dim dvencimento As String = FormatDateTime(caixasbubble("vencimento").ToString.Trim, Microsoft.VisualBasic.DateFormat.ShortDate)
                         ' The value is parsed as an invariant-culture integer, so "0042" is stored
                         ' as 42. An empty or non-integer value throws to the outer Catch, which
                         ' logs and ends the run with False. Titles inserted earlier in the loop
                         ' stay inserted.
                         Dim ncliforcpfoucnpjBUBBLE As String = Long.Parse(caixasbubble("codigo_cliente").ToString.Trim, System.Globalization.CultureInfo.InvariantCulture).ToString(System.Globalization.CultureInfo.InvariantCulture) ' codigo da conta areceber
                         Dim Cconta As String = Long.Parse(caixasbubble("codigo_contagerencial").ToString.Trim, System.Globalization.CultureInfo.InvariantCulture).ToString(System.Globalization.CultureInfo.InvariantCulture) 'cx_conta
-                        Dim demissao As String = FormatDateTime(caixasbubble("emissao").ToString.Trim, DateFormat.ShortDate)
+                        Dim demissao As String = FormatDateTime(caixasbubble("emissao").ToString.Trim, Microsoft.VisualBasic.DateFormat.ShortDate)
                         Dim nclifornomeBUBBLE As String = caixasbubble("nome_cliente").ToString.Trim 'nome codigo
                         ' Dots are turned into commas before FormatNumber, so a dot-decimal saldo
                         ' of "150.5" becomes "150,5" and then "150,50" under a comma-decimal
@@ -677,7 +677,7 @@ abrir:
 
                         ' Valor and Saldo both take the remote saldo, not the remote valor. DMov
                         ' is today's date. Sinc is True so the title is not uploaded back.
-                        Await AdicionaAreceberSINC("insert into areceber  (DVenc,Origem1,CCliFor,nclifor,CConta,Forma,TDoc,Doc,DMov,DEmis,Valor,Saldo,Obs1,NF,Sinc,ccusto)  values ('" & dvencimento & "','" & primeiraparte.Replace("'", "''") & "'," & ncliforcpfoucnpjBUBBLE & ",'" & nclifornomeBUBBLE.Replace("'", "''") & "'," & Cconta & "," & 160 & ",'" & tipoBUBBLE.Replace("'", "''") & "','" & DocBUBBLE.Replace("'", "''") & "','" & FormatDateTime(Now, DateFormat.ShortDate) & "','" & demissao & "'," & ReverteDecimel(valorTITULOARECEBER) & "," & ReverteDecimel(valorTITULOARECEBER) & ",'" & caixasbubble("observacao").ToString.Trim.Replace("'", "''") & "','" & primeiraparte.Replace("'", "''") & "'," & True & "," & ccusto & ")", True, DocBUBBLE, primeiraparte, IDBubble)
+                        Await AdicionaAreceberSINC("insert into areceber  (DVenc,Origem1,CCliFor,nclifor,CConta,Forma,TDoc,Doc,DMov,DEmis,Valor,Saldo,Obs1,NF,Sinc,ccusto)  values ('" & dvencimento & "','" & primeiraparte.Replace("'", "''") & "'," & ncliforcpfoucnpjBUBBLE & ",'" & nclifornomeBUBBLE.Replace("'", "''") & "'," & Cconta & "," & 160 & ",'" & tipoBUBBLE.Replace("'", "''") & "','" & DocBUBBLE.Replace("'", "''") & "','" & FormatDateTime(Now, Microsoft.VisualBasic.DateFormat.ShortDate) & "','" & demissao & "'," & ReverteDecimel(valorTITULOARECEBER) & "," & ReverteDecimel(valorTITULOARECEBER) & ",'" & caixasbubble("observacao").ToString.Trim.Replace("'", "''") & "','" & primeiraparte.Replace("'", "''") & "'," & True & "," & ccusto & ")", True, DocBUBBLE, primeiraparte, IDBubble)
 
                     Next
 
@@ -746,7 +746,7 @@ incluirapagar:
                 ' The Baixa Integral is posted before any caixa, cofre or banco movement. If it
                 ' fails, the throw reaches the outer Catch: nothing else is posted, and the MySQL
                 ' record is not deleted.
-                Dim resultBaixa As Boolean = AdicionoCX_PAGAS(addCX_Pagas(0, desSerealizaPagas.response.results(0).documento.ToString, CInt(Val(desSerealizaPagas.response.results(0).codigo_cliente)), CDate(FormatDateTime(desSerealizaPagas.response.results(0).pagamento, DateFormat.ShortDate)), isNumero(desSerealizaPagas.response.results(0).vpago.ToString), desSerealizaPagas.response.results(0).tipo_doc.ToString, 0, 0, "Integral", 0, Nothing, desSerealizaPagas.response.results(0).aorigem2.ToString, Nothing, desSerealizaPagas), "", True)
+                Dim resultBaixa As Boolean = AdicionoCX_PAGAS(addCX_Pagas(0, desSerealizaPagas.response.results(0).documento.ToString, CInt(Val(desSerealizaPagas.response.results(0).codigo_cliente)), CDate(FormatDateTime(desSerealizaPagas.response.results(0).pagamento, Microsoft.VisualBasic.DateFormat.ShortDate)), isNumero(desSerealizaPagas.response.results(0).vpago.ToString), desSerealizaPagas.response.results(0).tipo_doc.ToString, 0, 0, "Integral", 0, Nothing, desSerealizaPagas.response.results(0).aorigem2.ToString, Nothing, desSerealizaPagas), "", True)
                 If Not resultBaixa Then
                     Throw New Exception("Não foi possível efetuar a Baixa Integral do Documento : " & desSerealizaPagas.response.results(0).documento.ToString & ", do fornecedor : " & desSerealizaPagas.response.results(0).nome_cliente.ToString & vbCrLf & "Contacte o Suporte e informe o erro.")
                 End If
@@ -909,10 +909,10 @@ abrirApagar:
 
                         For Each caixasbubble As DataRow In dtComandas.Rows
 
-                            Dim dvencimento As String = FormatDateTime(caixasbubble("vencimento").ToString.Trim, DateFormat.ShortDate)
+                            Dim dvencimento As String = FormatDateTime(caixasbubble("vencimento").ToString.Trim, Microsoft.VisualBasic.DateFormat.ShortDate)
                             Dim ncliforcpfoucnpjBUBBLE As String = Long.Parse(caixasbubble("codigo_cliente").ToString.Trim, System.Globalization.CultureInfo.InvariantCulture).ToString(System.Globalization.CultureInfo.InvariantCulture) ' codigo da conta areceber
                             Dim Cconta As String = Long.Parse(caixasbubble("codigo_contagerencial").ToString.Trim, System.Globalization.CultureInfo.InvariantCulture).ToString(System.Globalization.CultureInfo.InvariantCulture) 'cx_conta
-                            Dim demissao As String = FormatDateTime(caixasbubble("emissao").ToString.Trim, DateFormat.ShortDate)
+                            Dim demissao As String = FormatDateTime(caixasbubble("emissao").ToString.Trim, Microsoft.VisualBasic.DateFormat.ShortDate)
                             Dim nclifornomeBUBBLE As String = caixasbubble("nome_cliente").ToString.Trim 'nome codigo
                             Dim valorTITULOARECEBER As String = FormatNumber(caixasbubble("saldo").ToString.Trim.Replace(".", ","), 2)
                             Dim tipoBUBBLE As String = caixasbubble("tipo_doc").ToString.Trim
@@ -941,7 +941,7 @@ abrirApagar:
                             Dim partes() As String = DocBUBBLE.Split(New Char() {" "c})
                             Dim primeiraparte As String = partes(0)
                             ' This is the same insert as receivables but without the NF column.
-                            Await AdicionaApagarSINC("insert into apagar  (DVenc,Origem1,CCliFor,nclifor,CConta,Forma,TDoc,Doc,DMov,DEmis,Valor,Saldo,Obs1,Sinc,ccusto)  values ('" & dvencimento & "','" & primeiraparte.Replace("'", "''") & "'," & ncliforcpfoucnpjBUBBLE & ",'" & nclifornomeBUBBLE.Replace("'", "''") & "'," & Cconta & "," & 160 & ",'" & tipoBUBBLE.Replace("'", "''") & "','" & DocBUBBLE.Replace("'", "''") & "','" & FormatDateTime(Now, DateFormat.ShortDate) & "','" & demissao & "'," & ReverteDecimel(valorTITULOARECEBER) & "," & ReverteDecimel(valorTITULOARECEBER) & ",'" & caixasbubble("observacao").ToString.Trim.Replace("'", "''") & "'," & True & "," & ccusto & ")", True, DocBUBBLE, primeiraparte, IDBubble)
+                            Await AdicionaApagarSINC("insert into apagar  (DVenc,Origem1,CCliFor,nclifor,CConta,Forma,TDoc,Doc,DMov,DEmis,Valor,Saldo,Obs1,Sinc,ccusto)  values ('" & dvencimento & "','" & primeiraparte.Replace("'", "''") & "'," & ncliforcpfoucnpjBUBBLE & ",'" & nclifornomeBUBBLE.Replace("'", "''") & "'," & Cconta & "," & 160 & ",'" & tipoBUBBLE.Replace("'", "''") & "','" & DocBUBBLE.Replace("'", "''") & "','" & FormatDateTime(Now, Microsoft.VisualBasic.DateFormat.ShortDate) & "','" & demissao & "'," & ReverteDecimel(valorTITULOARECEBER) & "," & ReverteDecimel(valorTITULOARECEBER) & ",'" & caixasbubble("observacao").ToString.Trim.Replace("'", "''") & "'," & True & "," & ccusto & ")", True, DocBUBBLE, primeiraparte, IDBubble)
 
                         Next
 
@@ -1000,7 +1000,7 @@ finalizarreceber:
             _log = New Key.LOG.KeyLog
             Wait.BLL.Wait.Close()
             Dim logRetorno As String = "Erros SincronismoPesado SINC"
-            msgLog = "Erro no processo " & vbCrLf & "" & strResponse & "" & vbCrLf & vbCrLf & "" & ex.Message & "" & vbCrLf & "" & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(DateTime.Now, DateFormat.GeneralDate) & ""
+            msgLog = "Erro no processo " & vbCrLf & "" & strResponse & "" & vbCrLf & vbCrLf & "" & ex.Message & "" & vbCrLf & "" & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(DateTime.Now, Microsoft.VisualBasic.DateFormat.GeneralDate) & ""
             _log.Log("C:\JOIN\LOG\", msgLog, logRetorno)
             _log = Nothing
         End Try

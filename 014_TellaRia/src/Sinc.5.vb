@@ -52,9 +52,9 @@ Partial Public Class Sinc
                 _cx_Pagas.TDoc = TDoc
 
                 _cx_Pagas.Bco = dtResultado.Rows(0)("Coutro").ToString()
-                _cx_Pagas.DMov = FormatDateTime(Emissao, DateFormat.ShortDate)
-                _cx_Pagas.DEmis = CDate(FormatDateTime(CDate(dtResultado.Rows(0)("DEmis").ToString()), DateFormat.ShortDate))
-                _cx_Pagas.DVenc = CDate(FormatDateTime(CDate(dtResultado.Rows(0)("DVenc").ToString()), DateFormat.ShortDate))
+                _cx_Pagas.DMov = FormatDateTime(Emissao, Microsoft.VisualBasic.DateFormat.ShortDate)
+                _cx_Pagas.DEmis = CDate(FormatDateTime(CDate(dtResultado.Rows(0)("DEmis").ToString()), Microsoft.VisualBasic.DateFormat.ShortDate))
+                _cx_Pagas.DVenc = CDate(FormatDateTime(CDate(dtResultado.Rows(0)("DVenc").ToString()), Microsoft.VisualBasic.DateFormat.ShortDate))
                 _cx_Pagas.Doc = dtResultado.Rows(0)("Doc").ToString()
 
 
@@ -127,7 +127,7 @@ Partial Public Class Sinc
                     _cx_Pagas.Bco = deseriolizado.response.results(0).banco.ToString()
                 End If
 
-                _cx_Pagas.DMov = FormatDateTime(Emissao, DateFormat.ShortDate)
+                _cx_Pagas.DMov = FormatDateTime(Emissao, Microsoft.VisualBasic.DateFormat.ShortDate)
                 ' App payments carry no separate issue or due date, so both take the movement
                 ' date.
                 _cx_Pagas.DEmis = _cx_Pagas.DMov
@@ -189,7 +189,7 @@ Partial Public Class Sinc
             _log = New KeyLog
             Wait.BLL.Wait.Close()
             Dim titulo As String = "Erros addCX_Pagas SINC"
-            msgLog = "Erro no processo " & vbNewLine + ex.Message + vbNewLine + ex.StackTrace + "|" & System.Environment.UserName & "|" & FormatDateTime(Date.Now, DateFormat.GeneralDate)
+            msgLog = "Erro no processo " & vbNewLine + ex.Message + vbNewLine + ex.StackTrace + "|" & System.Environment.UserName & "|" & FormatDateTime(Date.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
             _log.Log("C:\JOIN\LOG\", msgLog, titulo)
             _log = Nothing
 
@@ -223,8 +223,8 @@ Partial Public Class Sinc
                 _log = New KeyLog
                 Wait.BLL.Wait.Close()
                 Dim CabLog As String
-                CabLog = usuario.CUsuario & "-" & usuario.NUsuario & "-" + PreparaStringNFe(FormatDateTime(DateTime.Now, DateFormat.ShortDate).ToString, True, True)
-                msgLog = "Excluiu Contas à Pagar da Operação Documento : " & doc + "|, porque a mesma foi alvo de Pagamento por meio de : " & ocom & ". " & System.Environment.UserName & "|" & FormatDateTime(Date.Now, DateFormat.GeneralDate)
+                CabLog = usuario.CUsuario & "-" & usuario.NUsuario & "-" + PreparaStringNFe(FormatDateTime(DateTime.Now, Microsoft.VisualBasic.DateFormat.ShortDate).ToString, True, True)
+                msgLog = "Excluiu Contas à Pagar da Operação Documento : " & doc + "|, porque a mesma foi alvo de Pagamento por meio de : " & ocom & ". " & System.Environment.UserName & "|" & FormatDateTime(Date.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
                 _log.Log("C:\JOIN\\LOG\", msgLog, CabLog)
                 _log = Nothing
             End If
@@ -234,7 +234,7 @@ Partial Public Class Sinc
             _log = New KeyLog
             Wait.BLL.Wait.Close()
             Dim titulo As String = "Erros BaixaIntegralAP SINC"
-            msgLog = "Erro no processo " & vbNewLine + ex.Message + vbNewLine + ex.StackTrace + "|" & System.Environment.UserName & "|" & FormatDateTime(Date.Now, DateFormat.GeneralDate)
+            msgLog = "Erro no processo " & vbNewLine + ex.Message + vbNewLine + ex.StackTrace + "|" & System.Environment.UserName & "|" & FormatDateTime(Date.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
             _log.Log("C:\JOIN\LOG\", msgLog, titulo)
             _log = Nothing
         Finally
@@ -272,8 +272,8 @@ Partial Public Class Sinc
 
 
                 Dim CabLog As String
-                CabLog = usuario.CUsuario & "-" & usuario.NUsuario & "-" + PreparaStringNFe(FormatDateTime(DateTime.Now, DateFormat.ShortDate).ToString, True, True)
-                msgLog = "Alrerou Contas à Pagar da Operação Documento : " & doc + "|, porque a mesma foi alvo de PAGAMENTO PARCIAL por meio de : " & ocom & ". " & System.Environment.UserName & "|" & FormatDateTime(Date.Now, DateFormat.GeneralDate)
+                CabLog = usuario.CUsuario & "-" & usuario.NUsuario & "-" + PreparaStringNFe(FormatDateTime(DateTime.Now, Microsoft.VisualBasic.DateFormat.ShortDate).ToString, True, True)
+                msgLog = "Alrerou Contas à Pagar da Operação Documento : " & doc + "|, porque a mesma foi alvo de PAGAMENTO PARCIAL por meio de : " & ocom & ". " & System.Environment.UserName & "|" & FormatDateTime(Date.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
                 _log.Log("C:\JOIN\LOG\", msgLog, CabLog)
                 _log = Nothing
             End If
@@ -283,7 +283,7 @@ Partial Public Class Sinc
             _log = New KeyLog
             Wait.BLL.Wait.Close()
             Dim titulo As String = "Erros BaixaParcialAP SINC"
-            msgLog = "Erro no processo " & vbNewLine + ex.Message + vbNewLine + ex.StackTrace + "|" & System.Environment.UserName & "|" & FormatDateTime(Date.Now, DateFormat.GeneralDate)
+            msgLog = "Erro no processo " & vbNewLine + ex.Message + vbNewLine + ex.StackTrace + "|" & System.Environment.UserName & "|" & FormatDateTime(Date.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
             _log.Log("C:\JOIN\LOG\", msgLog, titulo)
             _log = Nothing
         Finally
@@ -419,7 +419,7 @@ Partial Public Class Sinc
             _log = New KeyLog
             Wait.BLL.Wait.Close()
             Dim titulo As String = "Erros Adiciona_Produtos_BULK_SIC SINC"
-            msgLog = "Erro no processo " & vbNewLine + strResponse + vbNewLine + vbNewLine + ex.Message + vbNewLine + ex.StackTrace + "|" & System.Environment.UserName & "|" & FormatDateTime(Date.Now, DateFormat.GeneralDate)
+            msgLog = "Erro no processo " & vbNewLine + strResponse + vbNewLine + vbNewLine + ex.Message + vbNewLine + ex.StackTrace + "|" & System.Environment.UserName & "|" & FormatDateTime(Date.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
             _log.Log("C:\JOIN\LOG\", msgLog, titulo)
             _log = Nothing
         End Try

@@ -76,11 +76,11 @@ CONSULTARJOIN:
                     Application.DoEvents()
 
                     If Sinc.dtDadosClienteMysql_JOIN.Rows.Count = 0 Then
-                        Await Me.IncluirDadosMysql_EMPRESA_cliente_Async("", "17065710000100", "NORTEVALE SOFTWARE", "NORTEVALE SOFTWARE - FULANO DE TAL", 0, sincronizando, "", True, FormatDateTime(Date.Now, DateFormat.GeneralDate), userrede, True, True, True, True, False, usuariosIni, Me._status_, Me._situacao_, vs, FormatDateTime(Now, DateFormat.GeneralDate), "Loop", "65912345678", "contato@nortevale.example")
+                        Await Me.IncluirDadosMysql_EMPRESA_cliente_Async("", "17065710000100", "NORTEVALE SOFTWARE", "NORTEVALE SOFTWARE - FULANO DE TAL", 0, sincronizando, "", True, FormatDateTime(Date.Now, Microsoft.VisualBasic.DateFormat.GeneralDate), userrede, True, True, True, True, False, usuariosIni, Me._status_, Me._situacao_, vs, FormatDateTime(Now, Microsoft.VisualBasic.DateFormat.GeneralDate), "Loop", "65912345678", "contato@nortevale.example")
                         GoTo CONSULTARJOIN
                     Else
                         Application.DoEvents()
-                        Await Me.AtualizaDadosMysql_Empresa_cliente_Async("", "17065710000100", "NORTEVALE SOFTWARE", "NORTEVALE SOFTWARE - FULANO DE TAL", 0, True, "", True, FormatDateTime(Date.Now, DateFormat.GeneralDate), userrede, True, True, True, True, False, usuariosIni, "", Me._situacao_, Me._status_, vs, forcaratt_sinc, 0, False)
+                        Await Me.AtualizaDadosMysql_Empresa_cliente_Async("", "17065710000100", "NORTEVALE SOFTWARE", "NORTEVALE SOFTWARE - FULANO DE TAL", 0, True, "", True, FormatDateTime(Date.Now, Microsoft.VisualBasic.DateFormat.GeneralDate), userrede, True, True, True, True, False, usuariosIni, "", Me._situacao_, Me._status_, vs, forcaratt_sinc, 0, False)
                     End If
 
                 End If
@@ -138,7 +138,7 @@ CONSULTARJOIN:
                             ' Every field is copied back from the stored row except the sync
                             ' flag, last access time, Windows user and version. A non-empty
                             ' usuariosIni replaces usuario_pode_sinc.
-                            Await AtualizaDadosMysql_Empresa_cliente_Async(Sinc.dtDadosClienteMysql.Rows(0).Item("oIDdaEmpresaBubble").ToString.Trim, Sinc.dtDadosClienteMysql.Rows(0).Item("cnpj_cpf_cliente").ToString.Trim, Sinc.dtDadosClienteMysql.Rows(0).Item("nome").ToString.Trim, Sinc.dtDadosClienteMysql.Rows(0).Item("apelido").ToString.Trim, FormatNumber(Sinc.dtDadosClienteMysql.Rows(0).Item("valor_mensal").ToString.Trim, 2), sincronizando, Sinc.dtDadosClienteMysql.Rows(0).Item("chave_pix").ToString.Trim, Sinc.dtDadosClienteMysql.Rows(0).Item("ativa").ToString.Trim, FormatDateTime(Date.Now, DateFormat.GeneralDate), userrede, Sinc.dtDadosClienteMysql.Rows(0).Item("usaapp").ToString.Trim, Sinc.dtDadosClienteMysql.Rows(0).Item("sinc_financeiro").ToString.Trim, Sinc.dtDadosClienteMysql.Rows(0).Item("sinc_cadastros").ToString.Trim, Sinc.dtDadosClienteMysql.Rows(0).Item("sinc_vendas").ToString.Trim, Sinc.dtDadosClienteMysql.Rows(0).Item("trial").ToString.Trim, IIf(usuariosIni <> "", usuariosIni, Sinc.dtDadosClienteMysql.Rows(0).Item("usuario_pode_sinc").ToString.Trim), Sinc.dtDadosClienteMysql.Rows(0).Item("qrcode_pix").ToString.Trim, Sinc.dtDadosClienteMysql.Rows(0).Item("situacao").ToString.Trim, Sinc.dtDadosClienteMysql.Rows(0).Item("status").ToString.Trim, _vtt, forcaratt_sinc, 0, False)
+                            Await AtualizaDadosMysql_Empresa_cliente_Async(Sinc.dtDadosClienteMysql.Rows(0).Item("oIDdaEmpresaBubble").ToString.Trim, Sinc.dtDadosClienteMysql.Rows(0).Item("cnpj_cpf_cliente").ToString.Trim, Sinc.dtDadosClienteMysql.Rows(0).Item("nome").ToString.Trim, Sinc.dtDadosClienteMysql.Rows(0).Item("apelido").ToString.Trim, FormatNumber(Sinc.dtDadosClienteMysql.Rows(0).Item("valor_mensal").ToString.Trim, 2), sincronizando, Sinc.dtDadosClienteMysql.Rows(0).Item("chave_pix").ToString.Trim, Sinc.dtDadosClienteMysql.Rows(0).Item("ativa").ToString.Trim, FormatDateTime(Date.Now, Microsoft.VisualBasic.DateFormat.GeneralDate), userrede, Sinc.dtDadosClienteMysql.Rows(0).Item("usaapp").ToString.Trim, Sinc.dtDadosClienteMysql.Rows(0).Item("sinc_financeiro").ToString.Trim, Sinc.dtDadosClienteMysql.Rows(0).Item("sinc_cadastros").ToString.Trim, Sinc.dtDadosClienteMysql.Rows(0).Item("sinc_vendas").ToString.Trim, Sinc.dtDadosClienteMysql.Rows(0).Item("trial").ToString.Trim, IIf(usuariosIni <> "", usuariosIni, Sinc.dtDadosClienteMysql.Rows(0).Item("usuario_pode_sinc").ToString.Trim), Sinc.dtDadosClienteMysql.Rows(0).Item("qrcode_pix").ToString.Trim, Sinc.dtDadosClienteMysql.Rows(0).Item("situacao").ToString.Trim, Sinc.dtDadosClienteMysql.Rows(0).Item("status").ToString.Trim, _vtt, forcaratt_sinc, 0, False)
                             Application.DoEvents()
                         End If
                     End If
@@ -276,7 +276,7 @@ GERARNOVAMENTE:
 
                             Application.DoEvents()
 
-                            Await Me.IncluirDadosMysql_EMPRESA_cliente_Async("", rloop.Item("oCPFCJPJ"), rloop.Item("cLIFOR.NCLifor").ToString.Trim, rloop.Item("fant").ToString.Trim, 0, sincronizando, "cobranca@nortevale.example", True, "", userrede, False, False, False, False, False, usuariosIni, Me._status_, Me._situacao_, _vtt, FormatDateTime(Now, DateFormat.GeneralDate), "Loop", rloop.Item("telefone").ToString, rloop.Item("email").ToString)
+                            Await Me.IncluirDadosMysql_EMPRESA_cliente_Async("", rloop.Item("oCPFCJPJ"), rloop.Item("cLIFOR.NCLifor").ToString.Trim, rloop.Item("fant").ToString.Trim, 0, sincronizando, "cobranca@nortevale.example", True, "", userrede, False, False, False, False, False, usuariosIni, Me._status_, Me._situacao_, _vtt, FormatDateTime(Now, Microsoft.VisualBasic.DateFormat.GeneralDate), "Loop", rloop.Item("telefone").ToString, rloop.Item("email").ToString)
 
                             Application.DoEvents()
                             GoTo GERARNOVAMENTE
@@ -291,7 +291,7 @@ GERARNOVAMENTE:
                             an_valor_mensal = FormatNumber(Sinc.dtDadosClienteMysql.Rows(0).Item("valor_mensal").ToString.Trim, 2)
                             an_ativa = True
                             an_ativaP = Sinc.dtDadosClienteMysql.Rows(0).Item("ativa").ToString.Trim
-                            an_ultimoacessodeopal = FormatDateTime(Date.Now, DateFormat.GeneralDate)
+                            an_ultimoacessodeopal = FormatDateTime(Date.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
                             an_versao_pc = userrede
                             an_usaappP = Sinc.dtDadosClienteMysql.Rows(0).Item("usaapp").ToString.Trim
                             an_sinc_financeiroP = Sinc.dtDadosClienteMysql.Rows(0).Item("sinc_financeiro").ToString.Trim
@@ -361,12 +361,12 @@ GERARNOVAMENTE:
                         For Each rloop2 As DataRow In ddtt2.Rows
                             Application.DoEvents()
 
-                            Dim linhajaconvertida = FormatDateTime(CDate(rloop2.Item("DVenc")), DateFormat.ShortDate)
+                            Dim linhajaconvertida = FormatDateTime(CDate(rloop2.Item("DVenc")), Microsoft.VisualBasic.DateFormat.ShortDate)
                             If diasemaberto.Trim = "" Then
                                 diasemaberto = linhajaconvertida 'pagara pela data de pagamento mais antiga
                             End If
                             'se entrar aquir eh pq esta vencida
-                            Dim hoje As String = DateValue(FormatDateTime(Now, DateFormat.ShortDate))
+                            Dim hoje As String = DateValue(FormatDateTime(Now, Microsoft.VisualBasic.DateFormat.ShortDate))
                             If DateValue(linhajaconvertida) < DateValue(hoje) Then
                                 'vencida
 

@@ -59,7 +59,7 @@ Partial Public Class Sinc
             Dim nomeArquivoTXT As String = "Erros AdicionaSaldoGeralINC SINC"
             ' Fields are the response body, then message and stack trace, then user name and time
             ' separated by "|".
-            msgLog = "Erro no processo " & vbCrLf & strResponse & vbCrLf & vbCrLf & ex.Message & vbCrLf & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(DateTime.Now, DateFormat.GeneralDate)
+            msgLog = "Erro no processo " & vbCrLf & strResponse & vbCrLf & vbCrLf & ex.Message & vbCrLf & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(DateTime.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
             _log.Log("C:\GESTOR\LOG\", msgLog, nomeArquivoTXT)
             _log = Nothing
         End Try
@@ -113,7 +113,7 @@ Partial Public Class Sinc
             _log = New KeyLog
             Wait.BLL.Wait.Close()
             Dim nomeArquivoTXT As String = "Erros Atualizo_SALDOGeralINC SINC"
-            msgLog = "Erro no processo " & vbCrLf & strResponse & vbCrLf & vbCrLf & ex.Message & vbCrLf & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(DateTime.Now, DateFormat.GeneralDate)
+            msgLog = "Erro no processo " & vbCrLf & strResponse & vbCrLf & vbCrLf & ex.Message & vbCrLf & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(DateTime.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
             _log.Log("C:\GESTOR\LOG\", msgLog, nomeArquivoTXT)
             _log = Nothing
         End Try
@@ -158,7 +158,7 @@ Partial Public Class Sinc
             _log = New KeyLog
             Wait.BLL.Wait.Close()
             Dim nomeArquivoTXT As String = "Erros Atualizo_SALDO_ContaAssinc SINC"
-            msgLog = "Erro no processo " & vbCrLf & strResponse & vbCrLf & vbCrLf & ex.Message & vbCrLf & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(DateTime.Now, DateFormat.GeneralDate)
+            msgLog = "Erro no processo " & vbCrLf & strResponse & vbCrLf & vbCrLf & ex.Message & vbCrLf & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(DateTime.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
             _log.Log("C:\GESTOR\LOG\", msgLog, nomeArquivoTXT)
             _log = Nothing
         End Try

@@ -201,7 +201,7 @@ Partial Public Class Sinc
 
                     Try
 
-                        request.AddParameter("id_areceber", ddr("id_areceber"), True)
+                        request.AddParameter("id_areceber", ddr("id_areceber").ToString(), True)
 
                     Catch ex As Exception
                     End Try
@@ -233,14 +233,14 @@ Partial Public Class Sinc
                     End Try
                     Try
 
-                        request.AddParameter("sinc_no_servidor", ddr("sinc_no_servidor"), True)
+                        request.AddParameter("sinc_no_servidor", ddr("sinc_no_servidor").ToString(), True)
 
                     Catch ex As Exception
                     End Try
 
                     Try
 
-                        request.AddParameter("sinc", ddr("sinc"), True)
+                        request.AddParameter("sinc", ddr("sinc").ToString(), True)
 
                     Catch ex As Exception
                     End Try
@@ -261,7 +261,7 @@ novaTratativa:
 
 
             Dim Titulo As String = "Erros AtualizarContasAReceber SINC"
-            msgLog = "Erro no processo " & vbCrLf & strResponse & vbCrLf & vbCrLf & ex.Message & vbCrLf & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(System.DateTime.Now, DateFormat.GeneralDate)
+            msgLog = "Erro no processo " & vbCrLf & strResponse & vbCrLf & vbCrLf & ex.Message & vbCrLf & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(System.DateTime.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
             _log.Log("C:\SINCAPP\LOG\", msgLog, Titulo)
 
             _log = Nothing

@@ -46,7 +46,7 @@ Partial Public Class Sinc
                 Wait.BLL.Wait.Close()
                 ' The third argument names the log. Here it combines the user code, the user name
                 ' and today's short date.
-                Dim eHr As String = usuario.CUsuario & "-" & usuario.NUsuario & "-" & Solar.Extencao.ExtencaoSolar.PreparaStringNFe(FormatDateTime(Date.Now, Microsoft.VisualBasic.DateFormat.ShortDate).ToString, True, True)
+                Dim eHr As String = usuario.CUsuario & "-" & usuario.NUsuario & "-" & Extencoes_Solar.Solar.Extencao.ExtencaoSolar.PreparaStringNFe(FormatDateTime(Date.Now, Microsoft.VisualBasic.DateFormat.ShortDate).ToString, True, True)
                 msgLog = "Incluiu Movimento Bancário pelo recebimento do boleto / cartão" & " da parcela da " & "Operação" & " Documento : " & Doc & "|" & Environment.UserName & "|" & FormatDateTime(Date.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
                 _log.Log("C:\JOIN\LOG\", msgLog, eHr)
                 _log = Nothing

@@ -99,7 +99,7 @@ Public Class SupabaseHttpClient
                 ' any other value it keeps whatever it held before. With limit=1 the loop runs at
                 ' most once.
                 If valor.ToString = "17065710000100" Then
-                    For Each x In result
+                    For Each x As JToken In result
                         SupabaseHttpClient.versao_app_server = x("versao_app_cliente").ToString
                     Next
                 End If
