@@ -1,22 +1,68 @@
 ' Part of the stand-in for System.Data.OleDb: translates the Jet SQL that the code uses into SQLite's.
+' Dates are kept as text 'yyyy-MM-dd HH:mm:ss', which SQLite compares in date order and gives back
+' as DateTime from DATETIME columns.
 Friend Module JetSql
     Private _registrado As Boolean
 
-    ''' <summary>Makes the Jet functions known to SQLite once, before the first connection opens.</summary>
+    ''' <summary>Makes the Jet functions (JetFuncoes) known to SQLite once, before the first connection opens.</summary>
     Friend Sub RegistrarFuncoes()
         If _registrado Then Return
+        For Each t In GetType(JetSql).Assembly.GetTypes()
+            If t.IsSubclassOf(GetType(SqliteFunction)) AndAlso Not t.IsAbstract Then SqliteFunction.RegisterFunction(t)
+        Next
         _registrado = True
     End Sub
 
     ''' <summary>The statement in SQLite's dialect; each ? or @name marker becomes @p0, @p1… by position.</summary>
     Friend Function Traduzir(sql As String) As String
         Dim n = 0
-        Return Text.RegularExpressions.Regex.Replace(sql, "'[^']*'|\?|@\w+", Function(m) If(m.Value.StartsWith("'"), m.Value, "@p" & Threading.Interlocked.Increment(n) - 1))
+        Dim s = Regex.Replace(sql, "(\+\s*)?'(?:[^']|'')*'(\s*\+)?|#[^#]+#|\?|@\w+|\bnow\b(?!\s*\()|\[(\w+)\.(\w+)\]|\[(?=\s*SELECT\b)|\]\.(?=\s*AS\b)|;",
+            Function(m)
+                Dim v = m.Value
+                If v.StartsWith("'") OrElse v.StartsWith("+") Then Return Regex.Replace(v, "^\+|\+$", "||") ' Jet joins text with +
+                If v.StartsWith("#") Then Return "'" & Texto(Date.Parse(v.Trim("#"c), Globalization.CultureInfo.InvariantCulture)) & "'"
+                If v = "?" OrElse v.StartsWith("@") Then
+                    n += 1
+                    Return "@p" & (n - 1)
+                End If
+                If m.Groups(3).Success Then Return "[" & m.Groups(3).Value & "].[" & m.Groups(4).Value & "]"
+                Return If(v = "[", "(", If(v = "].", ")", If(v = ";", "", "Now()")))
+            End Function, RegexOptions.IgnoreCase).Trim()
+
+        ' UPDATE (SELECT TOP n … FROM t …) AS a SET a.x = … changes the rows that the query picks.
+        Dim u = Regex.Match(s, "^UPDATE\s*\(\s*SELECT\s+(?:TOP\s+(\d+)\s+)?.*?\bFROM\s+(\w+)(.*)\)\s*AS\s+\w+\s+SET\s+(.*)$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
+        If u.Success Then s = $"UPDATE {u.Groups(2)} SET {u.Groups(4)} WHERE rowid IN (SELECT rowid FROM {u.Groups(2)}{u.Groups(3)}{If(u.Groups(1).Success, " LIMIT " & u.Groups(1).Value, "")})"
+        ' SQLite's SET takes the column without its table.
+        If s.StartsWith("UPDATE", StringComparison.OrdinalIgnoreCase) Then s = Regex.Replace(s, "(\bSET\s+|,\s*)\w+\.(\w+\s*=[^=])", "$1$2", RegexOptions.IgnoreCase)
+
+        Dim top = Regex.Match(s, "^SELECT\s+(DISTINCT\s+)?TOP\s+(\d+)\s", RegexOptions.IgnoreCase)
+        If top.Success Then s = "SELECT " & top.Groups(1).Value & s.Substring(top.Length) & " LIMIT " & top.Groups(2).Value
+        If Regex.IsMatch(s, "^(CREATE|ALTER)\s+TABLE\b", RegexOptions.IgnoreCase) Then s = Ddl(s)
+        Return s
+    End Function
+
+    ''' <summary>Jet's column types and ALTER TABLE forms in SQLite's terms.</summary>
+    Private Function Ddl(s As String) As String
+        Dim alterar = Regex.Match(s, "^ALTER\s+TABLE\s+(\S+)\s+(ADD|ALTER)\s+(?:COLUMN\s+)?(.*)$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
+        ' A SQLite column takes values of any type and size, so a changed type or size needs no change.
+        If alterar.Success AndAlso alterar.Groups(2).Value.ToUpper() = "ALTER" Then Return "SELECT 0"
+        ' SQLite adds one column per statement.
+        If alterar.Success Then s = String.Join(";", Regex.Split(alterar.Groups(3).Value, ",(?![^(]*\))").Select(Function(c) $"ALTER TABLE {alterar.Groups(1)} ADD COLUMN {c.Trim()}"))
+        s = Regex.Replace(s, "\b(COUNTER(\s+PRIMARY\s+KEY)?|AUTOINCREMENT)\b", "INTEGER PRIMARY KEY AUTOINCREMENT", RegexOptions.IgnoreCase)
+        ' A Jet Yes/No field is never Null: it is False until set.
+        s = Regex.Replace(s, "\b(YESNO|BIT)\b", "BOOLEAN DEFAULT 0", RegexOptions.IgnoreCase)
+        ' Jet compares text without regard to case.
+        Return Regex.Replace(s, "\b(?:TEXT|MEMO)\b(\s*\(\s*\d+\s*\))?", "TEXT$1 COLLATE NOCASE", RegexOptions.IgnoreCase)
     End Function
 
     ''' <summary>A parameter's value as SQLite stores it.</summary>
     Friend Function Valor(v As Object) As Object
         If v Is Nothing Then Return DBNull.Value
+        If TypeOf v Is Date Then Return Texto(CDate(v))
         Return v
+    End Function
+
+    Friend Function Texto(d As Date) As String
+        Return d.ToString("yyyy-MM-dd HH:mm:ss", Globalization.CultureInfo.InvariantCulture)
     End Function
 End Module
