@@ -167,7 +167,7 @@ Public Class ObterRelacaoComprasDao
                     qParametros(6, 1) = ""
                 End If
 
-                qParametros(7, 0) = "Entrada.NRest like "
+                qParametros(7, 0) = "Entrada.NResp like "
                 If Trim(_responsavel) <> "" Then
                     qParametros(7, 1) = "@NResp"
                     Command.Parameters.Add("@NResp", OleDbType.Char).Value = "%" & _responsavel.ToString() & "%"

@@ -20,7 +20,7 @@ Public Class OleDbCommand
     ''' <summary>The SQLite command that runs this one now.</summary>
     Friend Function ParaSqlite() As SqliteCommand
         Dim c As New SqliteCommand(JetSql.Traduzir(CommandText), Connection.Banco)
-        If Transaction IsNot Nothing Then c.Transaction = Transaction.Banco
+        If Transaction IsNot Nothing AndAlso Transaction.Banco.Connection IsNot Nothing Then c.Transaction = Transaction.Banco
         For i = 0 To Parameters.Count - 1
             c.Parameters.AddWithValue("@p" & i, JetSql.Valor(Parameters(i).Value))
         Next
