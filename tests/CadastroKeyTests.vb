@@ -180,6 +180,14 @@ Public Class CadastroKeyTests
     End Sub
 
     <Fact>
+    Sub ColumnIsAddedOnceAndAddingItAgainThrows()
+        Dim bo As New Key.BLL.QueryCriarOuAltearCamposBo
+        Assert.True(bo.CriarouAlterarCamposQuery("ALTER TABLE CX_CONTA ADD COLUMN Extra Text(15)"))
+        Assert.Equal(0, Ler("SELECT Extra FROM CX_CONTA").Rows.Count)
+        Assert.ThrowsAny(Of Exception)(Function() bo.CriarouAlterarCamposQuery("ALTER TABLE CX_CONTA ADD COLUMN Extra Text(15)"))
+    End Sub
+
+    <Fact>
     Sub LicenceSiteThatCannotBeReachedRefusesEveryCall()
         Key.DAL.AdicionarEmpresaSiteDao.UrlSite = "http://127.0.0.1:9/"
         Dim site As New Key.BLL.AdicionarEmpresa_SiteBo
