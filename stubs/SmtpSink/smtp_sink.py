@@ -86,5 +86,8 @@ if __name__ == '__main__':
     if args.cert:
         CONTEXTO = ssl.SSLContext(ssl.PROTOCOL_TLS_SERVER)
         CONTEXTO.load_cert_chain(args.cert, args.key)
+        # Mono's mail client offers TLS 1.0 unless the process asked for TLS 1.2.
+        CONTEXTO.minimum_version = ssl.TLSVersion.TLSv1
+        CONTEXTO.set_ciphers('DEFAULT:@SECLEVEL=0')
     socketserver.ThreadingTCPServer.allow_reuse_address = True
     socketserver.ThreadingTCPServer(('127.0.0.1', args.port), Sessao).serve_forever()
