@@ -19,7 +19,7 @@ Public Class OleDbDataAdapter
 
     Public Function Fill(tabela As DataTable) As Integer
         Using a As New SqliteDataAdapter(SelectCommand.ParaSqlite())
-            Return a.Fill(tabela)
+            Return Preencher(a, tabela)
         End Using
     End Function
 
