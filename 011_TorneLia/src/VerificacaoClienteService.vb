@@ -2,7 +2,8 @@ Imports MySql.Data.MySqlClient
 
 ''' <summary>
 ''' The client status check: reads the company's row in the vendor's client registry
-''' (table empresa_cliente of the vendor's MySQL server, whose address Sinc holds). True only when
+''' (table empresa_cliente of the vendor's MySQL server: the address the installer gave Sinc, the
+''' database and login of the settings MysqlBanco, MysqlUsuario and MysqlSenha). True only when
 ''' the company is there and active; a server that cannot be reached raises its error.
 ''' </summary>
 Public Class VerificacaoClienteService
@@ -12,8 +13,8 @@ Public Class VerificacaoClienteService
 
     Public Shared Async Function VerificarStatusCliente(documento As String, versao As String) As Task(Of Boolean)
         If documento = "" AndAlso DadosEmpresaLogada IsNot Nothing Then documento = DadosEmpresaLogada.CGC
-        Using con As New MySqlConnection("server=" & TellaRia.Sinc.ipservidorMYSQL & ";Port=" & TellaRia.Sinc.portansql & ";Database=" & TellaRia.Sinc.nomeBancodeDados &
-                                         ";Uid=" & TellaRia.Sinc.usuarioBancodeDados & ";Pwd=" & TellaRia.Sinc.senhaBancodeDados & ";connection timeout=10")
+        Using con As New MySqlConnection("server=" & TellaRia.Sinc.ipservidorMYSQL & ";Port=" & TellaRia.Sinc.portansql & ";Database=" & My.Settings.MysqlBanco &
+                                         ";Uid=" & My.Settings.MysqlUsuario & ";Pwd=" & My.Settings.MysqlSenha & ";connection timeout=10")
             Await con.OpenAsync()
             Using cmd As New MySqlCommand("SELECT ativa FROM empresa_cliente WHERE cnpj_cpf_cliente = @doc", con)
                 cmd.Parameters.AddWithValue("@doc", documento)

@@ -264,7 +264,8 @@ Piscando3:
                                 ' extraction here blocks the UI thread.
                                 Application.DoEvents()
                                 Try
-                                    e1.Extract($"C:\JOIN\DEBUG\", ExtractExistingFileAction.OverwriteSilently)
+                                    ' Each entry is written as the file the later steps open: C:\JOIN\DEBUG\ and its path with \.
+                                    Using destino = File.Create($"C:\JOIN\DEBUG\{e1.FileName.Replace("/", "\")}") : e1.Extract(destino) : End Using
                                     isss += 1
                                     mensagemWorker = $"Extraindo : {e1.FileName}"
                                     txtInfo1.Text = mensagemWorker

@@ -79,6 +79,33 @@ Namespace My
                 Return CType(Me("UrlServidorLicencas"), String)
             End Get
         End Property
+
+        ''' <summary>Database of the vendor's MySQL server that holds the client registry.</summary>
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),
+         Global.System.Configuration.DefaultSettingValueAttribute("join")>
+        Public ReadOnly Property MysqlBanco() As String
+            Get
+                Return CType(Me("MysqlBanco"), String)
+            End Get
+        End Property
+
+        ''' <summary>Its login.</summary>
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),
+         Global.System.Configuration.DefaultSettingValueAttribute("join")>
+        Public ReadOnly Property MysqlUsuario() As String
+            Get
+                Return CType(Me("MysqlUsuario"), String)
+            End Get
+        End Property
+
+        ''' <summary>Its password.</summary>
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),
+         Global.System.Configuration.DefaultSettingValueAttribute("")>
+        Public ReadOnly Property MysqlSenha() As String
+            Get
+                Return CType(Me("MysqlSenha"), String)
+            End Get
+        End Property
     End Class
 
     Friend Module MySettingsProperty
