@@ -110,8 +110,12 @@ Public Class TorneLiaTests
         Assert.Contains("[LINHAACC]", File.ReadAllText(Path.GetDirectoryName(GetType(frmInstalador).Assembly.Location) & "\Doc.ini"))
         Assert.True(File.Exists($"C:\JOIN\Imagens\{Cnpj}.bmp"))
         Assert.Contains("<Nome>PADARIA_PAO_QUENTE</Nome>", File.ReadAllText($"C:\Unimake\UniNFe\{Cnpj}\UniNfeConfig.xml"))
-        Assert.Contains("DATA SOURCE=C:\JOIN\DADOS\PADARIA.MDB", File.ReadAllText("C:\JOIN\DEBUG\Conexao.xml"))
-        Assert.True(Directory.GetFiles(Env("STUB_SMTP_DIR", "/tmp/stubs-smtp")).Length > caixa)
+        Dim conexao = File.ReadAllText("C:\JOIN\DEBUG\Conexao.xml")
+        Assert.Contains("<nBanco>1</nBanco><ativo>True</ativo><StringDeConexao>PROVIDER=MICROSOFT.JET.OLEDB.4.0;DATA SOURCE=C:\JOIN\DADOS\PADARIA.MDB", conexao)
+        Assert.DoesNotContain("<nBanco>2</nBanco>", conexao)
+        Dim emails = Directory.GetFiles(Env("STUB_SMTP_DIR", "/tmp/stubs-smtp")).OrderBy(Function(a) File.GetLastWriteTime(a)).ToArray()
+        Assert.Equal(caixa + 1, emails.Length)
+        Assert.Contains(Cnpj, File.ReadAllText(emails.Last()))
     End Sub
 
     <Fact>
@@ -162,7 +166,7 @@ Public Class TorneLiaTests
         Dim f = Abrir()
         f.ControlaPanels(3)
         Campo(f, "txtEmail").Text = "contato@padaria.example"
-        Campo(f, "WhatsAppTextBox").Text = "65999990000"
+        Campo(f, "tztZap").Text = "65999990000"
         Campo(f, "txtCidade").Text = "CUIABA"
         Disparar(Campo(f, "txtCidade"), "OnLeave")
         f.MetroTile2.PerformClick()
@@ -178,10 +182,10 @@ Public Class TorneLiaTests
         Return f
     End Function
 
-    Private Shared Sub Esperar(condicao As Func(Of Boolean))
+    Private Sub Esperar(condicao As Func(Of Boolean))
         Dim limite = Now.AddSeconds(120)
         While Not condicao()
-            If Now > limite Then Throw New TimeoutException()
+            If Now > limite Then Throw New TimeoutException(String.Join(" | ", avisos))
             Application.DoEvents()
             Threading.Thread.Sleep(20)
         End While
@@ -197,7 +201,7 @@ Public Class TorneLiaTests
     End Sub
 
     Private Sub Responder(sender As Object, e As EventArgs)
-        For Each janela In Application.OpenForms.Cast(Of Form)().ToList()
+        For Each janela In Application.OpenForms.Cast(Of Form)().Where(Function(j) Not j.InvokeRequired).ToList()
             If TypeOf janela Is Solar.Core.MetroMessageBox Then
                 avisos.Add(String.Join(" ", Textos(janela)))
                 janela.Close()
@@ -259,4 +263,12 @@ Public Class TorneLiaTests
         Return Consultar(arquivo, $"PRAGMA table_info({tabela})").Rows.Cast(Of DataRow).Select(Function(r) r("name").ToString()).ToArray()
     End Function
 
+End Class
+
+''' <summary>
+''' The tests that share the local database's connection line: they run alone, as the installer's
+''' also change the working directory and open windows.
+''' </summary>
+<CollectionDefinition("BancoLocal", DisableParallelization:=True)>
+Public Class BancoLocal
 End Class

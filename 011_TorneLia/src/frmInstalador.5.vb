@@ -413,8 +413,7 @@ Piscando3:
                 MetroTile1.Text = mensagemWorker
                 MetroTile1.Refresh()
 
-                ' The path is upper-cased before it is passed on.
-                strFileName = _openFileDialog.FileName.ToUpper
+                strFileName = _openFileDialog.FileName
                 VerificaLinhaConexao(strFileName)
                 Dim oGeneric As New GENERIC.BLL.ConsultaGenericaBo
                 Try

@@ -8,14 +8,14 @@ Partial Public Class frmInstalador
 
     Private Sub BackgroundWorker2_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles BackgroundWorker2.DoWork
         Try
-            ' The path is uppercased first because String.Replace is case-sensitive, so
-            ' "c:\solar\dados\" would otherwise never match "SOLAR". Every "SOLAR" in the path is
-            ' replaced, not only the root: C:\SOLAR\DADOS\EMP.MDB gives C:\JOIN\DADOS\.
-            diretorioJoin = ExtencaoSolar.PegarPastadeumArquivo_PATH(strFileName).ToUpper
-            diretorioJoin = diretorioJoin.Replace("SOLAR", "JOIN")
+            ' "SOLAR" is matched whatever its case, so "c:\solar\dados\" gives a JOIN folder too, and
+            ' the rest of the path keeps its case. Every "SOLAR" in the path is replaced, not only
+            ' the root: C:\SOLAR\DADOS\EMP.MDB gives C:\JOIN\DADOS\.
+            diretorioJoin = ExtencaoSolar.PegarPastadeumArquivo_PATH(strFileName)
+            diretorioJoin = Replace(diretorioJoin, "SOLAR", "JOIN", Compare:=CompareMethod.Text)
             ' nomearquivo is what is left after the folder prefix is removed, e.g. "EMP.MDB". It
             ' is later joined to diretorioJoin and, without ".MDB", used as the UniNFe <Nome>.
-            nomearquivo = strFileName.Replace(ExtencaoSolar.PegarPastadeumArquivo_PATH(strFileName).ToUpper, "")
+            nomearquivo = strFileName.Replace(ExtencaoSolar.PegarPastadeumArquivo_PATH(strFileName), "")
             If Not Directory.Exists(diretorioJoin) Then Directory.CreateDirectory(diretorioJoin)
             ' An existing database in the JOIN folder is never overwritten, so running the
             ' migration again keeps data already in use there.

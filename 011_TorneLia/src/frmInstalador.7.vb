@@ -88,7 +88,7 @@ Partial Public Class frmInstalador
             End Try
 
 
-            Dim drv_ As String = Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location.Trim.ToUpper)
+            Dim drv_ As String = Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location.Trim)
             drv_ = drv_.Replace("BIN", "DRIVERS")
 
             Dim plat As String = ExtencaoSolar.EncryptINI("Win32", "SamplepassWord")
@@ -249,7 +249,7 @@ Partial Public Class frmInstalador
 
     End Sub
 
-    Private Sub MetroTile3_Click_1(sender As Object, e As EventArgs) Handles MetroTile3.Click
+    Private Sub MetroTile3_Click_1(sender As Object, e As EventArgs)
 
 
         MetroTile3_Click(Nothing, Nothing)

@@ -132,7 +132,7 @@ Partial Public Class frmInstalador
             BlMySQL = True
 
             If BlMySQL Then
-                Dim StringArquivoOrigem As String = "C:\JOIN\DEBUG\Dados\"
+                Dim StringArquivoOrigem As String = "C:\JOIN\DEBUG\DADOS\"
                 StringArquivoOrigem = StringArquivoOrigem & "BANCO.mdb"
                 ' The template database must exist at this fixed path. Without it the install
                 ' stops before anything is created under C:\JOIN\DADOS.
