@@ -68,7 +68,7 @@ Public Class ObterContasPagasMesaMesContaGerencialDao
                     Datas(0, 1) = ""
                 End If
 
-                Datas(1, 0) = "CXX_PAGAS.CConta = "
+                Datas(1, 0) = "TUDO.CConta = "
 
 
                 ' OLE DB binds parameters by position, not by name, so this stays correct only
@@ -100,20 +100,20 @@ Public Class ObterContasPagasMesaMesContaGerencialDao
                 End If
 
                 If (agrupar = False) Then
-                    mySQL_ = "SELECT CX_PAGAS.Doc AS DOC, CX_PAGAS.NClifor AS NCLIFOR,CX_PAGAS.CCONTA AS CONTA, CX_CONTA.NCONTA AS DESCRICAO, Month(" & porOnde &
+                    mySQL_ = "SELECT TUDO.Doc AS DOC, TUDO.NClifor AS NCLIFOR,TUDO.CCONTA AS CONTA, TUDO.NCONTA AS DESCRICAO, Month(" & porOnde &
                 ") AS MES, Sum(TUDO.TOTAL_PAG) AS SOMA_PAG " &
                 " FROM [SELECT   CX_PAGAS.Doc, CX_PAGAS.CCONTA ,CX_PAGAS.NCLifor,  CX_CONTA.NCONTA ,CX_PAGAS." & porOnde &
                 ", SUM(CX_PAGAS.PAGO) AS TOTAL_PAG " &
                 "  FROM   CX_PAGAS INNER JOIN  CX_CONTA ON CX_PAGAS.CCONTA =  CX_CONTA.CCONTA  GROUP BY " & porOnde & ",  " & "CX_PAGAS.CCONTA, CX_CONTA.NCONTA, CX_PAGAS.Doc , CX_PAGAS.NClifor]. AS TUDO " & and_Clausull _
-                                                & " AND ((TUDO.CCONTA)>0) " _
-                                                & " GROUP BY CX_PAGAS.CCONTA, CX_CONTA.NCONTA, Month(" & porOnde & "),CX_PAGAS.Doc , CX_PAGAS.NClifor;"
+                                                & IIf(and_Clausull.ToString() = "", " WHERE", " AND") & " ((TUDO.CCONTA)>0) " _
+                                                & " GROUP BY TUDO.CCONTA, TUDO.NCONTA, Month(" & porOnde & "),TUDO.Doc , TUDO.NClifor;"
 
                 Else
-                    mySQL_ = "SELECT CX_PAGAS.CCONTA AS CONTA, CX_CONTA.NCONTA AS DESCRICAO, Sum(TUDO.TOTAL_PAG) AS SOMA_PAG " &
+                    mySQL_ = "SELECT TUDO.CCONTA AS CONTA, TUDO.NCONTA AS DESCRICAO, Sum(TUDO.TOTAL_PAG) AS SOMA_PAG " &
                 " FROM    [SELECT  CX_PAGAS.CCONTA ,  CX_CONTA.NCONTA ,CX_PAGAS." & porOnde &
                 ", SUM(CX_PAGAS.PAGO) AS TOTAL_PAG    FROM   CX_PAGAS INNER JOIN  CX_CONTA ON CX_PAGAS.CCONTA =  CX_CONTA.CCONTA  GROUP BY " & porOnde & ",  " & "CX_PAGAS.CCONTA, CX_CONTA.NCONTA]. AS TUDO " & and_Clausull _
-                                                & " AND ((TUDO.CCONTA)>0) " _
-                                                & " GROUP BY CX_PAGAS.CCONTA, CX_CONTA.NCONTA;"
+                                                & IIf(and_Clausull.ToString() = "", " WHERE", " AND") & " ((TUDO.CCONTA)>0) " _
+                                                & " GROUP BY TUDO.CCONTA, TUDO.NCONTA;"
 
                 End If
 

@@ -95,8 +95,8 @@ Public Class VerificarSeoNumeroOrigemEstaUsadoDao
             ElseIf strTabela.Trim = "CX_CAIXA" Then
                 strSql = "SELECT Origem1 FROM CX_CAIXA"
                 strInicial = "CX"
-            ElseIf strTabela.Trim = "CX_CCOFRE" Then
-                strSql = "SELECT Origem1 FROM CX_CCOFRE"
+            ElseIf strTabela.Trim = "CX_COFRE" Then
+                strSql = "SELECT Origem1 FROM CX_COFRE"
                 strInicial = "CO"
             End If
             ' A non-blank permuta replaces the table prefix with "PT" for every table. Uniqueness
@@ -261,8 +261,8 @@ Public Class VerificarSeoNumeroOrigemEstaUsadoDao
             ElseIf strTabela.Trim = "CX_CAIXA" Then
                 strSql = "SELECT Origem1 FROM CX_CAIXA"
                 strInicial = "CX"
-            ElseIf strTabela.Trim = "CX_CCOFRE" Then
-                strSql = "SELECT Origem1 FROM CX_CCOFRE"
+            ElseIf strTabela.Trim = "CX_COFRE" Then
+                strSql = "SELECT Origem1 FROM CX_COFRE"
                 strInicial = "CO"
             End If
             If permuta.Trim <> "" Then strInicial = "PT"
