@@ -101,12 +101,12 @@ Public Class ChecarSejaFoiGeradoFinanceiroDao
             Else
                 arr(3, 1) = ""
             End If
-            ' APAGAR, CX_PAGAS, CX_CHEQUE and CX_RECEBIDAS keep the origin in Origem1. CX_BANCO
-            ' and CX_CAIXA keep it in Origem.
+            ' APAGAR, ARECEBER, CX_PAGAS, CX_CHEQUE and CX_RECEBIDAS keep the origin in Origem1.
+            ' CX_BANCO and CX_CAIXA keep it in Origem.
             If Not (Tabela.Trim.ToUpper <> "APAGAR" AndAlso
                 Tabela.Trim.ToUpper <> "CX_PAGAS" AndAlso
                 Tabela.Trim.ToUpper <> "CX_CHEQUE" AndAlso
-                Tabela.Trim.ToUpper <> "APAGAR") OrElse Tabela.Trim.ToUpper = "CX_RECEBIDAS" Then
+                Tabela.Trim.ToUpper <> "ARECEBER") OrElse Tabela.Trim.ToUpper = "CX_RECEBIDAS" Then
                 arr(4, 0) = "Origem1 Like "
 
             ElseIf Tabela.Trim.ToUpper = "CX_BANCO" OrElse Tabela.Trim.ToUpper = "CX_CAIXA" Then

@@ -63,6 +63,7 @@ Public Class ExcluirCX_RecebidasDao
                 ' A given ID takes precedence, so the WHERE uses ID alone.
                 If _CX_Recebidas.ID > 0 Then
                     Matriz(0, 1) = "" 'Para Nao Entrar no For Next
+                    If .Parameters.Contains("@Doc") Then .Parameters.RemoveAt("@Doc")
                 End If
 
                 Matriz(1, 0) = "ID="

@@ -157,6 +157,7 @@ Public Class ObterRelacaoCX_CofreDao
                 ' Removes the trailing " And " (5 characters). For example, "Valor= @Valor And "
                 ' becomes "WHERE Valor= @Valor".
                 If Test.ToString <> "" Then Test = "WHERE " & Left(Test, Len(Test) - 5)
+                If Test.ToString = "" AndAlso bytTipoCofre > 0 Then Test = "WHERE 1=1"
 
 
                 If JoinComCaixa = False Then

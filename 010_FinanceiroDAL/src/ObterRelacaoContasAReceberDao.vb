@@ -473,7 +473,7 @@ Public Class ObterRelacaoContasAReceberDao
                 End If
                 Dim sOrderBy As String = ""
                 ' aOrdem maps 0 DVenc, 1 DEmis, 2 DMov, 3 NClifor, 4 CVend, 5 Valor, 7 account
-                ' name and 8 ID. Ordering is always ascending.
+                ' name and 8 ID; any other value orders by DVenc. Ordering is always ascending.
                 Select Case aOrdem
                     Case 0
                         sOrderBy = " AReceber.DVenc "
@@ -491,6 +491,8 @@ Public Class ObterRelacaoContasAReceberDao
                         sOrderBy = " CX_CONTA.NCOnta "
                     Case 8
                         sOrderBy = " AReceber.ID "
+                    Case Else
+                        sOrderBy = " AReceber.DVenc "
 
                 End Select
                 ' CPFCNPJ shows CGC when it is non-empty and falls back to CPF otherwise.
