@@ -131,10 +131,10 @@ Friend Module ComandosFinanceiro
     End Function
 
     ''' <summary>
-    ''' Deletes from tabela, inside a transaction, the rows that the criteria montar adds select.
-    ''' With no criterion it throws before deleting, so the table is never emptied.
+    ''' Runs, inside a transaction, the statement that montar builds on the command it is given
+    ''' (adding its parameters there); any failure rolls back and is rethrown with its message.
     ''' </summary>
-    Function Excluir(tabela As String, montar As Action(Of Filtros)) As Boolean
+    Function Executar(montar As Func(Of OleDbCommand, String)) As Boolean
         Dim Command As New OleDbCommand
         Dim _transacao As OleDbTransaction = Nothing
         Try
@@ -142,12 +142,7 @@ Friend Module ComandosFinanceiro
             _transacao = Conexao.connection.BeginTransaction(IsolationLevel.ReadCommitted)
             Command.Connection = Conexao.connection
             Command.CommandType = CommandType.Text
-            Dim f As New Filtros(Command)
-            montar(f)
-            If f.Vazio Then
-                Throw New Exception("Nenhum Valor foi fornecido para que o documento seja DELETADO." & vbNewLine & "Não Iremos Prosseguir com a Exclusão.")
-            End If
-            Command.CommandText = "Delete from " & tabela & f.Where()
+            Command.CommandText = montar(Command)
             Command.Transaction = _transacao
             Command.ExecuteNonQuery()
             _transacao.Commit()
@@ -160,6 +155,21 @@ Friend Module ComandosFinanceiro
             Command.Dispose()
             Conexao.Desconectar()
         End Try
+    End Function
+
+    ''' <summary>
+    ''' Deletes from tabela the rows that the criteria montar adds select. With no criterion it
+    ''' throws before deleting, so the table is never emptied.
+    ''' </summary>
+    Function Excluir(tabela As String, montar As Action(Of Filtros)) As Boolean
+        Return Executar(Function(cmd)
+                            Dim f As New Filtros(cmd)
+                            montar(f)
+                            If f.Vazio Then
+                                Throw New Exception("Nenhum Valor foi fornecido para que o documento seja DELETADO." & vbNewLine & "Não Iremos Prosseguir com a Exclusão.")
+                            End If
+                            Return "Delete from " & tabela & f.Where()
+                        End Function)
     End Function
 
     ''' <summary>
