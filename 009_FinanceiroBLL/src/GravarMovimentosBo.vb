@@ -7,12 +7,14 @@ Imports Financeiro.DAL
 ''' (a False from the DAO included). Finally clears the entity, so set it before every call.
 ''' </summary>
 Friend Module GravacaoBo
-    Function Gravar(dao As Func(Of Boolean), falha As Func(Of String, Exception)) As Boolean
+    Function Gravar(dao As Func(Of Boolean), falha As Func(Of String, Exception), limpar As Action) As Boolean
         Try
             If dao() Then Return True
             Throw falha(Nothing)
         Catch ex As Exception
             Throw falha(ex.Message)
+        Finally
+            limpar()
         End Try
     End Function
 End Module
@@ -21,12 +23,7 @@ Public Class AlterarAPagarBo
     Public _Apagar As Apagar
 
     Public Function AlterarAPagar() As Boolean
-        Try
-            Dim dao As New AlterarAPagarDao With {._Apagar = _Apagar}
-            Return Gravar(AddressOf dao.AlterarAPagar, Function(m) New AlterarAPagarExceptions(m))
-        Finally
-            _Apagar = Nothing
-        End Try
+        Return Gravar(Function() New AlterarAPagarDao With {._Apagar = _Apagar}.AlterarAPagar(), Function(m) New AlterarAPagarExceptions(m), Sub() _Apagar = Nothing)
     End Function
 End Class
 
@@ -34,12 +31,7 @@ Public Class AlterarAReceberBo
     Public _AReceber As AReceber
 
     Public Function AlterarAReceber() As Boolean
-        Try
-            Dim dao As New AlterarAReceberDao With {._Areceber = _AReceber}
-            Return Gravar(AddressOf dao.AlterarAReceber, Function(m) New AlterarAReceberExceptions(m))
-        Finally
-            _AReceber = Nothing
-        End Try
+        Return Gravar(Function() New AlterarAReceberDao With {._Areceber = _AReceber}.AlterarAReceber(), Function(m) New AlterarAReceberExceptions(m), Sub() _AReceber = Nothing)
     End Function
 End Class
 
@@ -50,12 +42,7 @@ Public Class AdicionarCX_PAGASBo
     Public _CX_PAGAS As CX_PAGAS
 
     Public Function AdicionarCX_PAGAS() As Boolean
-        Try
-            Dim dao As New AdicionarCX_PAGASDao With {._CX_Pagas = _CX_PAGAS}
-            Return Gravar(AddressOf dao.AdicionarCX_PAGAS, Function(m) New AdicionarCX_RECEBIDASExceptions(m))
-        Finally
-            _CX_PAGAS = Nothing
-        End Try
+        Return Gravar(Function() New AdicionarCX_PAGASDao With {._CX_Pagas = _CX_PAGAS}.AdicionarCX_PAGAS(), Function(m) New AdicionarCX_RECEBIDASExceptions(m), Sub() _CX_PAGAS = Nothing)
     End Function
 End Class
 
@@ -63,12 +50,7 @@ Public Class AdicionarCX_RECEBIDASBo
     Public _CX_RECEBIDAS As CX_RECEBIDAS
 
     Public Function AdicionarCX_RECEBIDAS() As Boolean
-        Try
-            Dim dao As New AdicionarCX_RECEBIDASDao With {._CX_Recebidas = _CX_RECEBIDAS}
-            Return Gravar(AddressOf dao.AdicionarCX_RECEBIDAS, Function(m) New AdicionarCX_RECEBIDASExceptions(m))
-        Finally
-            _CX_RECEBIDAS = Nothing
-        End Try
+        Return Gravar(Function() New AdicionarCX_RECEBIDASDao With {._CX_Recebidas = _CX_RECEBIDAS}.AdicionarCX_RECEBIDAS(), Function(m) New AdicionarCX_RECEBIDASExceptions(m), Sub() _CX_RECEBIDAS = Nothing)
     End Function
 End Class
 
@@ -79,12 +61,7 @@ Public Class AdicionarCX_CAIXABo
     Public _CX_CAIXA As CX_CAIXA
 
     Public Function AdicionarCX_CAIXA() As Boolean
-        Try
-            Dim dao As New AdicionarCX_CAIXADao With {._CX_CAIXA = _CX_CAIXA}
-            Return Gravar(AddressOf dao.AdicionarCX_CAIXA, Function(m) New AdicionarCX_CAIXAExceptions(m))
-        Finally
-            _CX_CAIXA = Nothing
-        End Try
+        Return Gravar(Function() New AdicionarCX_CAIXADao With {._CX_CAIXA = _CX_CAIXA}.AdicionarCX_CAIXA(), Function(m) New AdicionarCX_CAIXAExceptions(m), Sub() _CX_CAIXA = Nothing)
     End Function
 End Class
 
@@ -95,11 +72,6 @@ Public Class AdicionarCX_COFREBo
     Public _CX_COFRE As CX_COFRE
 
     Public Function AdicionarCX_COFRE() As Boolean
-        Try
-            Dim dao As New AdicionarCX_COFREDao With {._CX_COFRE = _CX_COFRE}
-            Return Gravar(AddressOf dao.AdicionarCX_COFRE, Function(m) New AdicionarCX_COFREExceptions(m))
-        Finally
-            _CX_COFRE = Nothing
-        End Try
+        Return Gravar(Function() New AdicionarCX_COFREDao With {._CX_COFRE = _CX_COFRE}.AdicionarCX_COFRE(), Function(m) New AdicionarCX_COFREExceptions(m), Sub() _CX_COFRE = Nothing)
     End Function
 End Class
