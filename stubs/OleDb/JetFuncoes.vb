@@ -1,5 +1,5 @@
 ' Part of the stand-in for System.Data.OleDb: the Jet functions that the code's SQL calls, as SQLite
-' functions. As in Jet, a Null argument gives Null.
+' functions (Left as JetLeft: SQLite takes LEFT for LEFT JOIN). As in Jet, a Null argument gives Null.
 Friend MustInherit Class FuncaoJet
     Inherits SqliteFunction
 
@@ -67,7 +67,7 @@ Friend Class JetMid
     End Function
 End Class
 
-<SqliteFunction(Name:="LEFT", Arguments:=2, FuncType:=FunctionType.Scalar)>
+<SqliteFunction(Name:="JETLEFT", Arguments:=2, FuncType:=FunctionType.Scalar)>
 Friend Class JetLeft
     Inherits FuncaoJet
     Protected Overrides Function Calcular(a() As Object) As Object

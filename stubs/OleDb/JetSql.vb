@@ -3,6 +3,8 @@
 ' as DateTime from DATETIME columns.
 Friend Module JetSql
     Private _registrado As Boolean
+    Private ReadOnly Trocas As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase) From {
+        {"[", "("}, {"].", ")"}, {";", ""}, {"now", "Now()"}, {"left", "JetLeft"}}
 
     ''' <summary>Makes the Jet functions (JetFuncoes) known to SQLite once, before the first connection opens.</summary>
     Friend Sub RegistrarFuncoes()
@@ -16,7 +18,7 @@ Friend Module JetSql
     ''' <summary>The statement in SQLite's dialect; each ? or @name marker becomes @p0, @p1… by position.</summary>
     Friend Function Traduzir(sql As String) As String
         Dim n = 0
-        Dim s = Regex.Replace(sql, "(\+\s*)?'(?:[^']|'')*'(\s*\+)?|#[^#]+#|\?|@\w+|\bnow\b(?!\s*\()|\[(\w+)\.(\w+)\]|\[(?=\s*SELECT\b)|\]\.(?=\s*AS\b)|;",
+        Dim s = Regex.Replace(sql, "(\+\s*)?'(?:[^']|'')*'(\s*\+)?|#[^#]+#|\?|@\w+|\bnow\b(?!\s*\()|\bleft(?=\s*\()|\[(\w+)\.(\w+)\]|\[(?=\s*SELECT\b)|\]\.(?=\s*AS\b)|;",
             Function(m)
                 Dim v = m.Value
                 If v.StartsWith("'") OrElse v.StartsWith("+") Then Return Regex.Replace(v, "^\+|\+$", "||") ' Jet joins text with +
@@ -26,7 +28,7 @@ Friend Module JetSql
                     Return "@p" & (n - 1)
                 End If
                 If m.Groups(3).Success Then Return "[" & m.Groups(3).Value & "].[" & m.Groups(4).Value & "]"
-                Return If(v = "[", "(", If(v = "].", ")", If(v = ";", "", "Now()")))
+                Return Trocas(v)
             End Function, RegexOptions.IgnoreCase).Trim()
 
         ' UPDATE (SELECT TOP n … FROM t …) AS a SET a.x = … changes the rows that the query picks.
