@@ -1,6 +1,6 @@
 ' Part of the stand-in for System.Data.OleDb: translates the Jet SQL that the code uses into SQLite's.
-' Dates are kept as text 'yyyy-MM-dd HH:mm:ss', which SQLite compares in date order and gives back
-' as DateTime from DATETIME columns.
+' Dates are kept as text 'yyyy-MM-dd HH:mm:ss' (the form in which SQLite's provider binds a Date),
+' which SQLite compares in date order and gives back as DateTime from DATETIME columns.
 Friend Module JetSql
     Private _registrado As Boolean
     Private ReadOnly Trocas As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase) From {
@@ -37,10 +37,34 @@ Friend Module JetSql
         ' SQLite's SET takes the column without its table.
         If s.StartsWith("UPDATE", StringComparison.OrdinalIgnoreCase) Then s = Regex.Replace(s, "(\bSET\s+|,\s*)\w+\.(\w+\s*=[^=])", "$1$2", RegexOptions.IgnoreCase)
 
+        s = Apelidos(s)
         Dim top = Regex.Match(s, "^SELECT\s+(DISTINCT\s+)?TOP\s+(\d+)\s", RegexOptions.IgnoreCase)
         If top.Success Then s = "SELECT " & top.Groups(1).Value & s.Substring(top.Length) & " LIMIT " & top.Groups(2).Value
         If Regex.IsMatch(s, "^(CREATE|ALTER)\s+TABLE\b", RegexOptions.IgnoreCase) Then s = Ddl(s)
         Return s
+    End Function
+
+    ''' <summary>Jet lets a column of a SELECT list use the name of an earlier one; SQLite needs its expression.</summary>
+    Private Function Apelidos(s As String) As String
+        Return Regex.Replace(s, "\bSELECT\b(.*?)\bFROM\b",
+            Function(m)
+                Dim itens As New List(Of String), lista = m.Groups(1).Value, nivel = 0, inicio = 0
+                For i = 0 To lista.Length - 1
+                    nivel += If(lista(i) = "("c, 1, If(lista(i) = ")"c, -1, 0))
+                    If lista(i) = ","c AndAlso nivel = 0 Then
+                        itens.Add(lista.Substring(inicio, i - inicio))
+                        inicio = i + 1
+                    End If
+                Next
+                itens.Add(lista.Substring(inicio))
+                For i = 1 To itens.Count - 1
+                    For j = 0 To i - 1
+                        Dim a = Regex.Match(itens(j), "^(.*)\bAS\s+(\w+)\s*$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
+                        If a.Success Then itens(i) = Regex.Replace(itens(i), "(?<![.\w])" & a.Groups(2).Value & "\b(?!\s*$)", "(" & a.Groups(1).Value & ")", RegexOptions.IgnoreCase)
+                    Next
+                Next
+                Return "SELECT" & String.Join(",", itens) & "FROM"
+            End Function, RegexOptions.IgnoreCase Or RegexOptions.Singleline)
     End Function
 
     ''' <summary>Jet's column types and ALTER TABLE forms in SQLite's terms.</summary>
@@ -55,13 +79,6 @@ Friend Module JetSql
         s = Regex.Replace(s, "\b(YESNO|BIT)\b", "BOOLEAN DEFAULT 0", RegexOptions.IgnoreCase)
         ' Jet compares text without regard to case.
         Return Regex.Replace(s, "\b(?:TEXT|MEMO)\b(\s*\(\s*\d+\s*\))?", "TEXT$1 COLLATE NOCASE", RegexOptions.IgnoreCase)
-    End Function
-
-    ''' <summary>A parameter's value as SQLite stores it.</summary>
-    Friend Function Valor(v As Object) As Object
-        If v Is Nothing Then Return DBNull.Value
-        If TypeOf v Is Date Then Return Texto(CDate(v))
-        Return v
     End Function
 
     Friend Function Texto(d As Date) As String
