@@ -1,4 +1,5 @@
 Imports Key.Entidades
+Imports Loguin.DAL
 Imports Extencoes_Solar.Solar.Extencao
 
 ''' <summary>
@@ -11,63 +12,66 @@ Public Class AlterarAPagarDao
     Public _Apagar As Apagar
 
     Public Function AlterarAPagar() As Boolean
-        Return Executar(Function(Command)
-                            ' "?" binds by position: the SET columns in this order, then the WHERE values.
-                            Dim campos As New List(Of String)
-                            Dim grava = Sub(nome As String, valor As Object)
-                                            campos.Add(nome & "=?")
-                                            Command.Parameters.AddWithValue("?", valor)
-                                        End Sub
-                            Dim texto = Sub(nome As String, valor As String, tamanho As Integer)
-                                            If valor.Trim <> "" Then grava(nome, ExtencaoSolar.Left(valor.Trim, tamanho))
-                                        End Sub
-                            Dim numero = Sub(nome As String, valor As Double)
-                                             If valor > 0 Then grava(nome, valor)
-                                         End Sub
-                            Dim data = Sub(nome As String, valor As Date?)
-                                           If valor.HasValue Then grava(nome, valor.Value)
-                                       End Sub
-                            With _Apagar
-                                texto("Origem1", .Origem1, 100)
-                                texto("Origem2", .Origem2, 100)
-                                numero("JuroM", .JuroM)
-                                numero("CCliFor", .CCliFor)
-                                texto("NCliFor", .NCliFor, 50)
-                                numero("Forma", .Forma)
-                                numero("COutro", .COutro)
-                                numero("CConta", .CConta)
-                                numero("CMoeda", .CMoeda)
-                                texto("Bco", .Bco, 10)
-                                texto("TDoc", .TDoc, 10)
-                                texto("Doc", .Doc, 100)
-                                data("DMov", .DMov)
-                                data("DEmis", .DEmis)
-                                data("DVenc", .DVenc)
-                                data("DDesc", .DDesc)
-                                numero("Valor", .Valor)
-                                numero("Saldo", .Saldo)
-                                If .Obs1.Trim <> "" Then grava("Obs1", .Obs1.Trim)
-                                numero("CVend", .CVend)
-                                numero("CCusto", .CCusto)
-                                numero("[Desc]", .Desc)
-                                numero("iDesc", .iDesc)
-                                numero("Juro", .Juro)
-                                numero("Multa", .Multa)
-                                grava("Desab", .Desab)
-                                Dim onde As String = "DOC=?"
-                                If .ID > 0 Then
-                                    onde = "ID=?"
-                                    Command.Parameters.AddWithValue("?", .ID)
-                                Else
-                                    Command.Parameters.AddWithValue("?", .Doc)
-                                    If .CCliFor > 0 Then
-                                        onde &= " and APAGAR.CCLifor = ?"
-                                        Command.Parameters.AddWithValue("?", .CCliFor)
-                                    End If
-                                End If
-                                Return "UPDATE APAGAR SET " & String.Join(",", campos) & " Where " & onde
-                            End With
-                        End Function)
+        ' "?" binds by position: the SET columns in this order, then the WHERE values.
+        Dim campos As New List(Of String)
+        Dim valores As New List(Of Object)
+        Dim grava = Sub(nome As String, valor As Object)
+                        campos.Add(nome & "=?")
+                        valores.Add(valor)
+                    End Sub
+        Dim texto = Sub(nome As String, valor As String, tamanho As Integer)
+                        If valor.Trim <> "" Then grava(nome, ExtencaoSolar.Left(valor.Trim, tamanho))
+                    End Sub
+        Dim numero = Sub(nome As String, valor As Double)
+                         If valor > 0 Then grava(nome, valor)
+                     End Sub
+        Dim data = Sub(nome As String, valor As Date?)
+                       If valor.HasValue Then grava(nome, valor.Value)
+                   End Sub
+        Try
+            With _Apagar
+                texto("Origem1", .Origem1, 100)
+                texto("Origem2", .Origem2, 100)
+                numero("JuroM", .JuroM)
+                numero("CCliFor", .CCliFor)
+                texto("NCliFor", .NCliFor, 50)
+                numero("Forma", .Forma)
+                numero("COutro", .COutro)
+                numero("CConta", .CConta)
+                numero("CMoeda", .CMoeda)
+                texto("Bco", .Bco, 10)
+                texto("TDoc", .TDoc, 10)
+                texto("Doc", .Doc, 100)
+                data("DMov", .DMov)
+                data("DEmis", .DEmis)
+                data("DVenc", .DVenc)
+                data("DDesc", .DDesc)
+                numero("Valor", .Valor)
+                numero("Saldo", .Saldo)
+                If .Obs1.Trim <> "" Then grava("Obs1", .Obs1.Trim)
+                numero("CVend", .CVend)
+                numero("CCusto", .CCusto)
+                numero("[Desc]", .Desc)
+                numero("iDesc", .iDesc)
+                numero("Juro", .Juro)
+                numero("Multa", .Multa)
+                grava("Desab", .Desab)
+                Dim onde As String = " Where ID=?"
+                If .ID > 0 Then
+                    valores.Add(.ID)
+                ElseIf .CCliFor > 0 Then
+                    onde = " Where DOC=? and APAGAR.CCLifor = ?"
+                    valores.AddRange({ .Doc, .CCliFor})
+                Else
+                    onde = " Where DOC=?"
+                    valores.Add(.Doc)
+                End If
+                Executar("UPDATE APAGAR SET " & String.Join(",", campos) & onde, valores.ToArray())
+            End With
+            Return True
+        Catch ex As Exception
+            Throw New Exception(ex.Message)
+        End Try
     End Function
 
 End Class

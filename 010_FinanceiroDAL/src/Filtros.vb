@@ -1,4 +1,3 @@
-Imports System.Data.OleDb
 Imports System.Globalization
 Imports System.Text.RegularExpressions
 Imports Loguin.DAL
@@ -7,15 +6,11 @@ Imports Loguin.DAL
 ''' Builds the WHERE clause of the lists and deletes written on the finance tables, in the way of
 ''' the V(n, 1) arrays of the other DAOs: a blank text, a number of zero or less, an unset date or
 ''' flag adds no criterion. Each "?" of a criterion becomes a parameter of its own (@p0, @p1, …),
-''' added in the order the criteria are, since OLE DB binds by position.
+''' its value kept in Valores in the order the criteria are, since OLE DB binds by position.
 ''' </summary>
 Friend Class Filtros
-    Private ReadOnly _cmd As OleDbCommand
+    Public ReadOnly Valores As New List(Of Object)
     Private ReadOnly _partes As New List(Of String)
-
-    Sub New(cmd As OleDbCommand)
-        _cmd = cmd
-    End Sub
 
     ReadOnly Property Vazio As Boolean
         Get
@@ -24,14 +19,13 @@ Friend Class Filtros
     End Property
 
     ''' <summary>
-    ''' Adds condicao as given, its "?" marks bound to valores in order.
+    ''' Adds condicao as given, its "?" marks bound to argumentos in order.
     ''' </summary>
-    Sub Add(condicao As String, ParamArray valores() As Object)
-        For Each v In valores
-            Dim nome As String = "@p" & _cmd.Parameters.Count
+    Sub Add(condicao As String, ParamArray argumentos() As Object)
+        For Each v In argumentos
             Dim i As Integer = condicao.IndexOf("?"c)
-            condicao = condicao.Substring(0, i) & nome & condicao.Substring(i + 1)
-            _cmd.Parameters.AddWithValue(nome, v)
+            condicao = condicao.Substring(0, i) & "@p" & Valores.Count & condicao.Substring(i + 1)
+            Valores.Add(v)
         Next
         _partes.Add(condicao)
     End Sub
@@ -101,8 +95,8 @@ Friend Class Filtros
 End Class
 
 ''' <summary>
-''' The connect, run and release steps that the lists, deletes and next-number lookups written
-''' here share with the other DAOs of this part.
+''' The lists, deletes and next-number lookups written here, run through Loguin.DAL's
+''' ComandoSimples in the connect, run and release pattern of the other DAOs.
 ''' </summary>
 Friend Module ComandosFinanceiro
 
@@ -111,65 +105,23 @@ Friend Module ComandosFinanceiro
     ''' it is given, and returns the rows read.
     ''' </summary>
     Function Listar(montar As Func(Of Filtros, String)) As DataTable
-        Dim Command As New OleDbCommand
-        Try
-            Conexao.Conectar()
-            Command.Connection = Conexao.connection
-            Command.CommandType = CommandType.Text
-            Command.CommandText = montar(New Filtros(Command))
-            Dim dr As OleDbDataReader = Command.ExecuteReader()
-            Dim dt As New DataTable
-            dt.Load(dr)
-            dr.Close()
-            Return dt
-        Catch ex As Exception
-            Throw New Exception(ex.Message)
-        Finally
-            Command.Dispose()
-            Conexao.Desconectar()
-        End Try
+        Dim f As New Filtros
+        Dim sql As String = montar(f)
+        Return Consultar(sql, f.Valores.ToArray())
     End Function
 
     ''' <summary>
-    ''' Runs, inside a transaction, the statement that montar builds on the command it is given
-    ''' (adding its parameters there); any failure rolls back and is rethrown with its message.
-    ''' </summary>
-    Function Executar(montar As Func(Of OleDbCommand, String)) As Boolean
-        Dim Command As New OleDbCommand
-        Dim _transacao As OleDbTransaction = Nothing
-        Try
-            Conexao.Conectar()
-            _transacao = Conexao.connection.BeginTransaction(IsolationLevel.ReadCommitted)
-            Command.Connection = Conexao.connection
-            Command.CommandType = CommandType.Text
-            Command.CommandText = montar(Command)
-            Command.Transaction = _transacao
-            Command.ExecuteNonQuery()
-            _transacao.Commit()
-            Return True
-        Catch ex As Exception
-            If _transacao IsNot Nothing Then _transacao.Rollback()
-            Throw New Exception(ex.Message)
-        Finally
-            If _transacao IsNot Nothing Then _transacao.Dispose()
-            Command.Dispose()
-            Conexao.Desconectar()
-        End Try
-    End Function
-
-    ''' <summary>
-    ''' Deletes from tabela the rows that the criteria montar adds select. With no criterion it
-    ''' throws before deleting, so the table is never emptied.
+    ''' Deletes from tabela, inside a transaction, the rows that the criteria montar adds select.
+    ''' With no criterion it throws before deleting, so the table is never emptied.
     ''' </summary>
     Function Excluir(tabela As String, montar As Action(Of Filtros)) As Boolean
-        Return Executar(Function(cmd)
-                            Dim f As New Filtros(cmd)
-                            montar(f)
-                            If f.Vazio Then
-                                Throw New Exception("Nenhum Valor foi fornecido para que o documento seja DELETADO." & vbNewLine & "Não Iremos Prosseguir com a Exclusão.")
-                            End If
-                            Return "Delete from " & tabela & f.Where()
-                        End Function)
+        Dim f As New Filtros
+        montar(f)
+        If f.Vazio Then
+            Throw New Exception("Nenhum Valor foi fornecido para que o documento seja DELETADO." & vbNewLine & "Não Iremos Prosseguir com a Exclusão.")
+        End If
+        Executar("Delete from " & tabela & f.Where(), f.Valores.ToArray())
+        Return True
     End Function
 
     ''' <summary>
