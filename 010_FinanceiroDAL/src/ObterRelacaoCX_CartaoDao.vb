@@ -7,24 +7,18 @@ Public Class ObterRelacaoCX_CartaoDao
 
     Public Function ObterRelacaoCX_Cartao(Optional Origem As String = "", Optional NBCO As String = "", Optional Doc As String = "", Optional dtInicio As Date? = Nothing, Optional dtFim As Date? = Nothing, Optional NBand As String = "", Optional CBand As Integer = 0, Optional Valor As Double = 0, Optional DCompBco As Date? = Nothing, Optional COmp As Boolean? = Nothing, Optional CCLifor As Integer = 0, Optional NClifor As String = "", Optional OBS As String = "", Optional ID As Integer = 0, Optional porOnde As String = "DVenc", Optional cbco As Integer = 0) As DataTable
 
-        Dim coluna As String = Filtros.Coluna(porOnde, "DVenc")
-        Return Listar(Function(f)
-                          f.Contem("Origem", Origem)
-                          f.Contem("NBCO", NBCO)
-                          f.Contem("Doc", Doc)
-                          f.Periodo(coluna, dtInicio, dtFim)
-                          f.Contem("NBand", NBand)
-                          f.Igual("CBand", CBand)
-                          If Valor > 0 Then f.Add("Valor = ?", Valor)
-                          f.Dia("DCompBco", DCompBco)
-                          If COmp.HasValue Then f.Add("COmp = ?", COmp.Value)
-                          f.Igual("CCLifor", CCLifor)
-                          f.Contem("NCLIFOR", NClifor)
-                          f.Contem("OBS", OBS)
-                          f.Igual("ID", ID)
-                          f.Igual("CBco", cbco)
-                          Return "Select * FROM CX_CARTAO " & f.Where() & " order by " & coluna & ", ID"
-                      End Function)
+        Return ListarMovimentos("CX_CARTAO", porOnde, dtInicio, dtFim, Valor, ID, Doc, OBS,
+                                Sub(f)
+                                    f.Contem("Origem", Origem)
+                                    f.Contem("NBCO", NBCO)
+                                    f.Contem("NBand", NBand)
+                                    f.Igual("CBand", CBand)
+                                    f.Dia("DCompBco", DCompBco)
+                                    If COmp.HasValue Then f.Add("COmp = ?", COmp.Value)
+                                    f.Igual("CCLifor", CCLifor)
+                                    f.Contem("NCLIFOR", NClifor)
+                                    f.Igual("CBco", cbco)
+                                End Sub)
     End Function
 
 End Class
@@ -40,25 +34,37 @@ Public Class ObterRelacaoCX_ChequeDao
                                           Optional CPort As Integer = 0, Optional NPOrt As String = "", Optional CDest As Integer = 0, Optional NDest As String = "",
                                           Optional OBS As String = "", Optional ID As Integer = 0, Optional DEnv As Date? = Nothing) As DataTable
 
-        Dim coluna As String = Filtros.Coluna(porOnde, "DVenc")
-        Return Listar(Function(f)
-                          f.Contem("Venda", venda)
-                          f.Contem("CCor", CCor)
-                          f.Contem("Doc", Doc)
-                          f.Periodo(coluna, dtInicio, dtFim)
-                          f.Igual("CEmit", CEmit)
-                          f.Contem("NEmit", NEmit)
-                          f.Contem("Banco", Banco)
-                          If Valor > 0 Then f.Add("Valor = ?", Valor)
-                          f.Igual("CPort", CPort)
-                          f.Contem("NPort", NPOrt)
-                          f.Igual("CDest", CDest)
-                          f.Contem("NDest", NDest)
-                          f.Contem("OBS", OBS)
-                          f.Igual("ID", ID)
-                          f.Dia("DEnv", DEnv)
-                          Return "Select * FROM CX_CHEQUE " & f.Where() & " order by " & coluna & ", ID"
-                      End Function)
+        Return ListarMovimentos("CX_CHEQUE", porOnde, dtInicio, dtFim, Valor, ID, Doc, OBS,
+                                Sub(f)
+                                    f.Contem("Venda", venda)
+                                    f.Contem("CCor", CCor)
+                                    f.Igual("CEmit", CEmit)
+                                    f.Contem("NEmit", NEmit)
+                                    f.Contem("Banco", Banco)
+                                    f.Igual("CPort", CPort)
+                                    f.Contem("NPort", NPOrt)
+                                    f.Igual("CDest", CDest)
+                                    f.Contem("NDest", NDest)
+                                    f.Dia("DEnv", DEnv)
+                                End Sub)
     End Function
 
 End Class
+
+Friend Module ListaDeMovimentos
+    ''' <summary>
+    ''' The card and cheque lists: the filters they share, then those montar adds.
+    ''' </summary>
+    Function ListarMovimentos(tabela As String, porOnde As String, dtInicio As Date?, dtFim As Date?, Valor As Double, ID As Integer, Doc As String, OBS As String, montar As Action(Of Filtros)) As DataTable
+        Dim coluna As String = Filtros.Coluna(porOnde, "DVenc")
+        Return Listar(Function(f)
+                          f.Contem("Doc", Doc)
+                          f.Periodo(coluna, dtInicio, dtFim)
+                          If Valor > 0 Then f.Add("Valor = ?", Valor)
+                          f.Contem("OBS", OBS)
+                          f.Igual("ID", ID)
+                          montar(f)
+                          Return "Select * FROM " & tabela & f.Where() & " order by " & coluna & ", ID"
+                      End Function)
+    End Function
+End Module
