@@ -8,7 +8,7 @@ Imports Loguin.DAL
 ''' </summary>
 Public Class VendasTests
     Public Sub New()
-        BANCO_NOVO
+        BancoTemp.Novo()
     End Sub
 
     Private Shared Function Linhas(sql As String) As DataTable
@@ -179,8 +179,8 @@ Public Class VendasTests
 
     <Fact>
     Sub FaturasListadasComFiltro()
-        ComandoSimples.Executar("INSERT INTO COI (CCoi, NCoi, NFE, Diverso, Transf) VALUES (1, 'VENDA NF-E', 55, @p0, @p0)", False)
-        ComandoSimples.Executar("INSERT INTO COI (CCoi, NCoi, NFE, Diverso, Transf) VALUES (2, 'VENDA NFC-E', 65, @p0, @p0)", False)
+        ComandoSimples.Executar("INSERT INTO COI (CCoi, NCoi, NFE, Diverso, Transf) VALUES (1, 'VENDA NF-E', 55, @p0, @p1)", False, False)
+        ComandoSimples.Executar("INSERT INTO COI (CCoi, NCoi, NFE, Diverso, Transf) VALUES (2, 'VENDA NFC-E', 65, @p0, @p1)", False, False)
         Venda("N1", #3/1/2024#, "ANA", 10, nfe:=True, ccoi:=1)
         Venda("C1", #3/2/2024#, "BRUNO", 20, nfe:=True, ccoi:=2)
         Venda("V1", #3/3/2024#, "ANA MARIA", 30, ccoi:=1)
