@@ -198,6 +198,13 @@ Public Class VendasTests
     End Sub
 
     <Fact>
+    Sub FaturaQueFalhaEReportadaSemRepetir()
+        Dim consulta = Task.Run(Sub() Call New ObterRelacaoFaturaBo().ObterRelacaoFatura(naOrdemde:="SemColuna"))
+        Dim ex = Assert.Throws(Of AggregateException)(Function() consulta.Wait(10000))
+        Assert.IsType(Of ObterRelacaoFaturaExceptions)(ex.InnerException)
+    End Sub
+
+    <Fact>
     Sub OrdensAbertasDoClientePeloCodigo()
         ComandoSimples.Executar("INSERT INTO CLIFOR (CCliFor, NCliFor) VALUES (7, 'ANA')")
         ComandoSimples.Executar("INSERT INTO TMP_DOS (Doc, NCliFor, DEmis) VALUES ('OS1', 'ANA', @p0)", #3/1/2024#)

@@ -52,7 +52,16 @@ Friend Class Filtro
         Return If(condicoes.Count = 0, "", " WHERE " & String.Join(" AND ", condicoes))
     End Function
 
+    ''' <summary>
+    ''' Runs the query with this WHERE clause. A failure is raised as a DataException: the runner
+    ''' raises a plain Exception, on whose HResult ObterRelacaoFaturaBo runs the query again, so a
+    ''' failing list would be run again without end instead of reported.
+    ''' </summary>
     Function Consultar(sql As String, Optional ordem As String = "") As DataTable
-        Return Loguin.DAL.ComandoSimples.Consultar(sql & Where() & ordem, Valores.ToArray())
+        Try
+            Return Loguin.DAL.ComandoSimples.Consultar(sql & Where() & ordem, Valores.ToArray())
+        Catch ex As Exception
+            Throw New DataException(ex.Message, ex)
+        End Try
     End Function
 End Class

@@ -111,14 +111,7 @@ Public Class ObterRelacaoFaturaDao
         f.Codigo("V.CCoi", CCoi)
         f.Texto("COI.NCOI", NCOi, likes)
         f.Codigo("V.CCliFor", CClifor)
-        Try
-            Return f.Consultar("SELECT V.*, COI.NCOI, VD.NClifor AS NVend FROM (VENDA AS V LEFT JOIN COI ON V.CCoi = COI.CCoi) LEFT JOIN CLIFOR AS VD ON V.CVend = VD.CClifor",
-                               " ORDER BY " & If(naOrdemde.Trim = "", "V.DEmis DESC, V.ID DESC", naOrdemde))
-        Catch ex As Exception
-            ' ObterRelacaoFaturaBo runs the query again on the HResult of a plain Exception, which
-            ' is what the runner raises: a failing query is raised as a DataException instead, so
-            ' it is reported, not run again without end.
-            Throw New DataException(ex.Message, ex)
-        End Try
+        Return f.Consultar("SELECT V.*, COI.NCOI, VD.NClifor AS NVend FROM (VENDA AS V LEFT JOIN COI ON V.CCoi = COI.CCoi) LEFT JOIN CLIFOR AS VD ON V.CVend = VD.CClifor",
+                           " ORDER BY " & If(naOrdemde.Trim = "", "V.DEmis DESC, V.ID DESC", naOrdemde))
     End Function
 End Class
