@@ -4,9 +4,16 @@ Imports System.IO
 Imports System.Net
 Imports System.Net.Sockets
 Imports NFe.Classes.Informacoes.Destinatario
+Imports Loguin.DAL
 Imports Solar.Fiscal
 Imports Xunit
 
+' The e-mail case reads the shared database connection: this class runs alone.
+<CollectionDefinition("SolarFiscal", DisableParallelization:=True)>
+Public Class SolarFiscalColecao
+End Class
+
+<Collection("SolarFiscal")>
 Public Class SolarFiscalTests
 
     ' A caller of GerarXMLNF: it fills the person's row and the signer's ambiente, then asks for
@@ -85,6 +92,15 @@ Public Class SolarFiscalTests
     <Fact>
     Public Sub SemCpfNemCnpjNaoHaDestinatario()
         Assert.Null(New Nota("1").Destinatario())
+    End Sub
+
+    <Fact>
+    Public Sub EmailInvalidoDaLugarAoPrimeiroEmailDoCadastro()
+        BancoTemp.Novo()
+        ComandoSimples.Executar("INSERT INTO CLI_EMAIL (CCliFor, Email) VALUES (@p0, @p1)", 12, "financeiro@boavista.com.br")
+        ComandoSimples.Executar("INSERT INTO CLI_EMAIL (CCliFor, Email) VALUES (@p0, @p1)", 12, "nfe@boavista.com.br")
+        Dim d = New Nota("1", "CClifor", "12", "CGC", "11222333000181", "Email", "compras.boavista.com.br").Destinatario()
+        Assert.Equal("financeiro@boavista.com.br", d.email)
     End Sub
 
     <Fact>
