@@ -8,12 +8,6 @@ Imports Loguin.DAL
 Imports Solar.Fiscal
 Imports Xunit
 
-' The e-mail case reads the shared database connection: this class runs alone.
-<CollectionDefinition("SolarFiscal", DisableParallelization:=True)>
-Public Class SolarFiscalColecao
-End Class
-
-<Collection("SolarFiscal")>
 Public Class SolarFiscalTests
 
     ' A caller of GerarXMLNF: it fills the person's row and the signer's ambiente, then asks for
@@ -96,11 +90,12 @@ Public Class SolarFiscalTests
 
     <Fact>
     Public Sub EmailInvalidoDaLugarAoPrimeiroEmailDoCadastro()
-        BancoTemp.Novo()
-        ComandoSimples.Executar("INSERT INTO CLI_EMAIL (CCliFor, Email) VALUES (@p0, @p1)", 12, "financeiro@boavista.com.br")
-        ComandoSimples.Executar("INSERT INTO CLI_EMAIL (CCliFor, Email) VALUES (@p0, @p1)", 12, "nfe@boavista.com.br")
-        Dim d = New Nota("1", "CClifor", "12", "CGC", "11222333000181", "Email", "compras.boavista.com.br").Destinatario()
-        Assert.Equal("financeiro@boavista.com.br", d.email)
+        Using New BancoDeTeste()
+            ComandoSimples.Executar("INSERT INTO CLI_EMAIL (CCliFor, Email) VALUES (@p0, @p1)", 12, "financeiro@boavista.com.br")
+            ComandoSimples.Executar("INSERT INTO CLI_EMAIL (CCliFor, Email) VALUES (@p0, @p1)", 12, "nfe@boavista.com.br")
+            Dim d = New Nota("1", "CClifor", "12", "CGC", "11222333000181", "Email", "compras.boavista.com.br").Destinatario()
+            Assert.Equal("financeiro@boavista.com.br", d.email)
+        End Using
     End Sub
 
     <Fact>
