@@ -7,8 +7,12 @@ Imports Loguin.DAL
 ''' The sales library (005 over Vendas.DAL), each test on a fresh database made from the schema.
 ''' </summary>
 Public Class VendasTests
-    Public Sub New()
-        BancoTemp.Novo()
+    Implements IDisposable
+
+    Private ReadOnly banco As New BancoDeTeste
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        banco.Dispose()
     End Sub
 
     Private Shared Function Linhas(sql As String) As DataTable
