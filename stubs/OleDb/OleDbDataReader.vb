@@ -3,6 +3,7 @@ Public Class OleDbDataReader
     Inherits DbDataReader
 
     Private ReadOnly r As SqliteDataReader
+    Private jet As String()
 
     Friend Sub New(leitor As SqliteDataReader)
         r = leitor
@@ -40,7 +41,7 @@ Public Class OleDbDataReader
     End Property
     Default Public Overrides ReadOnly Property Item(nome As String) As Object
         Get
-            Return r(nome)
+            Return r(GetOrdinal(nome))
         End Get
     End Property
 
@@ -54,16 +55,22 @@ Public Class OleDbDataReader
         Return r.NextResult()
     End Function
     Public Overrides Function GetSchemaTable() As DataTable
-        Return r.GetSchemaTable()
+        Dim t = r.GetSchemaTable()?.Copy()
+        If t IsNot Nothing Then Array.ForEach(Enumerable.Range(0, t.Rows.Count).ToArray(), Sub(i) t.Rows(i)("ColumnName") = GetName(i))
+        Return t
     End Function
     Public Overrides Function GetEnumerator() As IEnumerator
         Return r.GetEnumerator()
     End Function
+    ' The names Jet gives the columns (see NomesJet).
     Public Overrides Function GetName(i As Integer) As String
-        Return r.GetName(i)
+        If jet Is Nothing Then jet = NomesJet.Nomes(r.GetSchemaTable())
+        Return jet(i)
     End Function
     Public Overrides Function GetOrdinal(nome As String) As Integer
-        Return r.GetOrdinal(nome)
+        GetName(0)
+        Dim i = Array.FindIndex(jet, Function(n) String.Equals(n, nome, StringComparison.OrdinalIgnoreCase))
+        Return If(i >= 0, i, r.GetOrdinal(nome))
     End Function
     Public Overrides Function GetDataTypeName(i As Integer) As String
         Return r.GetDataTypeName(i)
