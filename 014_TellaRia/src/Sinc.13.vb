@@ -16,14 +16,13 @@ Partial Public Class Sinc
     ''' and not rethrown, so the caller gets no exception.
     ''' </summary>
     Public Async Function CriarCampoSinc(querie As String) As Task(Of Boolean)
-        retorno = False
+        Dim criado As Boolean = False
         ' Raised for the whole call and lowered after the Try, so the catch path also clears it.
         tonomeiodeumaconversacombubble = True
         Try
             Dim wr As New AlterarTabelaBo
             Dim x As String = querie
-            ' The result of the alteration is not used.
-            Dim dtx = Await wr.AlterarTabelaAsync(x)
+            criado = Await wr.AlterarTabelaAsync(x)
         Catch ex As Exception
             _log = New KeyLog
             ' The wait indicator is closed before logging.
@@ -37,7 +36,7 @@ Partial Public Class Sinc
             _log = Nothing
         End Try
         tonomeiodeumaconversacombubble = False
-        Return retorno
+        Return criado
     End Function
     Public Async Function CarregaProdutosNaoSinc(querie As String) As Task(Of DataTable)
         ' Starts as an empty table, so callers get an empty table, never Nothing, when the query

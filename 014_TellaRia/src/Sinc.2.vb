@@ -47,14 +47,13 @@ Partial Public Class Sinc
 
             oDesdobramento.Origem1 = agrup
             oDesdobramento.CCLifor = CClifor
-            ' IIf evaluates both branches, so dtResultado must hold at least one row here even
-            ' when Doc is filled in.
-            oDesdobramento.Origem2 = IIf(Doc.Trim <> "", Doc, dtResultado.Rows(0).Item("Doc").ToString)
+            oDesdobramento.Origem2 = If(Doc.Trim <> "", Doc, dtResultado.Rows(0).Item("Doc").ToString)
             oDesdobramento.DMov = FormatDateTime(Emissao, DateFormat.ShortDate)
             ' "C" marks a receivable credit, "D" a payable debit.
             oDesdobramento.DC = If(Not ap, "C", "D")
             oDesdobramento.Valor = FormatNumber(Receber, 2)
             If dtResultado IsNot Nothing Then
+                oDesdobramento.NClifor = dtResultado.Rows(0).Item("NClifor").ToString()
                 If Not ap Then
                     oDesdobramento.OBS = ("Recebimento por meio de Baixa do Documento : " & Doc.Trim & ", relacionados aos dados do Contas a Receber ID : " & dtResultado.Rows(0).Item("ID").ToString() & " , Nosso número : " & dtResultado.Rows(0).Item("Origem2").ToString()).ToString().ToUpper
                     oCaixa.Natu = "C"
@@ -74,13 +73,11 @@ Partial Public Class Sinc
             End If
 
             oDesdobramento.fechado = False
-            oDesdobramento.NClifor = dtResultado.Rows(0).Item("NClifor").ToString()
 
             'Movimento de Caixa ou Cofre do Desdobramento
-            oCaixa = New CX_CAIXA
             oCaixa.Origem1 = agrup
             oCaixa.CCliFor = CClifor
-            oCaixa.Doc = IIf(Doc.Trim <> "", Doc, dtResultado.Rows(0).Item("Doc").ToString)
+            oCaixa.Doc = If(Doc.Trim <> "", Doc, dtResultado.Rows(0).Item("Doc").ToString)
             oCaixa.DEmis = FormatDateTime(Emissao, DateFormat.ShortDate)
             oCaixa.Valor = FormatNumber(oDesdobramento.Valor, 2)
             oCaixa.OBS = oDesdobramento.OBS
@@ -159,9 +156,7 @@ Partial Public Class Sinc
                         formaDr = dt.Item("forma_rec").ToString
                         id_BubDr = dt.Item("id_areceber")
                         Dim eh_perimuta As Boolean = False
-                        ' Contains is case-sensitive, so only forms containing "Permuta" in this
-                        ' casing request the PT number.
-                        If formaDr.Trim().Contains("Permuta") Then
+                        If formaDr.Trim().Contains("Permuta".ToUpper) Then
                             eh_perimuta = True
                         End If
 

@@ -292,7 +292,7 @@ Partial Public Class Sinc
                         Dim ptcom2pontos As Boolean = False
 
 
-                        If formar.Trim.Contains("Permuta") Then ptcom2pontos = True
+                        If formar.Trim.Contains("Permuta".ToUpper) Then ptcom2pontos = True
 
 
                         ' Only the first row with id_areceber above zero draws this number, so
