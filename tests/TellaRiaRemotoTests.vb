@@ -233,6 +233,7 @@ Public Class TellaRiaRemotoTests
     <Fact>
     Async Function SincronismoPesadoEnviaImportaEBaixa() As Task
         BancoTemp.Novo()
+        Await sinc.CriarCamposSincNasTabelas()
         Local("INSERT INTO PRODUTO (CProd, NProd, Fisico, Fiscal, NCM, Original, [Lock], Venda, Ref, NHabil, SINC) VALUES (1, 'PARAFUSO', 10, 10, '7318', 'P1', False, 2.5, 'R1', False, False)")
         Local("INSERT INTO CX_CONTA (CConta, NConta, Natu, SINC) VALUES (1, 'VENDAS', 'C', False)")
         Local("INSERT INTO CLIFOR (CCliFor, NCliFor, Fant, CGC, CPF, SINC) VALUES (1, 'ANA', 'ANA', '" & cnpj & "', '', False)")
@@ -265,6 +266,7 @@ Public Class TellaRiaRemotoTests
     <Fact>
     Async Function SaldosSobemParaOApp() As Task
         BancoTemp.Novo()
+        Await sinc.CriarCamposSincNasTabelas()
         Local("INSERT INTO Bco (CBco, NBco, CCor, digCC) VALUES (1, 'BANCO', '1234', '5')")
         Local("INSERT INTO CX_BANCO (CBco, Doc, DMov, DEmis, DVenc, DComp, Natu, Credito, Debito, Valor, Desab) VALUES (1, 'D1', #06/01/2024#, #06/01/2024#, #06/01/2024#, #06/01/2024#, 'C', 80, 0, 80, False)")
         Dim conta = NoApp("contas", New With {.empresa = empresa, .conta = "1234-5"})
@@ -293,7 +295,7 @@ Public Class TellaRiaRemotoTests
         Assert.False(CBool(cliente("ativa")))
         Assert.Equal(1, CInt(cliente("contavencidas")))
         Assert.StartsWith("00020126", cliente("qrcode_pix").ToString)
-        Assert.Contains("0126cobranca@nortevale.example52040000530398654062" & "00.00", cliente("qrcode_pix").ToString)
+        Assert.Contains("0126cobranca@nortevale.example5204000053039865406200.00", cliente("qrcode_pix").ToString)
     End Function
 
     <Fact>
