@@ -7,15 +7,19 @@ Imports TellaRia
 ''' TellaRia's jobs on the local database, through Sinc as the sync uses them, each on a fresh
 ''' database made from the schema.
 ''' </summary>
-<Collection("BancoLocal")>
 Public Class TellaRiaLocalTests
+    Implements IDisposable
+    Private ReadOnly banco As New BancoDeTeste
     Private ReadOnly sinc As Sinc
 
     Public Sub New()
-        BancoTemp.Novo()
         sinc = New Sinc With {.usuario = New Loguin.Entidades.Key_Usuario With {.CUsuario = 1, .NUsuario = "ADM", .CCLifor = 9},
                               .sngCliforCX = "9", .idCliforPadrao = 9, .nomePessoaPadrao = "EMPRESA"}
         Gravar("INSERT INTO CLIFOR (CCliFor, NCliFor) VALUES (5, 'CLIENTE A')")
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        banco.Dispose()
     End Sub
 
     Private Shared Function Ler(sql As String) As DataTable

@@ -32,7 +32,7 @@ Public Class TellaRiaRemotoTests
 
     Sub New()
         Dim ajustes = TellaRia.My.MySettings.Default
-        For Each p As Configuration.SettingsProperty In ajustes.Properties
+        For Each p As System.Configuration.SettingsProperty In ajustes.Properties
             If p.Name.StartsWith("Url_") Then ajustes(p.Name) = Api
         Next
         ajustes.SmtpHost = "127.0.0.1"

@@ -11,10 +11,10 @@ Imports Extencoes_Solar
 ''' property non-null, since each one is trimmed.
 ''' </summary>
 Public Class AdicionarCX_CHEQUEDao
-    Private _transacao As OleDb.OleDbTransaction = Nothing
+    Private _transacao As OleDbTransaction = Nothing
     Private _retvalor As Boolean = False
     Public _CX_CHEQUE As Key.Entidades.CX_CHEQUE
-    Private Command As New OleDb.OleDbCommand
+    Private Command As New OleDbCommand
     ''' <summary>
     ''' Returns True once committed. Any failure rolls back and comes back as a plain Exception
     ''' carrying only the original message.

@@ -7,10 +7,10 @@ Imports Extencoes_Solar.Solar.Extencao
 ''' </summary>
 Public Class AdicionarCX_COFREDao
 
-    Private _transacao As OleDb.OleDbTransaction = Nothing
+    Private _transacao As OleDbTransaction = Nothing
     Private _retvalor As Boolean = False
     Public _CX_COFRE As CX_COFRE
-    Private Command As New OleDb.OleDbCommand
+    Private Command As New OleDbCommand
     Public Function AdicionarCX_COFRE() As Boolean
         Try
             Conexao.Conectar()

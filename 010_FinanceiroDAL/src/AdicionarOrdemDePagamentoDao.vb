@@ -9,7 +9,7 @@ Imports Loguin.DAL
 Public Class AdicionarOrdemDePagamentoDao
     Private _transacao As OleDbTransaction = Nothing
     Private _retvalor As Boolean = False
-    Private Command As New OleDb.OleDbCommand
+    Private Command As New OleDbCommand
     ''' <summary>
     ''' A column is written only when its argument has a value: clientebancoID and Valor above zero,
     ''' Descricao and AutorizadoPor not blank. DEmis is a Date, so IsDate always accepts it and it

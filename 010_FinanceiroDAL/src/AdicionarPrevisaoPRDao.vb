@@ -9,7 +9,7 @@ Imports Loguin.DAL
 Public Class AdicionarPrevisaoPRDao
     Private _transacao As OleDbTransaction = Nothing
     Private _retvalor As Boolean = False
-    Private Command As New OleDb.OleDbCommand
+    Private Command As New OleDbCommand
     ''' <summary>
     ''' DataHora and Previsao arrive as strings and are written only when IsDate accepts them.
     ''' </summary>

@@ -8,7 +8,7 @@ Imports Loguin.DAL
 Public Class Adicionar_Custos_de_ProducaoDao
     Private _transacao As OleDbTransaction = Nothing
     Private _retvalor As Boolean = False
-    Private Command As New OleDb.OleDbCommand
+    Private Command As New OleDbCommand
     ''' <summary>
     ''' Every argument is optional. Strings count only when not blank, and numbers only when above
     ''' zero, so a zero or negative amount leaves its column out of the INSERT.

@@ -11,9 +11,9 @@ Imports loguin.DAL
 ''' </summary>
 Public Class AlterarAReceberDao
 
-	Private _transacao As OleDb.OleDbTransaction = Nothing 'transação do banco de dados
+	Private _transacao As OleDbTransaction = Nothing 'transação do banco de dados
 	Public _Areceber As AReceber
-	Private Command As New OleDb.OleDbCommand
+	Private Command As New OleDbCommand
 
 	Public Function AlterarAReceber() As Boolean
 		Dim registrar As Boolean = False

@@ -9,9 +9,9 @@ Imports loguin.DAL
 ''' </summary>
 Public Class AlterarBcoDao
 
-	Private _transacao As OleDb.OleDbTransaction = Nothing 'transação do banco de dados
+	Private _transacao As OleDbTransaction = Nothing 'transação do banco de dados
 	Public _Bco As Bco
-	Private Command As New OleDb.OleDbCommand
+	Private Command As New OleDbCommand
 
 	Public Function AlterarBco() As Boolean
 		Dim registrar As Boolean = False

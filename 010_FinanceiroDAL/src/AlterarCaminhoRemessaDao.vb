@@ -8,8 +8,8 @@ Imports loguin.DAL
 ''' </summary>
 Public Class AlterarCaminhoRemessaDao
 
-	Private _transacao As OleDb.OleDbTransaction = Nothing 'transação do banco de dados
-	Private Command As New OleDb.OleDbCommand
+	Private _transacao As OleDbTransaction = Nothing 'transação do banco de dados
+	Private Command As New OleDbCommand
 
 	Public Function AlterarCaminhoRemessa(SeqRemessa As Integer, LocalArquivo As String, CBco As Integer) As Boolean
 		Dim registrar As Boolean = False

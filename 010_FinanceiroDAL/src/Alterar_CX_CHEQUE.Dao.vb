@@ -8,7 +8,7 @@ Imports System.Data.OleDb
 Public Class Alterar_CX_CHEQUEDao
     Dim _transacao As OleDbTransaction = Nothing
     Public _CX_CHEQUE As CX_CHEQUE
-    Private Command As New OleDb.OleDbCommand()
+    Private Command As New OleDbCommand()
 
     ''' <summary>
     ''' Returns True after commit. Any failure rolls back and is rethrown as a new Exception that

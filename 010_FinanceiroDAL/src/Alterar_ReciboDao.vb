@@ -8,7 +8,7 @@ Imports System.Data.OleDb
 Public Class Alterar_ReciboDao
     Dim _transacao As OleDbTransaction = Nothing
     Public _Bco As Bco
-    Private Command As New OleDb.OleDbCommand()
+    Private Command As New OleDbCommand()
 
 
     ''' <summary>

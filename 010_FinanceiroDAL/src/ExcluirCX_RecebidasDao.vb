@@ -55,7 +55,7 @@ Public Class ExcluirCX_RecebidasDao
                 If _CX_Recebidas.Doc.Trim <> "" Then
                     Matriz(0, 1) = "@Doc"
                     ' Prefix match, so Doc "A12" also deletes "A120" and "A12-3".
-                    .Parameters.Add("@Doc", OleDb.OleDbType.Char).Value = _CX_Recebidas.Doc.Trim & "%"
+                    .Parameters.Add("@Doc", OleDbType.Char).Value = _CX_Recebidas.Doc.Trim & "%"
                 Else
                     Matriz(0, 1) = ""
                 End If
@@ -69,7 +69,7 @@ Public Class ExcluirCX_RecebidasDao
                 Matriz(1, 0) = "ID="
                 If _CX_Recebidas.ID > 0 Then
                     Matriz(1, 1) = "@ID"
-                    .Parameters.Add("@ID", OleDb.OleDbType.Integer).Value = _CX_Recebidas.ID
+                    .Parameters.Add("@ID", OleDbType.Integer).Value = _CX_Recebidas.ID
                 Else
                     Matriz(1, 1) = ""
                 End If

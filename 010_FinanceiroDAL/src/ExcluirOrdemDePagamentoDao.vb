@@ -33,7 +33,7 @@ Public Class ExcluirOrdemDePagamentoDao
                 ' returning False.
                 If id > 0 Then
                     Matriz(0, 1) = "@ID"
-                    .Parameters.Add("@ID", OleDb.OleDbType.Integer).Value = id
+                    .Parameters.Add("@ID", OleDbType.Integer).Value = id
                 Else
                     Matriz(0, 1) = ""
                 End If

@@ -33,7 +33,7 @@ Public Class ExcluirParcelasDao
                     ' doc "123456789-02" gives "%123456789%", which deletes all instalments of
                     ' document 123456789. A shorter doc such as "1234" matches anywhere in the
                     ' first nine characters.
-                    .Parameters.Add("@Doc", OleDb.OleDbType.Char).Value = "%" & Left(doc, 9) & "%"
+                    .Parameters.Add("@Doc", OleDbType.Char).Value = "%" & Left(doc, 9) & "%"
                 Else
                     Matriz(0, 1) = ""
                 End If

@@ -33,7 +33,7 @@ Public Class ExcluirReciboDao
                 If Doc.Trim() <> "" Then
                     Matriz(0, 1) = "@Doc"
                     ' The value is sent as passed, not trimmed.
-                    .Parameters.Add("@Doc", OleDb.OleDbType.Char).Value = Doc
+                    .Parameters.Add("@Doc", OleDbType.Char).Value = Doc
                 Else
                     Matriz(0, 1) = ""
                 End If

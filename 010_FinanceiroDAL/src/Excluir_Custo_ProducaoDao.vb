@@ -31,7 +31,7 @@ Public Class Excluir_Custo_ProducaoDao
                     Matriz(0, 1) = "@ID"
                     ' OleDb binds text-command parameters by position, not by name, so this one
                     ' value fills the single placeholder in the WHERE.
-                    .Parameters.Add("@Doc", OleDb.OleDbType.Integer).Value = id
+                    .Parameters.Add("@Doc", OleDbType.Integer).Value = id
                 Else
                     Matriz(0, 1) = ""
                 End If

@@ -9,7 +9,7 @@ Imports Key.Entidades
 Public Class ObterAreceberVencido_VenceHoje_AvencerDao
     Dim dt As DataTable
     Dim Command As New OleDbCommand
-    Dim _oledap As OleDb.OleDbDataAdapter = Nothing
+    Dim _oledap As OleDbDataAdapter = Nothing
 
     ''' <summary>
     ''' With no date given, today is the reference.

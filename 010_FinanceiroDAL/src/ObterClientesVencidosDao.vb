@@ -8,7 +8,7 @@ Imports Key.Entidades
 Public Class ObterClientesVencidosDao
 
     Dim Dt As DataTable
-    Dim _oledap As OleDb.OleDbDataAdapter = Nothing
+    Dim _oledap As OleDbDataAdapter = Nothing
     Dim Command As New OleDbCommand
 
     Public Function ObterClientesVencidos(ByVal CClifor As Integer) As DataTable
@@ -28,7 +28,7 @@ Public Class ObterClientesVencidosDao
             where(0, 0) = "ARECEBER.CCliFor ="
             where(0, 1) = "@CClifor"
 
-            Command.Parameters.Add("@CClifor", OleDb.OleDbType.Integer).Value = CClifor
+            Command.Parameters.Add("@CClifor", OleDbType.Integer).Value = CClifor
 
             Dim i As Integer = 0
 

@@ -13,7 +13,7 @@ Imports Solar.Core
 Public Class ObterContasPagasMesaMesContaGerencialDao
     Dim Dt As DataTable
     Dim Command As New OleDbCommand
-    Dim da As OleDb.OleDbDataAdapter = Nothing
+    Dim da As OleDbDataAdapter = Nothing
 
     ''' <summary>
     ''' porOnde names the date column used both to group and to filter. The date filter applies only

@@ -12,7 +12,7 @@ Imports Solar.Core
 Public Class ObterContasPagasMesaMesDao
     Dim Dt As DataTable
     Dim Command As New OleDbCommand
-    Dim da As OleDb.OleDbDataAdapter = Nothing
+    Dim da As OleDbDataAdapter = Nothing
 
     ''' <summary>
     ''' With either date missing there is no filter, and every row of CX_PAGAS is summed.

@@ -8,7 +8,7 @@ Imports Key.Entidades
 Public Class ObterFinanceirodoDiaDao
 
     Private Ds As DataSet
-    Private _oledap As OleDb.OleDbDataAdapter = Nothing
+    Private _oledap As OleDbDataAdapter = Nothing
     Dim Command As New OleDbCommand
 
     Public Function ObterFinanceiroDiaGraficos() As DataSet
@@ -35,7 +35,7 @@ Public Class ObterFinanceirodoDiaDao
 
             ' Fill leaves the connection in the state it finds it, and Desconectar in Finally
             ' closes it.
-            _oledap = New OleDb.OleDbDataAdapter(Command)
+            _oledap = New OleDbDataAdapter(Command)
             Ds = New DataSet
             _oledap.Fill(Ds)
 

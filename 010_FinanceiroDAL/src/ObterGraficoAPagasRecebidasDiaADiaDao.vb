@@ -14,7 +14,7 @@ Public Class ObterGraficoAPagasRecebidasDiaADiaDao
     Dim dt As DataTable
 
     Dim Command As New OleDbCommand
-    Dim _oledap As OleDb.OleDbDataAdapter = Nothing
+    Dim _oledap As OleDbDataAdapter = Nothing
 
     ''' <summary>
     ''' With no date given, the month of today is used.

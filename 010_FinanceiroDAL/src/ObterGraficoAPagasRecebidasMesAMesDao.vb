@@ -14,7 +14,7 @@ Public Class ObterGraficoAPagasRecebidasMesAMesDao
     Dim dt As DataTable
 
     Dim Command As New OleDbCommand
-    Dim _oledap As OleDb.OleDbDataAdapter = Nothing
+    Dim _oledap As OleDbDataAdapter = Nothing
 
     ''' <summary>
     ''' With no date given, the year of today is used.

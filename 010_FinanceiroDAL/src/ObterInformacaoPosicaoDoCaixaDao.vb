@@ -8,7 +8,7 @@ Imports Key.Entidades
 Public Class ObterInformacaoPosicaoDoCaixaDao
     Dim Dt As DataTable
     Dim Command As New OleDbCommand
-    Dim _oledap As OleDb.OleDbDataAdapter = Nothing
+    Dim _oledap As OleDbDataAdapter = Nothing
 
     Public Function ObterInformacaoPosicaoDoCaixa() As DataTable
         Try
