@@ -96,7 +96,7 @@ Public Class SolarFiscalTests
 
     <Fact>
     Public Sub EmailInvalidoDaLugarAoPrimeiroEmailDoCadastro()
-        BancoTemp.Novo()
+        Dim banco As New BancoDeTeste()
         ComandoSimples.Executar("INSERT INTO CLI_EMAIL (CCliFor, Email) VALUES (@p0, @p1)", 12, "financeiro@boavista.com.br")
         ComandoSimples.Executar("INSERT INTO CLI_EMAIL (CCliFor, Email) VALUES (@p0, @p1)", 12, "nfe@boavista.com.br")
         Dim d = New Nota("1", "CClifor", "12", "CGC", "11222333000181", "Email", "compras.boavista.com.br").Destinatario()

@@ -232,7 +232,7 @@ Public Class TellaRiaRemotoTests
 
     <Fact>
     Async Function SincronismoPesadoEnviaImportaEBaixa() As Task
-        BancoTemp.Novo()
+        Dim banco As New BancoDeTeste()
         Await sinc.CriarCamposSincNasTabelas()
         Local("INSERT INTO PRODUTO (CProd, NProd, Fisico, Fiscal, NCM, Original, [Lock], Venda, Ref, NHabil, SINC) VALUES (1, 'PARAFUSO', 10, 10, '7318', 'P1', False, 2.5, 'R1', False, False)")
         Local("INSERT INTO CX_CONTA (CConta, NConta, Natu, SINC) VALUES (1, 'VENDAS', 'C', False)")
@@ -265,7 +265,7 @@ Public Class TellaRiaRemotoTests
 
     <Fact>
     Async Function SaldosSobemParaOApp() As Task
-        BancoTemp.Novo()
+        Dim banco As New BancoDeTeste()
         Await sinc.CriarCamposSincNasTabelas()
         Local("INSERT INTO Bco (CBco, NBco, CCor, digCC) VALUES (1, 'BANCO', '1234', '5')")
         Local("INSERT INTO CX_BANCO (CBco, Doc, DMov, DEmis, DVenc, DComp, Natu, Credito, Debito, Valor, Desab) VALUES (1, 'D1', #06/01/2024#, #06/01/2024#, #06/01/2024#, #06/01/2024#, 'C', 80, 0, 80, False)")
@@ -281,7 +281,7 @@ Public Class TellaRiaRemotoTests
 
     <Fact>
     Async Function CobrancaDoFornecedorBloqueiaClienteComPix() As Task
-        BancoTemp.Novo()
+        Dim banco As New BancoDeTeste()
         Local("INSERT INTO CLIFOR (CCliFor, NCliFor, Fant, CGC, CPF, fone1, email) VALUES (5, 'LOJA ATRASADA', 'LOJA', '" & cnpj & "', '', '6533334444', 'loja@cliente.example')")
         Local("INSERT INTO ARECEBER (CCliFor, NCliFor, CConta, Doc, DEmis, DMov, DVenc, Valor, Saldo) VALUES (5, 'LOJA ATRASADA', 1, 'M1', Now(), Now(), #" & Today.AddDays(-10).ToString("MM\/dd\/yyyy") & "#, 200, 200)")
         sinc.DadosEmpresaLogada = New Key_Empresa With {.CGC = Fornecedor, .NEmpr = "NORTEVALE SOFTWARE", .Cid = "CUIABA"}
