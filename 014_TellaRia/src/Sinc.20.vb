@@ -34,14 +34,14 @@ Partial Public Class Sinc
 
             ' A MaxTimeout of -1 removes the client timeout, so the await lasts as long as the
             ' server takes.
-            Dim options2 As New RestClientOptions("https://app.orbita.example/") With {
+            Dim options2 As New RestClientOptions(My.Settings.Url_app_orbita) With {
             .MaxTimeout = -1
         }
             Dim userClient As New RestClient(options2)
 
 
-            Dim postUserRequest As New RestRequest("https://app.orbita.example/" & versao_Bubble & "/api/1.1/obj/empresa/" & oIDdaEmpresaBubble, Method.Patch)
-            postUserRequest.AddHeader("Authorization", "Bearer YOUR_API_TOKEN")
+            Dim postUserRequest As New RestRequest(My.Settings.Url_app_orbita & versao_Bubble & "/api/1.1/obj/empresa/" & oIDdaEmpresaBubble, Method.Patch)
+            postUserRequest.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken)
             postUserRequest.AlwaysMultipartFormData = True
             Try
                 ' The value is cut to its first 30 characters. If this throws, the PATCH still
@@ -63,7 +63,7 @@ Partial Public Class Sinc
             Dim msgTitulo As String = "Erros Atualizo_Versao_App_Desenvolvedor SINC"
             ' The entry holds the last stored response, the error and stack trace, then the
             ' Windows user and the time, separated by "|".
-            msgLog = "Erro no processo " & vbNewLine & Me.strResponse & vbNewLine & vbNewLine & ex.Message & vbNewLine & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(Date.Now, DateFormat.GeneralDate)
+            msgLog = "Erro no processo " & vbNewLine & Me.strResponse & vbNewLine & vbNewLine & ex.Message & vbNewLine & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(Date.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
             _log.Log("C:\ORBITA\LOG\", msgLog, msgTitulo)
             _log = Nothing
         End Try
@@ -122,14 +122,14 @@ Partial Public Class Sinc
                         Dim versao_Bubble As String = ""
                         If versaoTeste = True Then versao_Bubble = "version-test"
 
-                        Dim options2 As New RestClientOptions("https://app.orbita.example/") With {
+                        Dim options2 As New RestClientOptions(My.Settings.Url_app_orbita) With {
                          .MaxTimeout = -1
                         }
                         Dim userClient As New RestClient(options2)
 
 
-                        Dim postUserRequest As New RestRequest("https://app.orbita.example/" & versao_Bubble & "/api/1.1/obj/pessoas/" & idPessoa, Method.Patch)
-                        postUserRequest.AddHeader("Authorization", "Bearer YOUR_API_TOKEN")
+                        Dim postUserRequest As New RestRequest(My.Settings.Url_app_orbita & versao_Bubble & "/api/1.1/obj/pessoas/" & idPessoa, Method.Patch)
+                        postUserRequest.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken)
                         postUserRequest.AlwaysMultipartFormData = True
                         Try
                             Dim data As String = oDadosAtualizar("ultima_negociacao").ToString
@@ -173,7 +173,7 @@ Partial Public Class Sinc
                         End Try
 
                         Try
-                            postUserRequest.AddParameter("endereco", oDadosAtualizar("endereco"), True)
+                            postUserRequest.AddParameter("endereco", oDadosAtualizar("endereco").ToString, True)
                         Catch ex As Exception
                         End Try
 
@@ -239,7 +239,7 @@ Partial Public Class Sinc
 
             Wait.BLL.Wait.Close()
             Dim msgTitulo As String = "Erros AtualizarPessoa SINC"
-            msgLog = "Erro no processo " & vbNewLine & Me.strResponse & vbNewLine & vbNewLine & ex.Message & vbNewLine & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(Date.Now, DateFormat.GeneralDate)
+            msgLog = "Erro no processo " & vbNewLine & Me.strResponse & vbNewLine & vbNewLine & ex.Message & vbNewLine & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(Date.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
             _log.Log("C:\ORBITA\LOG\", msgLog, msgTitulo)
             _log = Nothing
         End Try

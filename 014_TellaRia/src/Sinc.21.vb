@@ -48,12 +48,12 @@ Partial Public Class Sinc
                     If versaoTeste Then
                         tipoAmbiente = "version-test"
                     End If
-                    Dim options = New RestClientOptions("https://app.erp-cloud.example/") With {
+                    Dim options = New RestClientOptions(My.Settings.Url_app_erp_cloud) With {
               .MaxTimeout = -1
             }
                     Dim client = New RestClient(options)
-                    Dim request = New RestRequest("https://app.erp-cloud.example/" & tipoAmbiente & "/api/1.1/obj/plano_de_contas/" & id, Method.Patch)
-                    request.AddHeader("Authorization", "Bearer YOUR_API_TOKEN")
+                    Dim request = New RestRequest(My.Settings.Url_app_erp_cloud & tipoAmbiente & "/api/1.1/obj/plano_de_contas/" & id, Method.Patch)
+                    request.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken)
                     request.AlwaysMultipartFormData = True
 
                     Try
@@ -83,7 +83,7 @@ Partial Public Class Sinc
             _log = New Key.LOG.KeyLog
             Wait.BLL.Wait.Close()
             Dim tipoLog As String = "Erros AtualizarPlanodeContas SINC"
-            msgLog = "Erro no processo " & Chr(13) & Chr(10) & strResponse & Chr(13) & Chr(10) & Chr(13) & Chr(10) & ex.Message & Chr(13) & Chr(10) & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(Date.Now, DateFormat.GeneralDate)
+            msgLog = "Erro no processo " & Chr(13) & Chr(10) & strResponse & Chr(13) & Chr(10) & Chr(13) & Chr(10) & ex.Message & Chr(13) & Chr(10) & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(Date.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
             _log.Log("C:\JOIN\LOG\", msgLog, tipoLog)
             _log = Nothing
         End Try

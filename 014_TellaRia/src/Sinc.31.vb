@@ -30,12 +30,12 @@ Partial Public Class Sinc
             If versaoTeste = True Then
                 versaoUrl = "version-test/"
             End If
-            Dim options = New RestClientOptions("https://app.cloudvendor.example/") With {
+            Dim options = New RestClientOptions(My.Settings.Url_app_cloudvendor) With {
                           .MaxTimeout = -1
                           }
             Dim client = New RestClient(options)
-            Dim request = New RestRequest("https://app.cloudvendor.example/" & versaoUrl & "api/1.1/obj/produto/bulk", Method.Post)
-            request.AddHeader("Authorization", "Bearer YOUR_API_TOKEN")
+            Dim request = New RestRequest(My.Settings.Url_app_cloudvendor & versaoUrl & "api/1.1/obj/produto/bulk", Method.Post)
+            request.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken)
             request.AddHeader("Content-Type", "text/plain")
 
             request.AddParameter("text/plain", JsonConvert.SerializeObject(bodystr).Replace("[", "").Replace("]", "").Replace("},{", "}" & vbNewLine & "{"), ParameterType.RequestBody)
@@ -63,7 +63,7 @@ Partial Public Class Sinc
             _log = New KeyLog()
             Wait.BLL.Wait.Close()
             Dim origemLogErro = "Erros Adiciona_Produtos_BULK SINC"
-            msgLog = "Erro no processo " & vbNewLine & strResponse & vbNewLine & vbNewLine & ex.Message & vbNewLine & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(DateTime.Now, DateFormat.GeneralDate)
+            msgLog = "Erro no processo " & vbNewLine & strResponse & vbNewLine & vbNewLine & ex.Message & vbNewLine & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(DateTime.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
             _log.Log("C:\SISTEMA\LOG\", msgLog, origemLogErro)
             _log = Nothing
         End Try
@@ -90,12 +90,12 @@ Partial Public Class Sinc
             If versaoTeste = True Then
                 versaoUrl = "version-test/"
             End If
-            Dim options = New RestClientOptions("https://app.cloudvendor.example/") With {
+            Dim options = New RestClientOptions(My.Settings.Url_app_cloudvendor) With {
                           .MaxTimeout = -1
                           }
             Dim client = New RestClient(options)
-            Dim request = New RestRequest("https://app.cloudvendor.example/" & versaoUrl & "api/1.1/obj/areceber_erp/bulk", Method.Post)
-            request.AddHeader("Authorization", "Bearer YOUR_API_TOKEN")
+            Dim request = New RestRequest(My.Settings.Url_app_cloudvendor & versaoUrl & "api/1.1/obj/areceber_erp/bulk", Method.Post)
+            request.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken)
             request.AddHeader("Content-Type", "text/plain")
 
             request.AddParameter("text/plain", JsonConvert.SerializeObject(bodystr).Replace("[", "").Replace("]", "").Replace("},{", "}" & vbNewLine & "{"), ParameterType.RequestBody)
@@ -123,7 +123,7 @@ Partial Public Class Sinc
             _log = New KeyLog()
             Wait.BLL.Wait.Close()
             Dim origemLogErro = "Erros Adiciona_AReceber_BULK SINC"
-            msgLog = "Erro no processo " & vbNewLine & strResponse & vbNewLine & vbNewLine & ex.Message & vbNewLine & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(DateTime.Now, DateFormat.GeneralDate)
+            msgLog = "Erro no processo " & vbNewLine & strResponse & vbNewLine & vbNewLine & ex.Message & vbNewLine & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(DateTime.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
             _log.Log("C:\SISTEMA\LOG\", msgLog, origemLogErro)
             _log = Nothing
         End Try
@@ -152,12 +152,12 @@ Partial Public Class Sinc
             If versaoTeste = True Then
                 versaoUrl = "version-test/"
             End If
-            Dim options = New RestClientOptions("https://app.cloudvendor.example/") With {
+            Dim options = New RestClientOptions(My.Settings.Url_app_cloudvendor) With {
                           .MaxTimeout = -1
                           }
             Dim client = New RestClient(options)
-            Dim request = New RestRequest("https://app.cloudvendor.example/" & versaoUrl & "api/1.1/obj/recebidas_erp/bulk", Method.Post)
-            request.AddHeader("Authorization", "Bearer YOUR_API_TOKEN")
+            Dim request = New RestRequest(My.Settings.Url_app_cloudvendor & versaoUrl & "api/1.1/obj/recebidas_erp/bulk", Method.Post)
+            request.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken)
             request.AddHeader("Content-Type", "text/plain")
 
             request.AddParameter("text/plain", JsonConvert.SerializeObject(bodystr).Replace("[", "").Replace("]", "").Replace("},{", "}" & vbNewLine & "{"), ParameterType.RequestBody)
@@ -185,7 +185,7 @@ Partial Public Class Sinc
             _log = New KeyLog()
             Wait.BLL.Wait.Close()
             Dim origemLogErro = "Erros Adiciona_Recebidas_BULK SINC"
-            msgLog = "Erro no processo " & vbNewLine & strResponse & vbNewLine & vbNewLine & ex.Message & vbNewLine & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(DateTime.Now, DateFormat.GeneralDate)
+            msgLog = "Erro no processo " & vbNewLine & strResponse & vbNewLine & vbNewLine & ex.Message & vbNewLine & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(DateTime.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
             _log.Log("C:\SISTEMA\LOG\", msgLog, origemLogErro)
             _log = Nothing
         End Try

@@ -123,13 +123,13 @@ Partial Public Class Sinc
                         Versao = "version-test"
                     End If
 
-                    Dim options = New RestClientOptions("https://app.example/") With {
+                    Dim options = New RestClientOptions(My.Settings.Url_app) With {
                        .MaxTimeout = -1
                    }
                     Dim client = New RestClient(options)
-                    Dim request = New RestRequest("https://app.example/" & Versao & "/api/1.1/obj/areceber_erp/" & os_Bubble, Method.Patch)
+                    Dim request = New RestRequest(My.Settings.Url_app & Versao & "/api/1.1/obj/areceber_erp/" & os_Bubble, Method.Patch)
 
-                    request.AddHeader("Authorization", "Bearer YOUR_API_KEY")
+                    request.AddHeader("Authorization", "Bearer " & My.Settings.ApiKey)
                     request.AlwaysMultipartFormData = True
 
                     Try
@@ -201,7 +201,7 @@ Partial Public Class Sinc
 
                     Try
 
-                        request.AddParameter("id_areceber", ddr("id_areceber"), True)
+                        request.AddParameter("id_areceber", ddr("id_areceber").ToString(), True)
 
                     Catch ex As Exception
                     End Try
@@ -233,14 +233,14 @@ Partial Public Class Sinc
                     End Try
                     Try
 
-                        request.AddParameter("sinc_no_servidor", ddr("sinc_no_servidor"), True)
+                        request.AddParameter("sinc_no_servidor", ddr("sinc_no_servidor").ToString(), True)
 
                     Catch ex As Exception
                     End Try
 
                     Try
 
-                        request.AddParameter("sinc", ddr("sinc"), True)
+                        request.AddParameter("sinc", ddr("sinc").ToString(), True)
 
                     Catch ex As Exception
                     End Try
@@ -261,7 +261,7 @@ novaTratativa:
 
 
             Dim Titulo As String = "Erros AtualizarContasAReceber SINC"
-            msgLog = "Erro no processo " & vbCrLf & strResponse & vbCrLf & vbCrLf & ex.Message & vbCrLf & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(System.DateTime.Now, DateFormat.GeneralDate)
+            msgLog = "Erro no processo " & vbCrLf & strResponse & vbCrLf & vbCrLf & ex.Message & vbCrLf & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(System.DateTime.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
             _log.Log("C:\SINCAPP\LOG\", msgLog, Titulo)
 
             _log = Nothing
