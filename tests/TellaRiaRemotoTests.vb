@@ -15,7 +15,7 @@ Imports Xunit
 ''' Supabase (127.0.0.1:18080) and stubs/SmtpSink (127.0.0.1:18025, mail written to /tmp/stubs-smtp);
 ''' the STUB_* variables of start.sh change them. The part's settings are pointed at them here.
 ''' </summary>
-<Collection("TellaRia")>
+<Collection("BancoLocal")>
 Public Class TellaRiaRemotoTests
 
     Shared Function Env(nome As String, padrao As String) As String
@@ -64,14 +64,10 @@ Public Class TellaRiaRemotoTests
         End Using
     End Function
 
-    ''' <summary>Runs Jet SQL on the local database, as the program does.</summary>
     Shared Function Local(sql As String) As DataTable
-        Using con As New OleDbConnection(StringDeConecao.LinhaDeConexao.Linha), cmd As New OleDbCommand(sql, con), da As New OleDbDataAdapter(cmd)
-            con.Open()
-            Dim dt As New DataTable
-            da.Fill(dt)
-            Return dt
-        End Using
+        If sql.StartsWith("SELECT") Then Return Loguin.DAL.ComandoSimples.Consultar(sql)
+        Loguin.DAL.ComandoSimples.Executar(sql)
+        Return Nothing
     End Function
 
     ''' <summary>Creates an object in the app stand-in, as the app would, and returns its id.</summary>
