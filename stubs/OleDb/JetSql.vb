@@ -1,8 +1,10 @@
 ' Part of the stand-in for System.Data.OleDb: translates the Jet SQL that the code uses into SQLite's.
-' Dates are kept as text 'yyyy-MM-dd HH:mm:ss', which SQLite compares in date order and gives back
-' as DateTime from DATETIME columns.
+' Dates are kept as text 'yyyy-MM-dd HH:mm:ss' (the form in which SQLite's provider binds a Date),
+' which SQLite compares in date order and gives back as DateTime from DATETIME columns.
 Friend Module JetSql
     Private _registrado As Boolean
+    Private ReadOnly Trocas As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase) From {
+        {"[", "("}, {"].", ")"}, {";", ""}, {"now", "Now()"}, {"left", "JetLeft"}}
 
     ''' <summary>Makes the Jet functions (JetFuncoes) known to SQLite once, before the first connection opens.</summary>
     Friend Sub RegistrarFuncoes()
@@ -16,7 +18,7 @@ Friend Module JetSql
     ''' <summary>The statement in SQLite's dialect; each ? or @name marker becomes @p0, @p1… by position.</summary>
     Friend Function Traduzir(sql As String) As String
         Dim n = 0
-        Dim s = Regex.Replace(sql, "(\+\s*)?'(?:[^']|'')*'(\s*\+)?|#[^#]+#|\?|@\w+|\bnow\b(?!\s*\()|\[(\w+)\.(\w+)\]|\[(?=\s*SELECT\b)|\]\.(?=\s*AS\b)|;",
+        Dim s = Regex.Replace(sql, "(\+\s*)?'(?:[^']|'')*'(\s*\+)?|#[^#]+#|\?|@\w+|\bnow\b(?!\s*\()|\bleft(?=\s*\()|\[(\w+)\.(\w+)\]|\[(?=\s*SELECT\b)|\]\.(?=\s*AS\b)|;",
             Function(m)
                 Dim v = m.Value
                 If v.StartsWith("'") OrElse v.StartsWith("+") Then Return Regex.Replace(v, "^\+|\+$", "||") ' Jet joins text with +
@@ -26,7 +28,7 @@ Friend Module JetSql
                     Return "@p" & (n - 1)
                 End If
                 If m.Groups(3).Success Then Return "[" & m.Groups(3).Value & "].[" & m.Groups(4).Value & "]"
-                Return If(v = "[", "(", If(v = "].", ")", If(v = ";", "", "Now()")))
+                Return Trocas(v)
             End Function, RegexOptions.IgnoreCase).Trim()
 
         ' UPDATE (SELECT TOP n … FROM t …) AS a SET a.x = … changes the rows that the query picks.
@@ -35,10 +37,34 @@ Friend Module JetSql
         ' SQLite's SET takes the column without its table.
         If s.StartsWith("UPDATE", StringComparison.OrdinalIgnoreCase) Then s = Regex.Replace(s, "(\bSET\s+|,\s*)\w+\.(\w+\s*=[^=])", "$1$2", RegexOptions.IgnoreCase)
 
+        s = Apelidos(s)
         Dim top = Regex.Match(s, "^SELECT\s+(DISTINCT\s+)?TOP\s+(\d+)\s", RegexOptions.IgnoreCase)
         If top.Success Then s = "SELECT " & top.Groups(1).Value & s.Substring(top.Length) & " LIMIT " & top.Groups(2).Value
         If Regex.IsMatch(s, "^(CREATE|ALTER)\s+TABLE\b", RegexOptions.IgnoreCase) Then s = Ddl(s)
         Return s
+    End Function
+
+    ''' <summary>Jet lets a column of a SELECT list use the name of an earlier one; SQLite needs its expression.</summary>
+    Private Function Apelidos(s As String) As String
+        Return Regex.Replace(s, "\bSELECT\b(.*?)\bFROM\b",
+            Function(m)
+                Dim itens As New List(Of String), lista = m.Groups(1).Value, nivel = 0, inicio = 0
+                For i = 0 To lista.Length - 1
+                    nivel += If(lista(i) = "("c, 1, If(lista(i) = ")"c, -1, 0))
+                    If lista(i) = ","c AndAlso nivel = 0 Then
+                        itens.Add(lista.Substring(inicio, i - inicio))
+                        inicio = i + 1
+                    End If
+                Next
+                itens.Add(lista.Substring(inicio))
+                For i = 1 To itens.Count - 1
+                    For j = 0 To i - 1
+                        Dim a = Regex.Match(itens(j), "^(.*)\bAS\s+(\w+)\s*$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
+                        If a.Success Then itens(i) = Regex.Replace(itens(i), "(?<![.\w])" & a.Groups(2).Value & "\b(?!\s*$)", "(" & a.Groups(1).Value & ")", RegexOptions.IgnoreCase)
+                    Next
+                Next
+                Return "SELECT" & String.Join(",", itens) & "FROM"
+            End Function, RegexOptions.IgnoreCase Or RegexOptions.Singleline)
     End Function
 
     ''' <summary>Jet's column types and ALTER TABLE forms in SQLite's terms.</summary>
@@ -53,13 +79,6 @@ Friend Module JetSql
         s = Regex.Replace(s, "\b(YESNO|BIT)\b", "BOOLEAN DEFAULT 0", RegexOptions.IgnoreCase)
         ' Jet compares text without regard to case.
         Return Regex.Replace(s, "\b(?:TEXT|MEMO)\b(\s*\(\s*\d+\s*\))?", "TEXT$1 COLLATE NOCASE", RegexOptions.IgnoreCase)
-    End Function
-
-    ''' <summary>A parameter's value as SQLite stores it.</summary>
-    Friend Function Valor(v As Object) As Object
-        If v Is Nothing Then Return DBNull.Value
-        If TypeOf v Is Date Then Return Texto(CDate(v))
-        Return v
     End Function
 
     Friend Function Texto(d As Date) As String
