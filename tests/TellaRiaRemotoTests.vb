@@ -15,7 +15,6 @@ Imports Xunit
 ''' Supabase (127.0.0.1:18080) and stubs/SmtpSink (127.0.0.1:18025, mail written to /tmp/stubs-smtp);
 ''' the STUB_* variables of start.sh change them. The part's settings are pointed at them here.
 ''' </summary>
-<Collection("BancoLocal")>
 Public Class TellaRiaRemotoTests
 
     Shared Function Env(nome As String, padrao As String) As String
@@ -228,70 +227,73 @@ Public Class TellaRiaRemotoTests
 
     <Fact>
     Async Function SincronismoPesadoEnviaImportaEBaixa() As Task
-        BancoTemp.Novo()
-        Await sinc.CriarCamposSincNasTabelas()
-        Local("INSERT INTO PRODUTO (CProd, NProd, Fisico, Fiscal, NCM, Original, [Lock], Venda, Ref, NHabil, SINC) VALUES (1, 'PARAFUSO', 10, 10, '7318', 'P1', False, 2.5, 'R1', False, False)")
-        Local("INSERT INTO CX_CONTA (CConta, NConta, Natu, SINC) VALUES (1, 'VENDAS', 'C', False)")
-        Local("INSERT INTO CLIFOR (CCliFor, NCliFor, Fant, CGC, CPF, SINC) VALUES (1, 'ANA', 'ANA', '" & cnpj & "', '', False)")
-        For Each doc In {"V1", "V2"}
-            Local("INSERT INTO ARECEBER (CCliFor, NCliFor, CConta, Doc, TDoc, Forma, DEmis, DMov, DVenc, Valor, Saldo, SINC) VALUES (1, 'ANA', 1, '" & doc & "', 'BOL', 160, #06/01/2030#, #06/01/2030#, #06/30/2030#, 100, 100, False)")
-        Next
-        Dim v1 = Local("SELECT ID FROM ARECEBER WHERE Doc = 'V1'").Rows(0)("ID")
-        Mysql("INSERT INTO sinc_areceber_baixa (empresa, id_bubble, id_areceber, forma_rec, data, valor, `desc`, juros) VALUES (@p0, 'baixa1', @p1, 'CAIXA', NOW(), 100, 0, 0)", empresa, v1)
-        NoApp("pessoas", New With {.empresa = empresa, .sinc_no_servidor = True, .nclifor = "BIA", .fant = "BIA", .cpf_cnpj = "", .cidade = "", .uf = "", .bairro = "", .endereco = ""})
-        NoApp("areceber_erp", New With {.empresa = empresa, .sinc_no_servidor = True, .codigo_cliente = 1, .codigo_contagerencial = 1, .nome_cliente = "ANA", .documento = "APP1",
-            .tipo_doc = "BOL", .saldo = "50", .emissao = "06/01/2030", .vencimento = "06/30/2030", .descricao_contagerencial = "VENDAS", .observacao = ""})
-        sinc.DadosEmpresaLogada = New Key_Empresa With {.CGC = cnpj}
-        sinc.sinc_vendas = True : sinc.sinc_pessoas = True : sinc.sinc_receber_recebidas = True : sinc.sinc_pagar_pagas = True
-        sinc.sngCliforCX = "1" : sinc.idCliforPadrao = 1 : sinc.nomePessoaPadrao = "EMPRESA"
+        Using banco As New BancoDeTeste
+            Await sinc.CriarCamposSincNasTabelas()
+            Local("INSERT INTO PRODUTO (CProd, NProd, Fisico, Fiscal, NCM, Original, [Lock], Venda, Ref, NHabil, SINC) VALUES (1, 'PARAFUSO', 10, 10, '7318', 'P1', False, 2.5, 'R1', False, False)")
+            Local("INSERT INTO CX_CONTA (CConta, NConta, Natu, SINC) VALUES (1, 'VENDAS', 'C', False)")
+            Local("INSERT INTO CLIFOR (CCliFor, NCliFor, Fant, CGC, CPF, SINC) VALUES (1, 'ANA', 'ANA', '" & cnpj & "', '', False)")
+            For Each doc In {"V1", "V2"}
+                Local("INSERT INTO ARECEBER (CCliFor, NCliFor, CConta, Doc, TDoc, Forma, DEmis, DMov, DVenc, Valor, Saldo, SINC) VALUES (1, 'ANA', 1, '" & doc & "', 'BOL', 160, #06/01/2030#, #06/01/2030#, #06/30/2030#, 100, 100, False)")
+            Next
+            Dim v1 = Local("SELECT ID FROM ARECEBER WHERE Doc = 'V1'").Rows(0)("ID")
+            Mysql("INSERT INTO sinc_areceber_baixa (empresa, id_bubble, id_areceber, forma_rec, data, valor, `desc`, juros) VALUES (@p0, 'baixa1', @p1, 'CAIXA', NOW(), 100, 0, 0)", empresa, v1)
+            NoApp("pessoas", New With {.empresa = empresa, .sinc_no_servidor = True, .nclifor = "BIA", .fant = "BIA", .cpf_cnpj = "", .cidade = "", .uf = "", .bairro = "", .endereco = ""})
+            NoApp("areceber_erp", New With {.empresa = empresa, .sinc_no_servidor = True, .codigo_cliente = 1, .codigo_contagerencial = 1, .nome_cliente = "ANA", .documento = "APP1",
+                .tipo_doc = "BOL", .saldo = "50", .emissao = "06/01/2030", .vencimento = "06/30/2030", .descricao_contagerencial = "VENDAS", .observacao = ""})
+            sinc.DadosEmpresaLogada = New Key_Empresa With {.CGC = cnpj}
+            sinc.sinc_vendas = True : sinc.sinc_pessoas = True : sinc.sinc_receber_recebidas = True : sinc.sinc_pagar_pagas = True
+            sinc.sngCliforCX = "1" : sinc.idCliforPadrao = 1 : sinc.nomePessoaPadrao = "EMPRESA"
 
-        Assert.True(Await sinc.SincronismoPesado())
+            Assert.True(Await sinc.SincronismoPesado())
 
-        Assert.Equal(1, Mysql("SELECT * FROM produto WHERE empresa = @p0", cnpj).Rows.Count)
-        Assert.Equal(1, Mysql("SELECT * FROM plano_de_contas WHERE empresa = @p0", cnpj).Rows.Count)
-        Assert.Equal(1, Mysql("SELECT * FROM pessoas WHERE empresa = @p0", cnpj).Rows.Count)
-        Assert.Equal(0, Local("SELECT * FROM PRODUTO WHERE SINC = False").Rows.Count)
-        Assert.Contains(DoApp("areceber_erp"), Function(o) o("documento").ToString = "V2")
-        Assert.Equal(1, Local("SELECT * FROM CLIFOR WHERE NCliFor = 'BIA'").Rows.Count)
-        Assert.Equal(1, Local("SELECT * FROM ARECEBER WHERE Doc = 'APP1'").Rows.Count)
-        Assert.Equal(0, Local("SELECT * FROM ARECEBER WHERE Doc = 'V1'").Rows.Count)
-        Assert.Equal(1, Local("SELECT * FROM CX_RECEBIDAS WHERE Doc = 'V1'").Rows.Count)
-        Assert.True(Espera(Function() Mysql("SELECT * FROM sinc_areceber_baixa WHERE empresa = @p0", empresa).Rows.Count = 0))
+            Assert.Equal(1, Mysql("SELECT * FROM produto WHERE empresa = @p0", cnpj).Rows.Count)
+            Assert.Equal(1, Mysql("SELECT * FROM plano_de_contas WHERE empresa = @p0", cnpj).Rows.Count)
+            Assert.Equal(1, Mysql("SELECT * FROM pessoas WHERE empresa = @p0", cnpj).Rows.Count)
+            Assert.Equal(0, Local("SELECT CProd FROM PRODUTO WHERE SINC = False").Rows.Count)
+            Assert.Contains(DoApp("areceber_erp"), Function(o) o("documento").ToString = "V2")
+            Assert.Equal(1, Local("SELECT CCliFor FROM CLIFOR WHERE NCliFor = 'BIA'").Rows.Count)
+            Assert.Equal(1, Local("SELECT ID FROM ARECEBER WHERE Doc = 'APP1'").Rows.Count)
+            Assert.Equal(0, Local("SELECT ID FROM ARECEBER WHERE Doc = 'V1'").Rows.Count)
+            Assert.Equal(1, Local("SELECT ID FROM CX_RECEBIDAS WHERE Doc = 'V1'").Rows.Count)
+            Assert.True(Espera(Function() Mysql("SELECT * FROM sinc_areceber_baixa WHERE empresa = @p0", empresa).Rows.Count = 0))
+        End Using
     End Function
 
     <Fact>
     Async Function SaldosSobemParaOApp() As Task
-        BancoTemp.Novo()
-        Await sinc.CriarCamposSincNasTabelas()
-        Local("INSERT INTO Bco (CBco, NBco, CCor, digCC) VALUES (1, 'BANCO', '1234', '5')")
-        Local("INSERT INTO CX_BANCO (CBco, Doc, DMov, DEmis, DVenc, DComp, Natu, Credito, Debito, Valor, Desab) VALUES (1, 'D1', #06/01/2024#, #06/01/2024#, #06/01/2024#, #06/01/2024#, 'C', 80, 0, 80, False)")
-        Dim conta = NoApp("contas", New With {.empresa = empresa, .conta = "1234-5"})
-        sinc.DadosEmpresaLogada = New Key_Empresa With {.CGC = cnpj}
-        sinc.sinc_pagar_pagas = True
+        Using banco As New BancoDeTeste
+            Await sinc.CriarCamposSincNasTabelas()
+            Local("INSERT INTO Bco (CBco, NBco, CCor, digCC) VALUES (1, 'BANCO', '1234', '5')")
+            Local("INSERT INTO CX_BANCO (CBco, Doc, DMov, DEmis, DVenc, DComp, Natu, Credito, Debito, Valor, Desab) VALUES (1, 'D1', #06/01/2024#, #06/01/2024#, #06/01/2024#, #06/01/2024#, 'C', 80, 0, 80, False)")
+            Dim conta = NoApp("contas", New With {.empresa = empresa, .conta = "1234-5"})
+            sinc.DadosEmpresaLogada = New Key_Empresa With {.CGC = cnpj}
+            sinc.sinc_pagar_pagas = True
 
-        Assert.True(Await sinc.SincronismoPesado())
+            Assert.True(Await sinc.SincronismoPesado())
 
-        Assert.True(Espera(Function() DoApp("saldos").Count = 1 AndAlso Objeto("contas", conta)("saldo_conciliado") IsNot Nothing))
-        Assert.Equal(80.0, CDbl(Objeto("contas", conta)("saldo_conciliado").ToString), 2)
+            Assert.True(Espera(Function() DoApp("saldos").Count = 1 AndAlso Objeto("contas", conta)("saldo_conciliado") IsNot Nothing))
+            Assert.Equal(80.0, CDbl(Objeto("contas", conta)("saldo_conciliado").ToString), 2)
+        End Using
     End Function
 
     <Fact>
     Async Function CobrancaDoFornecedorBloqueiaClienteComPix() As Task
-        BancoTemp.Novo()
-        Local("INSERT INTO CLIFOR (CCliFor, NCliFor, Fant, CGC, CPF, fone1, email) VALUES (5, 'LOJA ATRASADA', 'LOJA', '" & cnpj & "', '', '6533334444', 'loja@cliente.example')")
-        Local("INSERT INTO ARECEBER (CCliFor, NCliFor, CConta, Doc, DEmis, DMov, DVenc, Valor, Saldo) VALUES (5, 'LOJA ATRASADA', 1, 'M1', Now(), Now(), #" & Today.AddDays(-10).ToString("MM\/dd\/yyyy") & "#, 200, 200)")
-        sinc.DadosEmpresaLogada = New Key_Empresa With {.CGC = Fornecedor, .NEmpr = "NORTEVALE SOFTWARE", .Cid = "CUIABA"}
-        Sinc.pix = "cobranca@nortevale.example"
+        Using banco As New BancoDeTeste
+            Local("INSERT INTO CLIFOR (CCliFor, NCliFor, Fant, CGC, CPF, fone1, email) VALUES (5, 'LOJA ATRASADA', 'LOJA', '" & cnpj & "', '', '6533334444', 'loja@cliente.example')")
+            Local("INSERT INTO ARECEBER (CCliFor, NCliFor, CConta, Doc, DEmis, DMov, DVenc, Valor, Saldo) VALUES (5, 'LOJA ATRASADA', 1, 'M1', Now(), Now(), #" & Today.AddDays(-10).ToString("MM\/dd\/yyyy") & "#, 200, 200)")
+            sinc.DadosEmpresaLogada = New Key_Empresa With {.CGC = Fornecedor, .NEmpr = "NORTEVALE SOFTWARE", .Cid = "CUIABA"}
+            Sinc.pix = "cobranca@nortevale.example"
 
-        Assert.True(Await sinc.Atualiza_Cliente_PeloContasAReceberdoJOIN_Async(False))
+            Assert.True(Await sinc.Atualiza_Cliente_PeloContasAReceberdoJOIN_Async(False))
 
-        Assert.Equal(1, Mysql("SELECT * FROM empresa_cliente WHERE cnpj_cpf_cliente = @p0", Fornecedor).Rows.Count)
-        Dim cliente = Mysql("SELECT * FROM empresa_cliente WHERE cnpj_cpf_cliente = @p0", cnpj).Rows(0)
-        Assert.Equal("Bloqueada", cliente("status"))
-        Assert.False(CBool(cliente("ativa")))
-        Assert.Equal(1, CInt(cliente("contavencidas")))
-        Assert.StartsWith("00020126", cliente("qrcode_pix").ToString)
-        Assert.Contains("0126cobranca@nortevale.example5204000053039865406200.00", cliente("qrcode_pix").ToString)
+            Assert.Equal(1, Mysql("SELECT * FROM empresa_cliente WHERE cnpj_cpf_cliente = @p0", Fornecedor).Rows.Count)
+            Dim cliente = Mysql("SELECT * FROM empresa_cliente WHERE cnpj_cpf_cliente = @p0", cnpj).Rows(0)
+            Assert.Equal("Bloqueada", cliente("status"))
+            Assert.False(CBool(cliente("ativa")))
+            Assert.Equal(1, CInt(cliente("contavencidas")))
+            Assert.StartsWith("00020126", cliente("qrcode_pix").ToString)
+            Assert.Contains("0126cobranca@nortevale.example5204000053039865406200.00", cliente("qrcode_pix").ToString)
+        End Using
     End Function
 
     <Fact>

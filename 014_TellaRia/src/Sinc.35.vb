@@ -78,7 +78,7 @@ Partial Public Class Sinc
                     '###################################################################################################################################################################################################
 
                     Try
-                        Dim ConexaoComServidorMysql As New MySqlConnection("server=" & ipservidorMYSQL & ";Port=" & portansql & ";Database=" & nomeBancodeDados & ";Uid=" & usuarioBancodeDados & ";Pwd=" & senhaBancodeDados & ";AllowUserVariables=True;connection timeout=" & tempoparaEsperarConexaoMysql)
+                        Dim ConexaoComServidorMysql As New MySqlConnection("server=" & ipservidorMYSQL & ";Port=" & portansql & ";Database=" & nomeBancodeDados & ";Uid=" & usuarioBancodeDados & ";Pwd=" & senhaBancodeDados & ";AllowUserVariables=True;AllowLoadLocalInfile=True;connection timeout=" & tempoparaEsperarConexaoMysql)
                         Try
                             Await ConexaoComServidorMysql.OpenAsync
 
@@ -154,7 +154,7 @@ Partial Public Class Sinc
                 If CarregaPlanodeContas.Rows.Count > 0 Then
 
                     Try
-                        Dim ConexaoComServidorMysql As New MySqlConnection("server=" & ipservidorMYSQL & ";Port=" & portansql & ";Database=" & nomeBancodeDados & ";Uid=" & usuarioBancodeDados & ";Pwd=" & senhaBancodeDados & ";AllowUserVariables=True;connection timeout=" & tempoparaEsperarConexaoMysql)
+                        Dim ConexaoComServidorMysql As New MySqlConnection("server=" & ipservidorMYSQL & ";Port=" & portansql & ";Database=" & nomeBancodeDados & ";Uid=" & usuarioBancodeDados & ";Pwd=" & senhaBancodeDados & ";AllowUserVariables=True;AllowLoadLocalInfile=True;connection timeout=" & tempoparaEsperarConexaoMysql)
                         Try
                             Await ConexaoComServidorMysql.OpenAsync
 
@@ -267,7 +267,7 @@ incluirCLI_LOCAL:
                     '###################################################################################################################################################################################################
 
                     Try
-                        Dim ConexaoComServidorMysql As New MySqlConnection("server=" & ipservidorMYSQL & ";Port=" & portansql & ";Database=" & nomeBancodeDados & ";Uid=" & usuarioBancodeDados & ";Pwd=" & senhaBancodeDados & ";AllowUserVariables=True;connection timeout=" & tempoparaEsperarConexaoMysql)
+                        Dim ConexaoComServidorMysql As New MySqlConnection("server=" & ipservidorMYSQL & ";Port=" & portansql & ";Database=" & nomeBancodeDados & ";Uid=" & usuarioBancodeDados & ";Pwd=" & senhaBancodeDados & ";AllowUserVariables=True;AllowLoadLocalInfile=True;connection timeout=" & tempoparaEsperarConexaoMysql)
 
 
                         Try
