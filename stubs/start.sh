@@ -20,7 +20,9 @@ SENHA=${STUB_MYSQL_PASSWORD:-sinc}
 parar() {
   for nome in app_api smtp_sink mariadb; do
     if [ -f "$RUN/$nome.pid" ]; then
-      kill "$(cat "$RUN/$nome.pid")" 2>/dev/null || true
+      pid=$(cat "$RUN/$nome.pid")
+      kill "$pid" 2>/dev/null || true
+      for _ in $(seq 1 300); do kill -0 "$pid" 2>/dev/null || break; sleep 0.1; done
       rm -f "$RUN/$nome.pid"
     fi
   done

@@ -45,6 +45,7 @@ Public Class TellaRiaRemotoTests
         sinc.temInternet = True
         sinc.oIDdaEmpresaBubble = empresa
         sinc.usuario = New Key_Usuario With {.CUsuario = 1, .NUsuario = "TESTE", .CCLifor = 1}
+        sinc.sngCliforCX = "1" : sinc.idCliforPadrao = 1 : sinc.nomePessoaPadrao = "EMPRESA"
     End Sub
 
 #Region "Ajudantes"
@@ -240,9 +241,11 @@ Public Class TellaRiaRemotoTests
             NoApp("pessoas", New With {.empresa = empresa, .sinc_no_servidor = True, .nclifor = "BIA", .fant = "BIA", .cpf_cnpj = "", .cidade = "", .uf = "", .bairro = "", .endereco = ""})
             NoApp("areceber_erp", New With {.empresa = empresa, .sinc_no_servidor = True, .codigo_cliente = 1, .codigo_contagerencial = 1, .nome_cliente = "ANA", .documento = "APP1",
                 .tipo_doc = "BOL", .saldo = "50", .emissao = "06/01/2030", .vencimento = "06/30/2030", .descricao_contagerencial = "VENDAS", .observacao = ""})
+            Dim paga = NoApp("pagas_erp", New With {.empresa = empresa, .documento = "PG1", .codigo_cliente = "1", .nome_cliente = "ANA", .codigo_contagerencial = "1",
+                .tipo_doc = "DIN", .pagamento = "2030-06-01", .valor = 30, .vpago = 30, .aorigem2 = "", .ccusto = "0"})
+            Mysql("INSERT INTO sinc_lancar_pagas (empresa, id_bubble) VALUES (@p0, @p1)", empresa, paga)
             sinc.DadosEmpresaLogada = New Key_Empresa With {.CGC = cnpj}
             sinc.sinc_vendas = True : sinc.sinc_pessoas = True : sinc.sinc_receber_recebidas = True : sinc.sinc_pagar_pagas = True
-            sinc.sngCliforCX = "1" : sinc.idCliforPadrao = 1 : sinc.nomePessoaPadrao = "EMPRESA"
 
             Assert.True(Await sinc.SincronismoPesado())
 
@@ -256,6 +259,8 @@ Public Class TellaRiaRemotoTests
             Assert.Equal(0, Local("SELECT ID FROM ARECEBER WHERE Doc = 'V1'").Rows.Count)
             Assert.Equal(1, Local("SELECT ID FROM CX_RECEBIDAS WHERE Doc = 'V1'").Rows.Count)
             Assert.True(Espera(Function() Mysql("SELECT * FROM sinc_areceber_baixa WHERE empresa = @p0", empresa).Rows.Count = 0))
+            Assert.Equal(1, Local("SELECT ID FROM CX_PAGAS WHERE Doc = 'PG1'").Rows.Count)
+            Assert.Equal(0, Mysql("SELECT * FROM sinc_lancar_pagas WHERE empresa = @p0", empresa).Rows.Count)
         End Using
     End Function
 
@@ -266,6 +271,7 @@ Public Class TellaRiaRemotoTests
             Local("INSERT INTO Bco (CBco, NBco, CCor, digCC) VALUES (1, 'BANCO', '1234', '5')")
             Local("INSERT INTO CX_BANCO (CBco, Doc, DMov, DEmis, DVenc, DComp, Natu, Credito, Debito, Valor, Desab) VALUES (1, 'D1', #06/01/2024#, #06/01/2024#, #06/01/2024#, #06/01/2024#, 'C', 80, 0, 80, False)")
             Dim conta = NoApp("contas", New With {.empresa = empresa, .conta = "1234-5"})
+            Dim transferencia = NoApp("movimenta_saldo", New With {.empresa = empresa, .dtcpmp = "2024-06-03", .valor = "40", .conta_sair = "1234-5", .conta_entrar = ""})
             sinc.DadosEmpresaLogada = New Key_Empresa With {.CGC = cnpj}
             sinc.sinc_pagar_pagas = True
 
@@ -273,6 +279,8 @@ Public Class TellaRiaRemotoTests
 
             Assert.True(Espera(Function() DoApp("saldos").Count = 1 AndAlso Objeto("contas", conta)("saldo_conciliado") IsNot Nothing))
             Assert.Equal(80.0, CDbl(Objeto("contas", conta)("saldo_conciliado").ToString), 2)
+            Assert.True(Espera(Function() Objeto("movimenta_saldo", transferencia) Is Nothing))
+            Assert.Equal(40.0, CDbl(Local("SELECT Debito FROM CX_BANCO WHERE Natu = 'D' AND CBco = 1").Rows(0)("Debito")))
         End Using
     End Function
 

@@ -112,23 +112,21 @@ Partial Public Class Sinc
     ''' (Baixar_Contas_AReceber) and, when that ran to its end, clears the queue and the app's records
     ''' (Deletar_AreceberBubbleMysql). Returns the queue read. A server that can't be reached throws.
     ''' </summary>
-    Public Async Function ObterDadosMysqlAreceber_Async(empresa As String) As Task(Of Object)
-        Dim fila = Await ExecutaMysqlAsync("SELECT * FROM sinc_areceber_baixa WHERE empresa = @empresa ORDER BY id", "@empresa", empresa)
-        If fila.Rows.Count > 0 Then
-            chegouaoFimdoFluxo = False
-            Baixar_Contas_AReceber(fila)
-            If chegouaoFimdoFluxo Then Deletar_AreceberBubbleMysql(fila)
-        End If
-        Return fila
+    Public Function ObterDadosMysqlAreceber_Async(empresa As String) As Task(Of Object)
+        Return AplicaFilaDeBaixasAsync("sinc_areceber_baixa", empresa, AddressOf Baixar_Contas_AReceber, AddressOf Deletar_AreceberBubbleMysql)
     End Function
 
     ''' <summary>The same for the payable settlements queued from the app.</summary>
-    Public Async Function ObterDadosMysqlApagar_Async(empresa As String) As Task(Of Object)
-        Dim fila = Await ExecutaMysqlAsync("SELECT * FROM sinc_apagar_baixa WHERE empresa = @empresa ORDER BY id", "@empresa", empresa)
+    Public Function ObterDadosMysqlApagar_Async(empresa As String) As Task(Of Object)
+        Return AplicaFilaDeBaixasAsync("sinc_apagar_baixa", empresa, AddressOf Baixar_Contas_Apagar, AddressOf Deletar_ApagarBubbleMysql)
+    End Function
+
+    Private Async Function AplicaFilaDeBaixasAsync(tabela As String, empresa As String, baixar As Action(Of DataTable), limpar As Action(Of Object)) As Task(Of Object)
+        Dim fila = Await ExecutaMysqlAsync("SELECT * FROM " & tabela & " WHERE empresa = @empresa ORDER BY id", "@empresa", empresa)
         If fila.Rows.Count > 0 Then
             chegouaoFimdoFluxo = False
-            Baixar_Contas_Apagar(fila)
-            If chegouaoFimdoFluxo Then Deletar_ApagarBubbleMysql(fila)
+            baixar(fila)
+            If chegouaoFimdoFluxo Then limpar(fila)
         End If
         Return fila
     End Function
