@@ -21,8 +21,8 @@ CREATE TABLE IF NOT EXISTS pessoas (
 -- Settlements made in the app, waiting to be applied to the local receivables / payables.
 CREATE TABLE IF NOT EXISTS sinc_areceber_baixa (
   id INT AUTO_INCREMENT PRIMARY KEY, empresa VARCHAR(64), id_bubble VARCHAR(64), id_areceber INT,
-  forma_rec VARCHAR(60), data VARCHAR(30), valor DOUBLE, `desc` DOUBLE, juros DOUBLE,
-  conta VARCHAR(40), banco VARCHAR(60), dcomp VARCHAR(30), ccusto INT, ncusto VARCHAR(100)
+  forma_rec VARCHAR(60), data DATETIME, valor DOUBLE, `desc` DOUBLE, juros DOUBLE,
+  conta VARCHAR(40), banco VARCHAR(60), dcomp DATETIME, ccusto INT, ncusto VARCHAR(100)
 );
 
 CREATE TABLE IF NOT EXISTS sinc_apagar_baixa LIKE sinc_areceber_baixa;
