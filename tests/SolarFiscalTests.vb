@@ -8,6 +8,12 @@ Imports Loguin.DAL
 Imports Solar.Fiscal
 Imports Xunit
 
+' The e-mail case reads the shared database connection: this class runs alone.
+<CollectionDefinition("SolarFiscal", DisableParallelization:=True)>
+Public Class SolarFiscalColecao
+End Class
+
+<Collection("SolarFiscal")>
 Public Class SolarFiscalTests
 
     ' A caller of GerarXMLNF: it fills the person's row and the signer's ambiente, then asks for
