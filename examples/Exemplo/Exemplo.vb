@@ -32,10 +32,8 @@ Module Exemplo
         Console.WriteLine("Saída de estoque: doc {0}, {1} x {2}, total {3:N2}", movimento("Doc"), movimento("Quant"), movimento("NProd"), movimento("VTot"))
 
         Console.WriteLine("Financeiro do dia:")
-        For Each tabela As DataTable In New Financeiro.BLL.ObterFinanceirodoDiaBo().ObterFinanceiroDiaGraficos().Tables
-            For Each linha As DataRow In tabela.Rows
-                Console.WriteLine("  {0}: {1}", tabela.TableName, String.Join(", ", linha.ItemArray))
-            Next
+        For Each linha As DataRow In New Financeiro.BLL.ObterFinanceirodoDiaBo().ObterFinanceiroDiaGraficos().Tables(0).Rows
+            Console.WriteLine("  {0}: {1:N2}", linha("XValor"), If(IsDBNull(linha("Valor")), 0, linha("Valor")))
         Next
     End Sub
 End Module
