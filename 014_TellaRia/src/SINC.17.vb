@@ -60,11 +60,11 @@ Partial Public Class Sinc
                         raizVersao = "version-test"
                     End If
 
-                    Dim options = New RestClientOptions("https://app.erp-sync.example/")
+                    Dim options = New RestClientOptions(My.Settings.Url_app_erp_sync)
                     options.MaxTimeout = -1
                     Dim client = New RestClient(options)
-                    Dim request As New RestRequest("https://app.erp-sync.example/" & raizVersao & "/api/1.1/obj/enderecos_cliente/" & codigoApp, Method.Patch)
-                    request.AddHeader("Authorization", "Bearer YOUR_API_TOKEN")
+                    Dim request As New RestRequest(My.Settings.Url_app_erp_sync & raizVersao & "/api/1.1/obj/enderecos_cliente/" & codigoApp, Method.Patch)
+                    request.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken)
                     request.AlwaysMultipartFormData = True
 
                     Try
@@ -139,7 +139,7 @@ Partial Public Class Sinc
                  & strResponse & vbNewLine & vbNewLine _
                  & ex.Message & vbNewLine _
                  & ex.StackTrace & "|" _
-                 & Environment.UserName & "|" & FormatDateTime(Date.Now, DateFormat.GeneralDate)
+                 & Environment.UserName & "|" & FormatDateTime(Date.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
 
             _log.Log("C:\JOIN\LOG\", msgLog, operacao)
 
@@ -175,11 +175,11 @@ Partial Public Class Sinc
                 raizVersao = "version-test"
             End If
 
-            Dim options = New RestClientOptions("https://app.erp-sync.example/")
+            Dim options = New RestClientOptions(My.Settings.Url_app_erp_sync)
             options.MaxTimeout = -1
             Dim client = New RestClient(options)
-            Dim request As New RestRequest("https://app.erp-sync.example/" & raizVersao & "/api/1.1/obj/empresa/" & oIDdaEmpresaBubble, Method.Patch)
-            request.AddHeader("Authorization", "Bearer YOUR_API_TOKEN")
+            Dim request As New RestRequest(My.Settings.Url_app_erp_sync & raizVersao & "/api/1.1/obj/empresa/" & oIDdaEmpresaBubble, Method.Patch)
+            request.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken)
             request.AlwaysMultipartFormData = True
 
             Try
@@ -192,7 +192,7 @@ Partial Public Class Sinc
                 ' short time of now plus 4 hours. For example, 10:15 local gives "MM/dd/yyyy
                 ' 14:15".
                 Dim dataultimologinJoin As String = data.ToString("MM/dd/yyyy hh:mm:ss tt", CultureInfo.InvariantCulture).Replace("12:00:00 AM", "23:58")
-                Dim horaAcertadoUltimoLogindeAcesso As String = FormatDateTime(DateAdd("h", 4, Date.Now), DateFormat.ShortTime)
+                Dim horaAcertadoUltimoLogindeAcesso As String = FormatDateTime(DateAdd("h", 4, Date.Now), Microsoft.VisualBasic.DateFormat.ShortTime)
                 dataultimologinJoin = dataultimologinJoin.Replace("23:58", horaAcertadoUltimoLogindeAcesso)
 
                 request.AddParameter("ultima_conexao_join_erp", dataultimologinJoin, True)
@@ -220,7 +220,7 @@ Partial Public Class Sinc
                  & strResponse & vbNewLine & vbNewLine _
                  & ex.Message & vbNewLine _
                  & ex.StackTrace & "|" _
-                 & Environment.UserName & "|" & FormatDateTime(Date.Now, DateFormat.GeneralDate)
+                 & Environment.UserName & "|" & FormatDateTime(Date.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
 
             _log.Log("C:\JOIN\LOG\", msgLog, operacao)
 

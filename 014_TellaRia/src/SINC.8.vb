@@ -170,7 +170,7 @@ Partial Public Class Sinc
                 _log = New KeyLog()
                 Wait.BLL.Wait.Close()
                 Dim CurrentClass As String = "Erros SaldosGeral SINC"
-                msgLog = "Erro no processo " + vbNewLine + ex.Message + vbNewLine + ex.StackTrace + "|" & System.Environment.UserName & "|" & FormatDateTime(DateTime.Now, DateFormat.GeneralDate)
+                msgLog = "Erro no processo " + vbNewLine + ex.Message + vbNewLine + ex.StackTrace + "|" & System.Environment.UserName & "|" & FormatDateTime(DateTime.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
                 _log.Log("C:\JOIN\LOG\", msgLog, CurrentClass)
 
                 _log = Nothing
@@ -178,7 +178,7 @@ Partial Public Class Sinc
                 _log = New KeyLog()
                 Wait.BLL.Wait.Close()
                 Dim CurrentClass As String = "Erros SaldosGeral SINC"
-                msgLog = "Erro no processo " + vbNewLine + ex.Message + vbNewLine + ex.StackTrace + "|" & System.Environment.UserName & "|" & FormatDateTime(DateTime.Now, DateFormat.GeneralDate)
+                msgLog = "Erro no processo " + vbNewLine + ex.Message + vbNewLine + ex.StackTrace + "|" & System.Environment.UserName & "|" & FormatDateTime(DateTime.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
                 _log.Log("C:\JOIN\LOG\", msgLog, CurrentClass)
 
                 _log = Nothing
@@ -226,11 +226,11 @@ Partial Public Class Sinc
                 versao = "version-test/"
             End If
 
-            Dim client As New RestClient(New RestClientOptions("https://app.backend.example/") With {.MaxTimeout = -1})
+            Dim client As New RestClient(New RestClientOptions(My.Settings.Url_app_backend) With {.MaxTimeout = -1})
 
-            Dim request As New RestRequest("https://app.backend.example/" & versao & "api/1.1/obj/saldos?constraints=[{""key"":""empresa"",""constraint_type"":""equals"",""value"":""" & oIDdaEmpresaBubble & """}]", Method.Get)
+            Dim request As New RestRequest(My.Settings.Url_app_backend & versao & "api/1.1/obj/saldos?constraints=[{""key"":""empresa"",""constraint_type"":""equals"",""value"":""" & oIDdaEmpresaBubble & """}]", Method.Get)
 
-            request.AddHeader("Authorization", "Bearer YOUR_API_TOKEN")
+            request.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken)
 
 
             Dim response = Await client.ExecuteAsync(request)
@@ -270,7 +270,7 @@ Partial Public Class Sinc
             _log = New KeyLog()
             Wait.BLL.Wait.Close()
             Dim CurrentClass As String = "Erros ObtemIDSaldosFluxo_BubbleAsync SINC"
-            msgLog = "Erro no processo " + vbNewLine + strResponse + vbNewLine + vbNewLine + ex.Message + vbNewLine + ex.StackTrace + "|" & System.Environment.UserName & "|" & FormatDateTime(DateTime.Now, DateFormat.GeneralDate)
+            msgLog = "Erro no processo " + vbNewLine + strResponse + vbNewLine + vbNewLine + ex.Message + vbNewLine + ex.StackTrace + "|" & System.Environment.UserName & "|" & FormatDateTime(DateTime.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
             _log.Log("C:\JOIN\LOG\", msgLog, CurrentClass)
 
             _log = Nothing
@@ -312,11 +312,11 @@ Partial Public Class Sinc
                 versao = "version-test/"
             End If
 
-            Dim client As New RestClient(New RestClientOptions("https://app.backend.example/") With {.MaxTimeout = -1})
+            Dim client As New RestClient(New RestClientOptions(My.Settings.Url_app_backend) With {.MaxTimeout = -1})
 
-            Dim request As New RestRequest("https://app.backend.example/" & versao & "api/1.1/obj/contas?constraints=[{""key"":""empresa"",""constraint_type"":""equals"",""value"":""" & oIDdaEmpresaBubble & """}]", Method.Get)
+            Dim request As New RestRequest(My.Settings.Url_app_backend & versao & "api/1.1/obj/contas?constraints=[{""key"":""empresa"",""constraint_type"":""equals"",""value"":""" & oIDdaEmpresaBubble & """}]", Method.Get)
 
-            request.AddHeader("Authorization", "Bearer YOUR_API_TOKEN")
+            request.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken)
 
 
             Dim response = Await client.ExecuteAsync(request)
@@ -345,7 +345,7 @@ Partial Public Class Sinc
             _log = New KeyLog()
             Wait.BLL.Wait.Close()
             Dim CurrentClass As String = "Erros ObtemContas_BubbleAsync SINC"
-            msgLog = "Erro no processo " + vbNewLine + strResponse + vbNewLine + vbNewLine + ex.Message + vbNewLine + ex.StackTrace + "|" & System.Environment.UserName & "|" & FormatDateTime(DateTime.Now, DateFormat.GeneralDate)
+            msgLog = "Erro no processo " + vbNewLine + strResponse + vbNewLine + vbNewLine + ex.Message + vbNewLine + ex.StackTrace + "|" & System.Environment.UserName & "|" & FormatDateTime(DateTime.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
             _log.Log("C:\JOIN\LOG\", msgLog, CurrentClass)
 
             _log = Nothing

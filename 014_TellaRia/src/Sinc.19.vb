@@ -58,15 +58,15 @@ Partial Public Class Sinc
                 versaojoin = "version-test"
             End If
 
-            Dim options As New RestClientOptions("https://app.erp-sync.example/") With {
+            Dim options As New RestClientOptions(My.Settings.Url_app_erp_sync) With {
                 .MaxTimeout = -1
             }
 
             Dim client = New RestClient(options)
 
-            Dim request = New RestRequest("https://app.erp-sync.example/" + versaojoin + "/api/1.1/obj/empresa/" + oIDdaEmpresaBubble, Method.Patch)
+            Dim request = New RestRequest(My.Settings.Url_app_erp_sync + versaojoin + "/api/1.1/obj/empresa/" + oIDdaEmpresaBubble, Method.Patch)
 
-            request.AddHeader("Authorization", "Bearer <API_TOKEN>")
+            request.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken2)
 
             ' Fields are sent as multipart form data, not as a JSON body.
             request.AlwaysMultipartFormData = True
@@ -99,7 +99,7 @@ Partial Public Class Sinc
              ex.Message & vbCrLf &
              ex.StackTrace & "|" &
              Environment.UserName & "|" &
-             FormatDateTime(DateTime.Now, DateFormat.GeneralDate)
+             FormatDateTime(DateTime.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
 
             _log.Log("C:\JOIN\LOG\", msgLog, _ErroLog)
 
@@ -137,15 +137,15 @@ Partial Public Class Sinc
                 versaojoin = "version-test"
             End If
 
-            Dim options As New RestClientOptions("https://app.erp-sync.example/") With {
+            Dim options As New RestClientOptions(My.Settings.Url_app_erp_sync) With {
                 .MaxTimeout = -1
             }
 
             Dim client = New RestClient(options)
 
-            Dim request = New RestRequest("https://app.erp-sync.example/" + versaojoin + "/api/1.1/obj/empresa/" + oIDdaEmpresaBubble, Method.Patch)
+            Dim request = New RestRequest(My.Settings.Url_app_erp_sync + versaojoin + "/api/1.1/obj/empresa/" + oIDdaEmpresaBubble, Method.Patch)
 
-            request.AddHeader("Authorization", "Bearer <API_TOKEN>")
+            request.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken2)
 
             request.AlwaysMultipartFormData = True
 
@@ -174,7 +174,7 @@ Partial Public Class Sinc
              ex.Message & vbCrLf &
              ex.StackTrace & "|" &
              Environment.UserName & "|" &
-             FormatDateTime(DateTime.Now, DateFormat.GeneralDate)
+             FormatDateTime(DateTime.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
 
             _log.Log("C:\JOIN\LOG\", msgLog, _ErroLog)
 
@@ -212,15 +212,15 @@ Partial Public Class Sinc
                 versaojoin = "version-test"
             End If
 
-            Dim options As New RestClientOptions("https://app.erp-sync.example/") With {
+            Dim options As New RestClientOptions(My.Settings.Url_app_erp_sync) With {
                 .MaxTimeout = -1
             }
 
             Dim client = New RestClient(options)
 
-            Dim request = New RestRequest("https://app.erp-sync.example/" + versaojoin + "/api/1.1/obj/empresa/" + oIDdaEmpresaBubble, Method.Patch)
+            Dim request = New RestRequest(My.Settings.Url_app_erp_sync + versaojoin + "/api/1.1/obj/empresa/" + oIDdaEmpresaBubble, Method.Patch)
 
-            request.AddHeader("Authorization", "Bearer <API_TOKEN>")
+            request.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken2)
 
             request.AlwaysMultipartFormData = True
 
@@ -250,7 +250,7 @@ Partial Public Class Sinc
 
                     ' The midnight time is replaced with the current local time plus 4 hours in
                     ' short-time format, while the date stays the one passed in.
-                    Dim oHora As String = FormatDateTime(DateAdd("h", 4, Date.Now), DateFormat.ShortTime)
+                    Dim oHora As String = FormatDateTime(DateAdd("h", 4, Date.Now), Microsoft.VisualBasic.DateFormat.ShortTime)
 
                     newData = newData.Replace("23:58", oHora)
 
@@ -295,7 +295,7 @@ Partial Public Class Sinc
              ex.Message & vbCrLf &
              ex.StackTrace & "|" &
              Environment.UserName & "|" &
-             FormatDateTime(DateTime.Now, DateFormat.GeneralDate)
+             FormatDateTime(DateTime.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
 
             _log.Log("C:\JOIN\LOG\", msgLog, _ErroLog)
 

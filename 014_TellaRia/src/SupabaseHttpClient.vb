@@ -49,9 +49,9 @@ Public Class SupabaseHttpClient
 
     ' --- CONFIGURAÇÕES DO SUPABASE (PROJETO JOIN_APP) ---
     Private ReadOnly _httpClient As HttpClient
-    Private ReadOnly _baseUrl As String = "https://supabase-project.example"
+    Private ReadOnly _baseUrl As String = My.Settings.Url_supabase
 
-    Private ReadOnly _apiKey As String = "YOUR_SUPABASE_API_KEY"
+    Private ReadOnly _apiKey As String = My.Settings.SupabaseApiKey
     Public Shared _lblSituacaoJOIN_ As String = ""
     Public Shared _lblAvisoBloqueio_ As String = ""
     Public Shared _stringToQrCode_ As String = ""
@@ -99,7 +99,7 @@ Public Class SupabaseHttpClient
                 ' any other value it keeps whatever it held before. With limit=1 the loop runs at
                 ' most once.
                 If valor.ToString = "17065710000100" Then
-                    For Each x In result
+                    For Each x As JToken In result
                         SupabaseHttpClient.versao_app_server = x("versao_app_cliente").ToString
                     Next
                 End If
