@@ -122,7 +122,7 @@ Public Class FinanceiroTests
     <Fact>
     Sub Recibo_AdicionadoEProximoNumero()
         Assert.Equal(1, New ObterUltimoReciboBo().ObterUltimoRecibo())
-        Assert.True(New Adicionar_ReciboDao().Adicionar_Recibo("", "R", Hoje.ToString("yyyy-MM-dd"), "7", "CLIENTE 7", "", "", "120", "", "", "", "CENTO E VINTE", "PARCELA 1"))
+        Assert.True(New Adicionar_ReciboDao().Adicionar_Recibo("", "R", FormatDateTime(Hoje, DateFormat.ShortDate), "7", "CLIENTE 7", "", "", "120", "", "", "", "CENTO E VINTE", "PARCELA 1"))
         Assert.Equal(2, New ObterUltimoReciboBo().ObterUltimoRecibo())
         Assert.Equal("CLIENTE 7", Docs(New ObterRelacaoRecibosBo().ObterRelacaoRecibos(Doc:="1"), "NClifor"))
         Assert.True(New ExcluirReciboBo().ExcluirRecibo("1"))
@@ -143,8 +143,8 @@ Public Class FinanceiroTests
         Receber("NF900", 100, Hoje)
         Pagar("BOL900", 60, Hoje)
         Dim dao As New AdicionarPrevisaoPRDao
-        Assert.True(dao.AdicionarPrevisaoPR("ADMIN", "AR", Hoje.ToString("yyyy-MM-dd"), Hoje.AddDays(3).ToString("yyyy-MM-dd"), 7, "CLIENTE 7", "LIGOU", "NF900"))
-        Assert.True(New AdicionarPrevisaoPRDao().AdicionarPrevisaoPR("ADMIN", "AP", Hoje.ToString("yyyy-MM-dd"), Hoje.AddDays(4).ToString("yyyy-MM-dd"), 9, "FORNECEDOR", "", "BOL900"))
+        Assert.True(dao.AdicionarPrevisaoPR("ADMIN", "AR", FormatDateTime(Hoje, DateFormat.ShortDate), FormatDateTime(Hoje.AddDays(3), DateFormat.ShortDate), 7, "CLIENTE 7", "LIGOU", "NF900"))
+        Assert.True(New AdicionarPrevisaoPRDao().AdicionarPrevisaoPR("ADMIN", "AP", FormatDateTime(Hoje, DateFormat.ShortDate), FormatDateTime(Hoje.AddDays(4), DateFormat.ShortDate), 9, "FORNECEDOR", "", "BOL900"))
         Assert.Equal("LIGOU", Docs(New ObterPrevisaoPRBo().ObterPrevisaoPR("AR", "NF900"), "Informacoes"))
         Assert.Equal(Hoje.AddDays(3), CDate(New ObterRelacaoContasAReceberBo().ObterRelacaoContasAReceber(Doc:="NF900").Rows(0)("DDesc")))
         Assert.Equal(Hoje.AddDays(4), CDate(New ObterRelacaoContasAPagarBo().ObterRelacaoContasAPagar(Doc:="BOL900").Rows(0)("DDesc")))

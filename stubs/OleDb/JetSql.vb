@@ -21,6 +21,7 @@ Friend Module JetSql
         Dim s = Regex.Replace(sql, "(\+\s*)?'(?:[^']|'')*'(\s*\+)?|#[^#]+#|\?|@\w+|\bnow\b(?!\s*\()|\bleft(?=\s*\()|\[(\w+)\.(\w+)\]|\[(?=\s*SELECT\b)|\]\.(?=\s*AS\b)|;",
             Function(m)
                 Dim v = m.Value
+                If v.StartsWith("'") AndAlso v.EndsWith("'") Then Return "'" & DataDeTexto(v.Substring(1, v.Length - 2)) & "'"
                 If v.StartsWith("'") OrElse v.StartsWith("+") Then Return Regex.Replace(v, "^\+|\+$", "||") ' Jet joins text with +
                 If v.StartsWith("#") Then Return "'" & Texto(Date.Parse(v.Trim("#"c), Globalization.CultureInfo.InvariantCulture)) & "'"
                 If v = "?" OrElse v.StartsWith("@") Then
@@ -79,6 +80,15 @@ Friend Module JetSql
         s = Regex.Replace(s, "\b(YESNO|BIT)\b", "BOOLEAN DEFAULT 0", RegexOptions.IgnoreCase)
         ' Jet compares text without regard to case.
         Return Regex.Replace(s, "\b(?:TEXT|MEMO)\b(\s*\(\s*\d+\s*\))?", "TEXT$1 COLLATE NOCASE", RegexOptions.IgnoreCase)
+    End Function
+
+    ' A date given as text (e.g. '06/30/2030' or '15/12/2026': in the locale's order first, as Jet
+    ' reads it) in the form dates are kept in; anything else as it is.
+    Friend Function DataDeTexto(v As Object) As Object
+        Dim d As Date
+        If TypeOf v Is String AndAlso Regex.IsMatch(v, "^\d{1,2}/\d{1,2}/\d{4}( \d{1,2}:\d{2}(:\d{2})?)?$") AndAlso
+            (Date.TryParse(v, d) OrElse Date.TryParse(v, New Globalization.CultureInfo("pt-BR"), Globalization.DateTimeStyles.None, d)) Then Return Texto(d)
+        Return v
     End Function
 
     Friend Function Texto(d As Date) As String

@@ -22,7 +22,7 @@ Public Class OleDbCommand
         Dim c As New SqliteCommand(JetSql.Traduzir(CommandText), Connection.Banco)
         If Transaction IsNot Nothing AndAlso Transaction.Banco.Connection IsNot Nothing Then c.Transaction = Transaction.Banco
         For i = 0 To Parameters.Count - 1
-            c.Parameters.AddWithValue("@p" & i, Parameters(i).Value)
+            c.Parameters.AddWithValue("@p" & i, JetSql.DataDeTexto(Parameters(i).Value))
         Next
         Return c
     End Function
