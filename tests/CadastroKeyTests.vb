@@ -2,10 +2,14 @@ Imports Xunit
 Imports Key.Entidades
 Imports Loguin.DAL
 
-''' <summary>Cadastro, Compras and Key jobs through their Bo classes, each on a fresh database.</summary>
+''' <summary>Cadastro, Compras and Key jobs through their Bo classes, each test on a fresh database.</summary>
 Public Class CadastroKeyTests
-    Public Sub New()
-        BancoTemp.Novo()
+    Implements IDisposable
+
+    Private ReadOnly banco As New BancoDeTeste
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        banco.Dispose()
     End Sub
 
     Private Shared Function Ler(sql As String) As DataTable
