@@ -1,7 +1,6 @@
 Imports System.IO
 Imports System.Reflection
 Imports System.Windows.Forms
-Imports Mono.Data.Sqlite
 Imports TorneLia
 Imports Xunit
 
@@ -90,6 +89,8 @@ Public Class TorneLiaTests
     <Fact>
     Sub CadastraUmaEmpresaNova()
         Dim caixa = Directory.GetFiles(Env("STUB_SMTP_DIR", "/tmp/stubs-smtp")).Length
+        ' The SMTP sink's own certificate is trusted, as on a machine that knows it.
+        Net.ServicePointManager.ServerCertificateValidationCallback = Function(s, c, cadeia, erros) c.Subject = "CN=127.0.0.1"
         Using b As New Drawing.Bitmap(4, 4)
             b.Save("logo.bmp", Drawing.Imaging.ImageFormat.Bmp)
         End Using
@@ -228,18 +229,13 @@ Public Class TorneLiaTests
         Return If(Environment.GetEnvironmentVariable(nome), padrao)
     End Function
 
-    ''' <summary>A database file made from the schema with the template's rows, then the given statements.</summary>
+    ''' <summary>A database file made from the schema, with the template's rows and then the given statements.</summary>
     Private Shared Sub Banco(arquivo As String, ParamArray extras As String())
-        Dim raiz = Path.GetDirectoryName(Path.GetDirectoryName(Fonte()))
-        Using c As New SqliteConnection("Data Source=" & arquivo)
-            c.Open()
-            For Each script In {File.ReadAllText(Path.Combine(raiz, "schema", "BANCO.sql")), File.ReadAllText(Path.Combine(raiz, "stubs", "Downloads", "dados.sql"))}.Concat(extras)
-                Dim limpo = Text.RegularExpressions.Regex.Replace(script, "--[^\n]*", "").Replace("COUNTER PRIMARY KEY", "INTEGER PRIMARY KEY AUTOINCREMENT")
-                For Each comando In limpo.Split(";"c).Where(Function(s) s.Trim() <> "")
-                    Using cmd As New SqliteCommand(comando, c)
-                        cmd.ExecuteNonQuery()
-                    End Using
-                Next
+        CriarBanco.CriarBanco.Criar(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "BANCO.sql"), arquivo)
+        Dim dados = File.ReadAllText(Path.Combine(Path.GetDirectoryName(Path.GetDirectoryName(Fonte())), "stubs", "Downloads", "dados.sql"))
+        Using c = Conectar(arquivo)
+            For Each comando In Text.RegularExpressions.Regex.Replace(dados, "--[^\n]*", "").Split(";"c).Concat(extras).Where(Function(s) s.Trim() <> "")
+                Call New OleDbCommand(comando, c).ExecuteNonQuery()
             Next
         End Using
     End Sub
@@ -248,27 +244,23 @@ Public Class TorneLiaTests
         Return caminho
     End Function
 
+    Private Shared Function Conectar(arquivo As String) As OleDbConnection
+        Dim c As New OleDbConnection("PROVIDER=MICROSOFT.JET.OLEDB.4.0;DATA SOURCE=" & arquivo)
+        c.Open()
+        Return c
+    End Function
+
     Private Shared Function Consultar(arquivo As String, consulta As String) As DataTable
-        Using c As New SqliteConnection("Data Source=" & arquivo)
-            Dim t As New DataTable
-            c.Open()
-            Using leitor = New SqliteCommand(consulta, c).ExecuteReader()
-                t.Load(leitor)
-            End Using
-            Return t
+        Dim t As New DataTable
+        Using c = Conectar(arquivo)
+            Call New OleDbDataAdapter(consulta, c).Fill(t)
         End Using
+        Return t
     End Function
 
     Private Shared Function Colunas(arquivo As String, tabela As String) As String()
-        Return Consultar(arquivo, $"PRAGMA table_info({tabela})").Rows.Cast(Of DataRow).Select(Function(r) r("name").ToString()).ToArray()
+        Return Consultar(arquivo, $"SELECT * FROM {tabela} WHERE 1 = 0").Columns.Cast(Of DataColumn).Select(Function(c) c.ColumnName).ToArray()
     End Function
 
 End Class
 
-''' <summary>
-''' The tests that share the local database's connection line: they run alone, as the installer's
-''' also change the working directory and open windows.
-''' </summary>
-<CollectionDefinition("BancoLocal", DisableParallelization:=True)>
-Public Class BancoLocal
-End Class

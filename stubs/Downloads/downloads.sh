@@ -3,23 +3,25 @@
 # arquivos/ with the files the installer downloads, built from the repo:
 #   JOIN.exe - the ERP's program: the stand-in of stubs/Join;
 #   Join.zip - what the installer extracts into C:\JOIN\DEBUG: DADOS/BANCO.mdb, the template database
-#              made from schema/BANCO.sql with the rows of dados.sql, and join.exe (stubs/Join again).
+#              made from schema/BANCO.sql by schema/CriarBanco, with the rows of dados.sql, and join.exe
+#              (stubs/Join again).
 # Runs in the foreground until stopped. Needs dotnet, mono and python3.
 set -euo pipefail
 RAIZ=$(cd "$(dirname "$0")/../.." && pwd)
 PORTA=${1:-18081}
 PASTA=${STUB_DOWNLOADS_DIR:-/tmp/stubs-downloads}
-dotnet build -v q -nologo "$RAIZ/stubs/Join/Join.vbproj" >/dev/null
+for projeto in stubs/Join/Join.vbproj schema/CriarBanco.vbproj; do
+  dotnet build -v q -nologo "$RAIZ/$projeto" >/dev/null
+done
 rm -rf "$PASTA" && mkdir -p "$PASTA/arquivos"
 cp "$RAIZ/stubs/Join/bin/Debug/net48/JOIN.exe" "$PASTA/arquivos/JOIN.exe"
+mono "$RAIZ/schema/bin/Debug/net48/CriarBanco.exe" "$RAIZ/schema/BANCO.sql" "$PASTA/BANCO.mdb"
 python3 - "$RAIZ" "$PASTA" <<'PY'
-import os, re, sqlite3, sys, zipfile
+import os, sqlite3, sys, zipfile
 raiz, pasta = sys.argv[1:]
 banco = os.path.join(pasta, 'BANCO.mdb')
 with sqlite3.connect(banco) as c:
-    for arquivo in ('schema/BANCO.sql', 'stubs/Downloads/dados.sql'):
-        sql = re.sub(r'--[^\n]*', '', open(os.path.join(raiz, arquivo), encoding='utf-8').read())
-        c.executescript(sql.replace('COUNTER PRIMARY KEY', 'INTEGER PRIMARY KEY AUTOINCREMENT'))
+    c.executescript(open(os.path.join(raiz, 'stubs/Downloads/dados.sql'), encoding='utf-8').read())
 with zipfile.ZipFile(os.path.join(pasta, 'arquivos', 'Join.zip'), 'w', zipfile.ZIP_DEFLATED) as z:
     z.write(banco, 'DADOS/BANCO.mdb')
     z.write(os.path.join(pasta, 'arquivos', 'JOIN.exe'), 'join.exe')
