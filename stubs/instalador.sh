@@ -8,34 +8,21 @@ set -euo pipefail
 RAIZ=$(cd "$(dirname "$0")/.." && pwd)
 RUN=${STUB_RUN_DIR:-/tmp/stubs-run}
 mkdir -p "$RUN"
+for nome in downloads cnpj_ws licencas; do  # what an earlier start left running
+  if [ -f "$RUN/$nome.pid" ]; then kill "$(cat "$RUN/$nome.pid")" 2>/dev/null || true; fi
+  rm -f "$RUN/$nome.pid"
+done
+if [ "${1:-}" = stop ]; then exit 0; fi
 
-parar() {
-  for nome in downloads cnpj_ws licencas; do
-    if [ -f "$RUN/$nome.pid" ]; then
-      kill "$(cat "$RUN/$nome.pid")" 2>/dev/null || true
-      rm -f "$RUN/$nome.pid"
-    fi
-  done
+iniciar() {  # name, port, command...
+  local nome=$1 porta=$2
+  shift 2
+  "$@" >"$RUN/$nome.log" 2>&1 </dev/null &
+  echo $! >"$RUN/$nome.pid"
+  timeout 180 bash -c "until (exec 3<>/dev/tcp/127.0.0.1/$porta) 2>/dev/null; do sleep 0.2; done" ||
+    { echo "stand-in $nome did not start on port $porta (see $RUN/$nome.log)" >&2; exit 1; }
 }
-
-esperar_porta() {  # port, seconds
-  for _ in $(seq 1 $(($2 * 10))); do
-    (exec 3<>"/dev/tcp/127.0.0.1/$1") 2>/dev/null && return 0
-    sleep 0.1
-  done
-  echo "stand-in on port $1 did not start" >&2
-  return 1
-}
-
-if [ "${1:-}" = stop ]; then parar; exit 0; fi
-parar
-bash "$RAIZ/stubs/Downloads/downloads.sh" "${STUB_DOWNLOADS_PORT:-18081}" >"$RUN/downloads.log" 2>&1 </dev/null &
-echo $! >"$RUN/downloads.pid"
-python3 "$RAIZ/stubs/CnpjWs/cnpj_ws.py" --port "${STUB_CNPJ_PORT:-18082}" >"$RUN/cnpj_ws.log" 2>&1 </dev/null &
-echo $! >"$RUN/cnpj_ws.pid"
-python3 "$RAIZ/stubs/Licencas/licencas.py" --port "${STUB_LICENCAS_PORT:-18083}" >"$RUN/licencas.log" 2>&1 </dev/null &
-echo $! >"$RUN/licencas.pid"
-esperar_porta "${STUB_DOWNLOADS_PORT:-18081}" 120
-esperar_porta "${STUB_CNPJ_PORT:-18082}" 10
-esperar_porta "${STUB_LICENCAS_PORT:-18083}" 10
-echo "stand-ins up: downloads 127.0.0.1:${STUB_DOWNLOADS_PORT:-18081}, CNPJ 127.0.0.1:${STUB_CNPJ_PORT:-18082}, licences (refusing) 127.0.0.1:${STUB_LICENCAS_PORT:-18083}"
+iniciar downloads "${STUB_DOWNLOADS_PORT:=18081}" bash "$RAIZ/stubs/Downloads/downloads.sh" "$STUB_DOWNLOADS_PORT"
+iniciar cnpj_ws "${STUB_CNPJ_PORT:=18082}" python3 "$RAIZ/stubs/CnpjWs/cnpj_ws.py" --port "$STUB_CNPJ_PORT"
+iniciar licencas "${STUB_LICENCAS_PORT:=18083}" python3 "$RAIZ/stubs/Licencas/licencas.py" --port "$STUB_LICENCAS_PORT"
+echo "stand-ins up: downloads 127.0.0.1:$STUB_DOWNLOADS_PORT, CNPJ 127.0.0.1:$STUB_CNPJ_PORT, licences (refusing) 127.0.0.1:$STUB_LICENCAS_PORT"
