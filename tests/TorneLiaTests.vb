@@ -16,12 +16,12 @@ Public Class TorneLiaTests
 
     Private Const Cnpj As String = "11222333000181"
     Private ReadOnly anterior As String = Environment.CurrentDirectory
+    Private ReadOnly pasta As String = Path.Combine(Path.GetTempPath(), "tornelia-" & Path.GetRandomFileName())
     Private ReadOnly avisos As New List(Of String)
     Private ReadOnly relogio As New Timer With {.Interval = 100}
     Private arquivo As String
 
     Public Sub New()
-        Dim pasta = Path.Combine(Path.GetTempPath(), "tornelia-" & Path.GetRandomFileName())
         Directory.CreateDirectory(pasta)
         Environment.CurrentDirectory = pasta
         Extencoes_Solar.Solar.Extencao.ExtencaoSolar.HostVerificacaoInternet = "127.0.0.1"
@@ -46,6 +46,7 @@ Public Class TorneLiaTests
             janela.Dispose()
         Next
         Environment.CurrentDirectory = anterior
+        Directory.Delete(pasta, True)
     End Sub
 
     <Fact>
