@@ -115,6 +115,7 @@ Public Class FinanceiroTests
         Dim lista As New ObterRelacaoCX_CofreBo
         Dim dt = lista.ObterRelacaoCX_Caixa_Cofre(Origem2:="CF800")
         Assert.Equal("SANGRIA", Docs(dt, "Origem1"))
+        Assert.Equal("SANGRIA", Docs(lista.ObterRelacaoCX_Caixa_Cofre(Origem2:="CF800", JoinComCaixa:=True), "Origem1"))
         Assert.True(New ExcluirCX_CofreBo With {._CX_COFRE = New CX_COFRE With {.ID = CInt(dt.Rows(0)("ID"))}}.ExcluirCaixa_Cofre())
         Assert.Equal(0, lista.ObterRelacaoCX_Caixa_Cofre().Rows.Count)
     End Sub

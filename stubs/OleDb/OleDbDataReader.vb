@@ -56,7 +56,14 @@ Public Class OleDbDataReader
     End Function
     Public Overrides Function GetSchemaTable() As DataTable
         Dim t = r.GetSchemaTable()?.Copy()
-        If t IsNot Nothing Then Array.ForEach(Enumerable.Range(0, t.Rows.Count).ToArray(), Sub(i) t.Rows(i)("ColumnName") = GetName(i))
+        ' As with Jet, a table loaded from a query takes no keys or not-null rules from the columns.
+        If t IsNot Nothing Then Array.ForEach(Enumerable.Range(0, t.Rows.Count).ToArray(),
+            Sub(i)
+                t.Rows(i)("ColumnName") = GetName(i)
+                t.Rows(i)("AllowDBNull") = True
+                t.Rows(i)("IsKey") = False
+                t.Rows(i)("IsUnique") = False
+            End Sub)
         Return t
     End Function
     Public Overrides Function GetEnumerator() As IEnumerator
