@@ -38,6 +38,8 @@ Public Class SuporteTests
     <Fact>
     Sub ExportaGradeParaXlsx()
         Microsoft.Win32.Registry.ClassesRoot.CreateSubKey("Excel.Application").Close()
+        ' Mono's file dialog opens on the user's Desktop folder and stops on an error box without it.
+        Directory.CreateDirectory(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "Desktop"))
         Dim arquivo = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() & ".xlsx")
         Dim grade As New DataGridView With {.AllowUserToAddRows = False, .ColumnCount = 2}
         grade.Columns(0).HeaderText = "Codigo"

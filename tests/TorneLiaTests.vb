@@ -23,6 +23,8 @@ Public Class TorneLiaTests
 
     Public Sub New()
         Directory.CreateDirectory(pasta)
+        ' Mono's file dialog opens on the user's Desktop folder and stops on an error box without it.
+        Directory.CreateDirectory(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "Desktop"))
         Environment.CurrentDirectory = pasta
         Extencoes_Solar.Solar.Extencao.ExtencaoSolar.HostVerificacaoInternet = "127.0.0.1"
         Dim cfg = TorneLia.My.MySettings.Default
