@@ -23,3 +23,16 @@ Public Class BancoDeTeste
         File.Delete(Arquivo)
     End Sub
 End Class
+
+''' <summary>Reads and writes the test database through Loguin.DAL's shared statement runner.</summary>
+Public Module SqlDeTeste
+    Public Function Ler(sql As String) As DataTable
+        Return Loguin.DAL.ComandoSimples.Consultar(sql)
+    End Function
+
+    Public Sub Gravar(ParamArray sql() As String)
+        For Each s In sql
+            Loguin.DAL.ComandoSimples.Executar(s)
+        Next
+    End Sub
+End Module

@@ -12,16 +12,6 @@ Public Class CadastroKeyTests
         banco.Dispose()
     End Sub
 
-    Private Shared Function Ler(sql As String) As DataTable
-        Return ComandoSimples.Consultar(sql)
-    End Function
-
-    Private Shared Sub Gravar(ParamArray sql() As String)
-        For Each s In sql
-            ComandoSimples.Executar(s)
-        Next
-    End Sub
-
     <Fact>
     Sub AnpIsAdded()
         Assert.True(New Cadastro.BLL.AdicionarANPBo().AdicionarANP("210203001", "GLP"))

@@ -22,16 +22,6 @@ Public Class TellaRiaLocalTests
         banco.Dispose()
     End Sub
 
-    Private Shared Function Ler(sql As String) As DataTable
-        Return ComandoSimples.Consultar(sql)
-    End Function
-
-    Private Shared Sub Gravar(ParamArray sql() As String)
-        For Each s In sql
-            ComandoSimples.Executar(s)
-        Next
-    End Sub
-
     Private Shared Sub Titulo(tabela As String, id As Integer, saldo As Double)
         Gravar("INSERT INTO " & tabela & " (ID, CCliFor, NCliFor, Doc, Origem2, CConta, DEmis, DVenc, Valor, Saldo, Obs1, COutro, CVend, CCusto) " &
                "VALUES (" & id & ", 5, 'CLIENTE A', 'NF-" & id & "', NULL, 10, #01/10/2024#, #02/10/2024#, " & saldo & ", " & saldo & ", '', 0, 0, 0)")

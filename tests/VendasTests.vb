@@ -15,10 +15,6 @@ Public Class VendasTests
         banco.Dispose()
     End Sub
 
-    Private Shared Function Linhas(sql As String) As DataTable
-        Return ComandoSimples.Consultar(sql)
-    End Function
-
     Private Shared Sub Venda(doc As String, dia As Date, cliente As String, valor As Double, Optional origem As String = "VENDA", Optional desab As Boolean = False, Optional nfe As Boolean = False, Optional ccoi As Integer = 0)
         Dim v As New VENDA With {.Doc = doc, .DEmis = dia, .NCliFor = cliente, .VDoc = valor, .Origem = origem, .Desab = desab, .NFe = nfe, .CCoi = ccoi}
         Assert.True(New AdicionarDetalhesVendaBo With {._Venda = v}.AdicionarDetalhesVenda())
@@ -33,7 +29,7 @@ Public Class VendasTests
     Sub DetalhesDaVendaGravados()
         Dim v As New VENDA With {.Doc = "V1", .DEmis = #3/2/2024#, .CCliFor = 7, .NCliFor = "ANA", .VDoc = 150.5, .Desc = 2, .Close = True, .[Alias] = "X"}
         Assert.True(New AdicionarDetalhesVendaBo With {._Venda = v}.AdicionarDetalhesVenda())
-        Dim r = Linhas("SELECT * FROM VENDA").Rows(0)
+        Dim r = Ler("SELECT * FROM VENDA").Rows(0)
         Assert.Equal("ANA", r("NCliFor"))
         Assert.Equal(150.5, CDbl(r("VDoc")))
         Assert.Equal(2.0, CDbl(r("Desc")))
@@ -46,10 +42,10 @@ Public Class VendasTests
     <Fact>
     Sub MovimentoDeEstoqueIncluidoEAlterado()
         Movimento("V1", #3/2/2024#, 10, 2.5)
-        Dim id = CInt(Linhas("SELECT ID FROM ES_PRODUTO").Rows(0)(0))
+        Dim id = CInt(Ler("SELECT ID FROM ES_PRODUTO").Rows(0)(0))
         Dim alterar As New AlterarES_PRODUTOBo With {._ES_PRODUTO = New ES_PRODUTO With {.ID = id, .Quant = 5}}
         Assert.True(alterar.AlterarES_PRODUTO())
-        Dim r = Linhas("SELECT * FROM ES_PRODUTO").Rows(0)
+        Dim r = Ler("SELECT * FROM ES_PRODUTO").Rows(0)
         Assert.Equal(5.0, CDbl(r("Quant")))
         ' Members left blank keep what was stored.
         Assert.Equal("PRODUTO 10", r("NProd"))
@@ -66,7 +62,7 @@ Public Class VendasTests
     Sub ItemDoPontoDeVendaGravado()
         Dim item As New TMP_POS With {.Doc = "P1", .CProd = 4, .NProd = "CAFE", .Quant = 1, .VTot = 9.9, .Cid = "CAIXA1"}
         Assert.True(New AdicionarProdutosTMP_POSBo With {._ES_PRODUTO = item}.AdicionarProdutosTMP_POS())
-        Dim r = Linhas("SELECT * FROM TMP_POS").Rows(0)
+        Dim r = Ler("SELECT * FROM TMP_POS").Rows(0)
         Assert.Equal("CAFE", r("NProd"))
         Assert.Equal("CAIXA1", r("Cid"))
         Assert.True(CInt(r("ID")) > 0, "the table numbers the item")
@@ -78,7 +74,7 @@ Public Class VendasTests
             Dim p As New PARCELA With {.Doc = "V1", .DVenc = #4/2/2024#.AddMonths(i - 1), .Valor = 50, .Origem = "VENDA"}
             Assert.True(New AdicionarParcelasBo With {._Parcela = p}.AdicionarParcelas())
         Next
-        Dim t = Linhas("SELECT * FROM PARCELA ORDER BY DVenc")
+        Dim t = Ler("SELECT * FROM PARCELA ORDER BY DVenc")
         Assert.Equal(2, t.Rows.Count)
         Assert.Equal(#5/2/2024#, CDate(t.Rows(1)("DVenc")))
         Assert.Equal(50.0, CDbl(t.Rows(1)("Valor")))
@@ -87,7 +83,7 @@ Public Class VendasTests
     <Fact>
     Sub PartilhaDeICMSGravada()
         Assert.True(New AdicionarPartilhaICMSBo().AdicionarPartilhaICMS("MT", "SP", "F", True))
-        Dim r = Linhas("SELECT * FROM PARTILHA_ICMS").Rows(0)
+        Dim r = Ler("SELECT * FROM PARTILHA_ICMS").Rows(0)
         Assert.Equal("MT", r("UFOrigem"))
         Assert.Equal("SP", r("UFDestino"))
         Assert.True(CBool(r("Aplicar")))
@@ -100,7 +96,7 @@ Public Class VendasTests
         Assert.True(bo.AdicionarSolicit(3, "JOAO", "", "DESCONTO", "pede 5%", "", "V2", False, "CAIXA1"))
         Assert.Equal("2", bo._UltimoControle)
         Assert.True(New AlterarSolicitBo().AlterarSolicit("CO000002", "LIBERADO", True, nusuario:="MARIA"))
-        Dim t = Linhas("SELECT * FROM SOLICIT ORDER BY Controle")
+        Dim t = Ler("SELECT * FROM SOLICIT ORDER BY Controle")
         Assert.Equal("CO000001", t.Rows(0)("Controle"))
         Assert.False(CBool(t.Rows(0)("Status")))
         Assert.Equal("LIBERADO", t.Rows(1)("TipoRecado"))
@@ -162,7 +158,7 @@ Public Class VendasTests
         Assert.True(bo.AdicionarNumeradoresCTE(3))
         Assert.True(bo.AdicionarNumeradoresCTE(2))
         Assert.True(bo.AdicionarNumeradoresCTE(1, 50))
-        Assert.Equal({1, 2, 3, 4, 5, 50}, Linhas("SELECT Numero FROM CONTROLE_CTE ORDER BY Numero").Rows.Cast(Of DataRow).Select(Function(r) CInt(r(0))))
+        Assert.Equal({1, 2, 3, 4, 5, 50}, Ler("SELECT Numero FROM CONTROLE_CTE ORDER BY Numero").Rows.Cast(Of DataRow).Select(Function(r) CInt(r(0))))
     End Sub
 
     Private Shared Function Docs(t As DataTable, Optional coluna As String = "Doc") As String
