@@ -240,10 +240,9 @@ Public Class TellaRiaRemotoTests
             Mysql("INSERT INTO sinc_areceber_baixa (empresa, id_bubble, id_areceber, forma_rec, data, valor, `desc`, juros) VALUES (@p0, 'baixa1', @p1, 'CAIXA', NOW(), 100, 0, 0)", empresa, v1)
             NoApp("pessoas", New With {.empresa = empresa, .sinc_no_servidor = True, .nclifor = "BIA", .fant = "BIA", .cpf_cnpj = "", .cidade = "", .uf = "", .bairro = "", .endereco = ""})
             NoApp("areceber_erp", New With {.empresa = empresa, .sinc_no_servidor = True, .codigo_cliente = 1, .codigo_contagerencial = 1, .nome_cliente = "ANA", .documento = "APP1",
-                .tipo_doc = "BOL", .saldo = "50", .emissao = "06/01/2030", .vencimento = "06/30/2030", .descricao_contagerencial = "VENDAS", .observacao = ""})
-            Dim paga = NoApp("pagas_erp", New With {.empresa = empresa, .documento = "PG1", .codigo_cliente = "1", .nome_cliente = "ANA", .codigo_contagerencial = "1",
-                .tipo_doc = "DIN", .pagamento = "2030-06-01", .valor = 30, .vpago = 30, .aorigem2 = "", .ccusto = "0"})
-            Mysql("INSERT INTO sinc_lancar_pagas (empresa, id_bubble) VALUES (@p0, @p1)", empresa, paga)
+                .tipo_doc = "BOL", .saldo = "75.40", .emissao = "2030-06-01", .vencimento = "2030-06-30", .descricao_contagerencial = "VENDAS", .observacao = ""})
+            NoApp("apagar_erp", New With {.empresa = empresa, .sinc_no_servidor = True, .codigo_cliente = 1, .codigo_contagerencial = 1, .nome_cliente = "ANA", .documento = "APP2",
+                .tipo_doc = "BOL", .saldo = "30.25", .emissao = "2030-06-01", .vencimento = "2030-06-30", .descricao_contagerencial = "VENDAS", .observacao = ""})
             sinc.DadosEmpresaLogada = New Key_Empresa With {.CGC = cnpj}
             sinc.sinc_vendas = True : sinc.sinc_pessoas = True : sinc.sinc_receber_recebidas = True : sinc.sinc_pagar_pagas = True
 
@@ -255,12 +254,53 @@ Public Class TellaRiaRemotoTests
             Assert.Equal(0, Local("SELECT CProd FROM PRODUTO WHERE SINC = False").Rows.Count)
             Assert.Contains(DoApp("areceber_erp"), Function(o) o("documento").ToString = "V2")
             Assert.Equal(1, Local("SELECT CCliFor FROM CLIFOR WHERE NCliFor = 'BIA'").Rows.Count)
-            Assert.Equal(1, Local("SELECT ID FROM ARECEBER WHERE Doc = 'APP1'").Rows.Count)
+            Assert.Equal(75.4, CDbl(Local("SELECT Valor FROM ARECEBER WHERE Doc = 'APP1'").Rows(0)("Valor")))
+            Assert.Equal(30.25, CDbl(Local("SELECT Saldo FROM APAGAR WHERE Doc = 'APP2'").Rows(0)("Saldo")))
             Assert.Equal(0, Local("SELECT ID FROM ARECEBER WHERE Doc = 'V1'").Rows.Count)
             Assert.Equal(1, Local("SELECT ID FROM CX_RECEBIDAS WHERE Doc = 'V1'").Rows.Count)
             Assert.True(Espera(Function() Mysql("SELECT * FROM sinc_areceber_baixa WHERE empresa = @p0", empresa).Rows.Count = 0))
+        End Using
+    End Function
+
+    <Fact>
+    Async Function FilaDeBaixasSaiAntesDeASincSeguir() As Task
+        Using banco As New BancoDeTeste
+            For Each doc In {"V1", "V2"}
+                Local("INSERT INTO ARECEBER (CCliFor, NCliFor, CConta, Doc, DEmis, DMov, DVenc, Valor, Saldo) VALUES (1, 'ANA', 1, '" & doc & "', #06/01/2030#, #06/01/2030#, #06/30/2030#, 100, 100)")
+                Mysql("INSERT INTO sinc_areceber_baixa (empresa, id_bubble, id_areceber, forma_rec, data, valor, `desc`, juros) VALUES (@p0, @p1, @p2, 'CAIXA', NOW(), 100, 0, 0)", empresa, "baixa" & doc, Local("SELECT ID FROM ARECEBER WHERE Doc = '" & doc & "'").Rows(0)("ID"))
+            Next
+
+            Await sinc.ObterDadosMysqlAreceber_Async(empresa)
+
+            Assert.Equal(0, Mysql("SELECT * FROM sinc_areceber_baixa WHERE empresa = @p0", empresa).Rows.Count)
+            Assert.Equal(2, Local("SELECT ID FROM CX_RECEBIDAS").Rows.Count)
+        End Using
+    End Function
+
+    <Fact>
+    Async Function PagamentoEmDinheiroNoAppEntraNoCaixa() As Task
+        Using banco As New BancoDeTeste
+            Await sinc.CriarCamposSincNasTabelas()
+            Dim paga = NoApp("pagas_erp", New With {.empresa = empresa, .documento = "PG1", .codigo_cliente = "1", .nome_cliente = "ANA", .codigo_contagerencial = "1",
+                .tipo_doc = "DIN", .pagamento = "2030-06-01", .valor = 30, .vpago = 30, .aorigem2 = "", .ccusto = "0"})
+            Mysql("INSERT INTO sinc_lancar_pagas (empresa, id_bubble) VALUES (@p0, @p1)", empresa, paga)
+            sinc.DadosEmpresaLogada = New Key_Empresa With {.CGC = cnpj}
+
+            Assert.True(Await sinc.SincronismoPesado())
+
             Assert.Equal(1, Local("SELECT ID FROM CX_PAGAS WHERE Doc = 'PG1'").Rows.Count)
+            Assert.Equal(30.0, CDbl(Local("SELECT Debito FROM CX_CAIXA WHERE Doc = 'PG1'").Rows(0)("Debito")))
             Assert.Equal(0, Mysql("SELECT * FROM sinc_lancar_pagas WHERE empresa = @p0", empresa).Rows.Count)
+        End Using
+    End Function
+
+    <Fact>
+    Async Function ContaDoAppEntraNumSincNovo() As Task
+        Using banco As New BancoDeTeste
+            Await sinc.CriarCamposSincNasTabelas()
+            Dim id = NoApp("apagar_erp", New With {.empresa = empresa, .documento = "N1", .sinc_no_servidor = True})
+            Assert.True(Await New Sinc With {.temInternet = True}.AdicionaApagarSINC("INSERT INTO APAGAR (DVenc, DEmis, DMov, CCliFor, CConta, Doc, Valor, Saldo, Sinc) VALUES (#06/30/2030#, #06/01/2030#, #06/01/2030#, 1, 1, 'N1', 10, 10, True)", True, "N1", "N1", id))
+            Assert.Equal(1, Local("SELECT ID FROM APAGAR WHERE Doc = 'N1'").Rows.Count)
         End Using
     End Function
 

@@ -17,7 +17,7 @@ Partial Public Class Sinc
     ''' datos_app is late-bound and needs a Rows collection with id_areceber and id_bubble columns.
     ''' Rows are handled one at a time, and each remote call is awaited before the next row.
     ''' </summary>
-    Public Async Sub Deletar_AreceberBubbleMysql(datos_app As Object) 'ok
+    Public Async Function Deletar_AreceberBubbleMysql(datos_app As Object) As Task 'ok
         ' Marks a sync exchange as running. It is reset after the outer Try.
         tonomeiodeumaconversacombubble = True
         Try
@@ -136,5 +136,5 @@ Partial Public Class Sinc
             _log = Nothing
         End Try
         tonomeiodeumaconversacombubble = False
-    End Sub
+    End Function
 End Class

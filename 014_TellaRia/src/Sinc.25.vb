@@ -10,7 +10,7 @@ Partial Public Class Sinc
     ''' For each row with a positive id_areceber, removes the local sync row, then deletes the cloud
     ''' payable or, if a local payable still exists, only marks it unsynced.
     ''' </summary>
-    Public Async Sub Deletar_ApagarBubbleMysql(datos_app As Object)
+    Public Async Function Deletar_ApagarBubbleMysql(datos_app As Object) As Task
         Dim contasAPagarBO As ObterRelacaoContasAPagarBo
         tonomeiodeumaconversacombubble = True
         Try
@@ -30,7 +30,7 @@ Partial Public Class Sinc
                 Dim ret As Boolean = Await Me.CheckForInternetConnectionAsync
                 If ret = False Then
                     retorno = False 'Infelizmente, você não está conectado à Internet. 
-                    Exit Sub
+                    Exit Function
                 End If
             End If
 
@@ -54,14 +54,14 @@ Partial Public Class Sinc
 
                 tosemConexaoComServidorMysql = True
                 retorno = False
-                Exit Sub
+                Exit Function
             End Try
 
             ' A flag left True by an earlier failed open also stops the run here; it is cleared
             ' only after a full pass.
             If tosemConexaoComServidorMysql Then
 
-                Exit Sub
+                Exit Function
             End If
 
             For Each row As DataRow In datos_app.Rows
@@ -167,7 +167,7 @@ Partial Public Class Sinc
         ' Reset after the normal path or a logged error.
         tonomeiodeumaconversacombubble = False
 
-    End Sub
+    End Function
 
     ''' <summary>
     ''' Looks up the receivable by id and DOC, retries by DOC alone when that finds nothing, and

@@ -767,11 +767,11 @@ incluirapagar:
                 End Select
 
                 Dim formaPagamentoBusca As String = formaPagamento.Trim
-                ' Both sides are uppercased, and a label must match a Case exactly to be posted. A
-                ' value that matches no Case adds no movement, although the baixa above has
-                ' already been posted.
+                ' Both sides are uppercased, and a label must match a Case exactly to be posted:
+                ' DINHEIRO CAIXA posts to the cash as DINHEIRO COFRE does to the safe. A value that
+                ' matches no Case adds no movement, although the baixa above has already been posted.
                 Select Case formaPagamentoBusca
-                    Case "Caixa".ToUpper
+                    Case "Caixa".ToUpper, "Dinheiro Caixa".ToUpper
                         dtCaixa.Add(AddCaixa(0, desSerealizaPagas.response.results(0).documento.ToString, CInt(Val(desSerealizaPagas.response.results(0).codigo_cliente.ToString)), CDate(desSerealizaPagas.response.results(0).pagamento.ToString), CDbl(FormatNumber(desSerealizaPagas.response.results(0).valor.ToString, 2)), CInt(Val(desSerealizaPagas.response.results(0).codigo_contagerencial.ToString)), CDate(desSerealizaPagas.response.results(0).pagamento.ToString), CDate(desSerealizaPagas.response.results(0).pagamento.ToString), Nothing, desSerealizaPagas.response.results(0).documento.ToString, formaPagamento, True))
                     Case "Dinheiro Cofre".ToUpper, "COFRE", "Permuta".ToUpper
                         dtCofre.Add(addCofre(0, desSerealizaPagas.response.results(0).documento.ToString, CInt(Val(desSerealizaPagas.response.results(0).codigo_cliente.ToString)), CDate(desSerealizaPagas.response.results(0).pagamento.ToString), CDbl(FormatNumber(desSerealizaPagas.response.results(0).valor.ToString, 2)), CInt(Val(desSerealizaPagas.response.results(0).codigo_contagerencial.ToString)), CDate(desSerealizaPagas.response.results(0).pagamento.ToString), CDate(desSerealizaPagas.response.results(0).pagamento.ToString), Nothing, desSerealizaPagas.response.results(0).documento.ToString, formaPagamento, True))

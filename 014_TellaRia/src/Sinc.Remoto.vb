@@ -121,12 +121,12 @@ Partial Public Class Sinc
         Return AplicaFilaDeBaixasAsync("sinc_apagar_baixa", empresa, AddressOf Baixar_Contas_Apagar, AddressOf Deletar_ApagarBubbleMysql)
     End Function
 
-    Private Async Function AplicaFilaDeBaixasAsync(tabela As String, empresa As String, baixar As Action(Of DataTable), limpar As Action(Of Object)) As Task(Of Object)
+    Private Async Function AplicaFilaDeBaixasAsync(tabela As String, empresa As String, baixar As Action(Of DataTable), limpar As Func(Of Object, Task)) As Task(Of Object)
         Dim fila = Await ExecutaMysqlAsync("SELECT * FROM " & tabela & " WHERE empresa = @empresa ORDER BY id", "@empresa", empresa)
         If fila.Rows.Count > 0 Then
             chegouaoFimdoFluxo = False
             baixar(fila)
-            If chegouaoFimdoFluxo Then limpar(fila)
+            If chegouaoFimdoFluxo Then Await limpar(fila)
         End If
         Return fila
     End Function

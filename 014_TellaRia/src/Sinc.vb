@@ -7,7 +7,7 @@ Imports Extencoes_Solar.Solar.Extencao
 
 Partial Public Class Sinc
     Public retorno As Boolean
-    Private _ConsultaGenericaBo As GENERIC.BLL.ConsultaGenericaBo
+    Private _ConsultaGenericaBo As New GENERIC.BLL.ConsultaGenericaBo
     Public _idBubble_ As String
     Private _CX_CAIXA As CX_CAIXA
     Private _CX_BANCO As CX_BANCO
