@@ -45,6 +45,14 @@ Public Class FinanceiroTests
     End Sub
 
     <Fact>
+    Sub Receber_ListaPeloCnpjDoCliente()
+        Executar("INSERT INTO CLIFOR (CCliFor, NCliFor, CGC, CPF) VALUES (7, 'CLIENTE 7', '11222333000181', '')")
+        Receber("NF101", 10, Hoje)
+        Receber("NF102", 20, Hoje, cclifor:=8)
+        Assert.Equal("NF101", Docs(New ObterRelacaoContasAReceberBo().ObterRelacaoContasAReceber(CPFCNPJ:="11222333000181")))
+    End Sub
+
+    <Fact>
     Sub Recebida_BaixadaEExcluida()
         Dim bo As New AdicionarCX_RECEBIDASBo With {._CX_RECEBIDAS = New CX_RECEBIDAS With {.Doc = "NF200", .CCliFor = 7, .CConta = 3, .DMov = Hoje, .DVenc = Hoje, .Valor = 80, .Recebido = 80}}
         Assert.True(bo.AdicionarCX_RECEBIDAS())
@@ -227,6 +235,29 @@ Public Class FinanceiroTests
         Assert.Equal(50.0, CDbl(ds.Tables("CX_COFRE_PT").Rows(0)("SaldoCofre")))
         Assert.Equal(50.0, CDbl(ds.Tables("CX_BANCO").Rows(0)("SaldoBanco")))
         Assert.Equal(2, ds.Tables("CX_COFRE_GRAFICO").Rows.Count)
+    End Sub
+
+    <Fact>
+    Sub SaldoDisponivel_FaixasDeAtrasoEBancoSoComCreditos()
+        Dim dia As New Date(2026, 12, 15)
+        Receber("NF1", 100, New Date(2026, 12, 10))
+        Receber("NF2", 70, New Date(2026, 6, 1))
+        Receber("NF3", 725.4, New Date(2027, 1, 15))
+        Assert.True(New AdicionarCX_BancoBO With {._CX_BANCO = New CX_BANCO With {.CBco = 2, .Natu = "C", .Credito = 250, .Valor = 250, .DMov = dia, .DComp = dia}}.AdicionarCX_BANCO())
+        Dim ds = New ObterSaldoDisponivelGeralBo().ObterSaldoDisponivelGeral(dia)
+        Assert.Equal(100.0, CDbl(ds.Tables("INADI_1_A_30").Rows(0)("SomaDeSaldo1a30")))
+        Assert.Equal(70.0, CDbl(ds.Tables("INADI_ACIMA_DE_120").Rows(0)("SomaDeSaldoMais120")))
+        Assert.Equal(250.0, CDbl(ds.Tables("CX_BANCO").Rows(0)("SaldoBanco")))
+    End Sub
+
+    <Fact>
+    Sub Caixa_SemFechamentoNaoEstaFechado()
+        Dim fechado As New VerificarSeCaixadoUsuarioEstaFechadoBo
+        Caixa("VENDA", 60, 0, Hoje, ccx:=7)
+        Assert.False(fechado.VerificarSeCaixadoUsuarioEstaFechado(7))
+        Assert.False(fechado.VerificarSeCaixadoUsuarioEstaFechado(99))
+        Caixa("FECHAMENTO", 0, 0, Hoje, ccx:=7)
+        Assert.True(fechado.VerificarSeCaixadoUsuarioEstaFechado(7))
     End Sub
 
     <Fact>

@@ -32,6 +32,13 @@ Public Class LoguinGenericTests
     End Sub
 
     <Fact>
+    Sub UsuarioSemDiasClienteECustoEntra()
+        Assert.True(New AdicionarKey_UsuarioDao().AdicionarKey_Usuario("HELO", "y", 0, 0, False, "Caixa", "PC1", "2", False, "", "", False, 0, "", ""))
+        Dim helo = New UsuarioDao().ObterUsuarioPeloUsuarioESenha("HELO", "y")
+        Assert.Equal({0, 0, 0}, {helo.Dias, helo.CCLifor, helo.CCusto})
+    End Sub
+
+    <Fact>
     Sub VencimentoDaSenhaOuHojeSemData()
         Adicionar("CAIO", "x", New Date(2024, 3, 10))
         Adicionar("DANI", "x")

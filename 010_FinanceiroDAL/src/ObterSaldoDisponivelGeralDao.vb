@@ -123,10 +123,10 @@ Public Class ObterSaldoDisponivelGeralDao
             ' The bank balance filters on DComp, so rows with a null DComp are left out. The bank
             ' chart below groups by DMov instead.
             If cbco <= 0 Then
-                sqlstatus = "SELECT Sum(CX_BANCO.Credito) AS SomaDeCredito, Sum(CX_BANCO.Debito) AS SomaDeDebito, (SomaDeCredito-SomaDeDebito) AS SaldoBanco  FROM CX_BANCO where DComp <= " & (D1) & " and CX_BANCO.DComp Is Not Null "
+                sqlstatus = "SELECT Sum(CX_BANCO.Credito) AS SomaDeCredito, Sum(CX_BANCO.Debito) AS SomaDeDebito, (IIF(SomaDeCredito Is Null,0,SomaDeCredito)-IIF(SomaDeDebito Is Null,0,SomaDeDebito)) AS SaldoBanco  FROM CX_BANCO where DComp <= " & (D1) & " and CX_BANCO.DComp Is Not Null "
 
             Else
-                sqlstatus = "SELECT Sum(CX_BANCO.Credito) AS SomaDeCredito, Sum(CX_BANCO.Debito) AS SomaDeDebito, (SomaDeCredito-SomaDeDebito) AS SaldoBanco  FROM CX_BANCO where DComp <= " & (D1) & " and CX_BANCO.DComp Is Not Null and CX_BANCO.CBco=" & cbco
+                sqlstatus = "SELECT Sum(CX_BANCO.Credito) AS SomaDeCredito, Sum(CX_BANCO.Debito) AS SomaDeDebito, (IIF(SomaDeCredito Is Null,0,SomaDeCredito)-IIF(SomaDeDebito Is Null,0,SomaDeDebito)) AS SaldoBanco  FROM CX_BANCO where DComp <= " & (D1) & " and CX_BANCO.DComp Is Not Null and CX_BANCO.CBco=" & cbco
 
             End If
 
@@ -275,7 +275,7 @@ Public Class ObterSaldoDisponivelGeralDao
             vencimento31a60 = "#" & datat30.ToString("MM/dd/yyyy") & "#"
 
             sqlstatus = "SELECT 'De 01 a 30 Dias' as 'De 01 a 30 Dias' , Sum(ARECEBER.Saldo) " & _
-            "AS SomaDeSaldo1a30 FROM ARECEBER HAVING ARECEBER.DVenc Between " & vencimento1a30 & " And  " & vencimento31a60 & ""
+            "AS SomaDeSaldo1a30 FROM ARECEBER WHERE ARECEBER.DVenc Between " & vencimento1a30 & " And  " & vencimento31a60 & ""
             Command.CommandText = sqlstatus
             _oledap = New OleDbDataAdapter(Command)
             dtR = New DataTable
@@ -298,7 +298,7 @@ Public Class ObterSaldoDisponivelGeralDao
             vencimento31a60 = "#" & datat30.ToString("MM/dd/yyyy") & "#"
 
             sqlstatus = "SELECT 'De 31 a 60 Dias' as 'De 31 a 60 Dias' , Sum(ARECEBER.Saldo) " & _
-            "AS SomaDeSaldo31a60 FROM ARECEBER HAVING ARECEBER.DVenc Between " & vencimento1a30 & " And  " & vencimento31a60 & ""
+            "AS SomaDeSaldo31a60 FROM ARECEBER WHERE ARECEBER.DVenc Between " & vencimento1a30 & " And  " & vencimento31a60 & ""
             Command.CommandText = sqlstatus
             _oledap = New OleDbDataAdapter(Command)
             dtR = New DataTable
@@ -321,7 +321,7 @@ Public Class ObterSaldoDisponivelGeralDao
             vencimento31a60 = "#" & datat30.ToString("MM/dd/yyyy") & "#"
 
             sqlstatus = "SELECT 'De 61 a 90 Dias' as 'De 61 a 90 Dias' , Sum(ARECEBER.Saldo) " & _
-            "AS SomaDeSaldo61a90 FROM ARECEBER HAVING ARECEBER.DVenc Between " & vencimento1a30 & " And  " & vencimento31a60 & ""
+            "AS SomaDeSaldo61a90 FROM ARECEBER WHERE ARECEBER.DVenc Between " & vencimento1a30 & " And  " & vencimento31a60 & ""
             Command.CommandText = sqlstatus
             _oledap = New OleDbDataAdapter(Command)
             dtR = New DataTable
@@ -343,7 +343,7 @@ Public Class ObterSaldoDisponivelGeralDao
             vencimento31a60 = "#" & datat30.ToString("MM/dd/yyyy") & "#"
 
             sqlstatus = "SELECT 'De 91 a 120 Dias' as 'De 91 a 120 Dias' , Sum(ARECEBER.Saldo) " & _
-            "AS SomaDeSaldo91a120 FROM ARECEBER HAVING ARECEBER.DVenc Between " & vencimento1a30 & " And  " & vencimento31a60 & ""
+            "AS SomaDeSaldo91a120 FROM ARECEBER WHERE ARECEBER.DVenc Between " & vencimento1a30 & " And  " & vencimento31a60 & ""
             Command.CommandText = sqlstatus
             _oledap = New OleDbDataAdapter(Command)
             dtR = New DataTable
@@ -363,7 +363,7 @@ Public Class ObterSaldoDisponivelGeralDao
             ' equal to that start out of this row, because Between in the previous band already
             ' counts it.
             sqlstatus = "SELECT 'Acima de 120 Dias' as 'Acima de 120 Dias' , Sum(ARECEBER.Saldo) " & _
-            "AS SomaDeSaldoMais120 FROM ARECEBER HAVING ARECEBER.DVenc < " & vencimento1a30 & ""
+            "AS SomaDeSaldoMais120 FROM ARECEBER WHERE ARECEBER.DVenc < " & vencimento1a30 & ""
             Command.CommandText = sqlstatus
             _oledap = New OleDbDataAdapter(Command)
             dtR = New DataTable

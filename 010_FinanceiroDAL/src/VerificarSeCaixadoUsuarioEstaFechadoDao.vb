@@ -14,7 +14,7 @@ Public Class VerificarSeCaixadoUsuarioEstaFechadoDao
     ''' </summary>
     Public Function VerificarSeCaixadoUsuarioEstaFechado(ByVal CCx As Integer, Optional ByVal dtCaixa As String = "", Optional ByVal cUsuario As Integer = 0, Optional ByVal DOC As String = "", Optional ByVal operador As String = "=", Optional ByVal opcao As Byte = 0) As Boolean
 
-        VerificarSeCaixadoUsuarioEstaFechado = True
+        VerificarSeCaixadoUsuarioEstaFechado = False
         Try
 
             Command = New OleDbCommand()

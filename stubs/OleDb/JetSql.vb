@@ -18,7 +18,7 @@ Friend Module JetSql
     ''' <summary>The statement in SQLite's dialect; each ? or @name marker becomes @p0, @p1… by position.</summary>
     Friend Function Traduzir(sql As String) As String
         Dim n = 0
-        Dim s = Regex.Replace(sql, "(\+\s*)?'(?:[^']|'')*'(\s*\+)?|#[^#]+#|\?|@\w+|\bnow\b(?!\s*\()|\bleft(?=\s*\()|\[(\w+)\.(\w+)\]|\[(?=\s*SELECT\b)|\]\.(?=\s*AS\b)|;",
+        Dim s = Regex.Replace(sql, "(\+\s*)?'(?:[^']|'')*'(\s*\+)?|#[^#]+#|\?|@\w+(?:\.\w+)*|\bnow\b(?!\s*\()|\bleft(?=\s*\()|\[(\w+)\.(\w+)\]|\[(?=\s*SELECT\b)|\]\.(?=\s*AS\b)|;",
             Function(m)
                 Dim v = m.Value
                 If v.StartsWith("'") AndAlso v.EndsWith("'") Then Return "'" & DataDeTexto(v.Substring(1, v.Length - 2)) & "'"
