@@ -243,9 +243,13 @@ Public Class FinanceiroTests
         Receber("NF1", 100, New Date(2026, 12, 10))
         Receber("NF2", 70, New Date(2026, 6, 1))
         Receber("NF3", 725.4, New Date(2027, 1, 15))
+        Receber("NF4", 40, New Date(2026, 9, 15))
+        Receber("NF5", 30, New Date(2026, 8, 15))
         Assert.True(New AdicionarCX_BancoBO With {._CX_BANCO = New CX_BANCO With {.CBco = 2, .Natu = "C", .Credito = 250, .Valor = 250, .DMov = dia, .DComp = dia}}.AdicionarCX_BANCO())
         Dim ds = New ObterSaldoDisponivelGeralBo().ObterSaldoDisponivelGeral(dia)
         Assert.Equal(100.0, CDbl(ds.Tables("INADI_1_A_30").Rows(0)("SomaDeSaldo1a30")))
+        Assert.Equal(40.0, CDbl(ds.Tables("INADI_31_A_60").Rows(0)("SomaDeSaldo31a60")))
+        Assert.Equal(30.0, CDbl(ds.Tables("INADI_61_A_90").Rows(0)("SomaDeSaldo61a90")))
         Assert.Equal(70.0, CDbl(ds.Tables("INADI_ACIMA_DE_120").Rows(0)("SomaDeSaldoMais120")))
         Assert.Equal(250.0, CDbl(ds.Tables("CX_BANCO").Rows(0)("SaldoBanco")))
     End Sub

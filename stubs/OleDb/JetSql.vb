@@ -38,6 +38,10 @@ Friend Module JetSql
         ' SQLite's SET takes the column without its table.
         If s.StartsWith("UPDATE", StringComparison.OrdinalIgnoreCase) Then s = Regex.Replace(s, "(\bSET\s+|,\s*)\w+\.(\w+\s*=[^=])", "$1$2", RegexOptions.IgnoreCase)
 
+        ' Jet's Between takes its two bounds in either order; SQLite's needs the lower one first.
+        Const limite = "('(?:[^']|'')*'|@p\d+|-?[\w.]+)"
+        s = Regex.Replace(s, "\bBETWEEN\s+" & limite & "\s+AND\s+" & limite, "BETWEEN min($1,$2) AND max($1,$2)", RegexOptions.IgnoreCase)
+
         s = Apelidos(s)
         Dim top = Regex.Match(s, "^SELECT\s+(DISTINCT\s+)?TOP\s+(\d+)\s", RegexOptions.IgnoreCase)
         If top.Success Then s = "SELECT " & top.Groups(1).Value & s.Substring(top.Length) & " LIMIT " & top.Groups(2).Value
