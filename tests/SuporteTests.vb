@@ -46,7 +46,14 @@ Public Class SuporteTests
         grade.Columns(1).HeaderText = "Nome"
         grade.Rows.Add(7, "Ana")
         grade.Rows.Add(8, "Bia")
+        ' An Excel the user opened before the export keeps running.
+        Dim excel = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName(), "EXCEL")
+        Directory.CreateDirectory(Path.GetDirectoryName(excel))
+        File.Copy("/bin/sleep", excel)
+        Dim doUsuario = Process.Start(excel, "60")
         Responder(DialogResult.No, arquivo, Sub() Call New Extencoes_Solar.clsExportExcel().ExportExcel(grade))
+        Assert.False(doUsuario.HasExited)
+        doUsuario.Kill()
         Using pasta As New XLWorkbook(arquivo)
             Dim folha = pasta.Worksheet(1)
             For linha = 0 To 2

@@ -13,6 +13,7 @@ namespace Extencoes_Solar
     {
         private Form frmModalGlobal;
         private SaveFileDialog saveFileDialog1;
+        private int[] userExcelProcessIds;
 
         public enum MSApplications
         {
@@ -133,6 +134,7 @@ namespace Extencoes_Solar
             {
                 try
                 {
+                    userExcelProcessIds = Array.ConvertAll(System.Diagnostics.Process.GetProcessesByName("EXCEL"), p => p.Id);
                     // Create an instance of Excel and add a workbook
                     Excel.Application xlApp = new Excel.Application();
                     Excel.Workbook xlWorkBook = xlApp.Workbooks.Add();
@@ -230,15 +232,13 @@ namespace Extencoes_Solar
                     releaseObject(xlApp);
                     releaseObject(xlWorkBook);
                     releaseObject(xlWorkSheet);
-                    // Kills every process named EXCEL, including instances the user opened
-                    // independently, not just the one started here.
+                    // Kills only the EXCEL processes that were not running before the export,
+                    // leaving instances the user opened independently.
                     FinalizaExcel();
 
                     Wait.BLL.Wait.Close();
                     frmModalGlobal = new global::Solar.Core.MetroMessageBox("Sucesso!", "Os dados foram exportados com êxito para o arquivo do excel." + Constants.vbCrLf + "Gostaria de abrir o arquivo: " + saveFileDialog1.FileName.ToString(), 5, 0, "", "", false, false, "");
-                    frmModalGlobal.ShowDialog();
-                    // The message box has already been shown and closed by the previous line, so
-                    // this shows it a second time over the dimmed screen; its DialogResult is read
+                    // Shows the message box over the dimmed screen; its DialogResult is read
                     // afterwards.
                     Plexiglass(frmModalGlobal);
 
@@ -258,7 +258,6 @@ namespace Extencoes_Solar
                 {
                     Wait.BLL.Wait.Close();
                     frmModalGlobal = new global::Solar.Core.MetroMessageBox("Erro ao Exportar!", "Aconteceu um erro: " + ex.Message, 2, 0, "", "", false, false, "");
-                    frmModalGlobal.ShowDialog();
                     Plexiglass(frmModalGlobal);
 
                 }
@@ -310,7 +309,8 @@ namespace Extencoes_Solar
             System.Diagnostics.Process[] excelProc = System.Diagnostics.Process.GetProcessesByName("EXCEL");
             foreach (System.Diagnostics.Process process in excelProc)
             {
-                process.Kill();
+                if (Array.IndexOf(userExcelProcessIds, process.Id) < 0)
+                    process.Kill();
             }
         }
     }
