@@ -82,7 +82,7 @@ namespace GENERIC.DAL
             {
                 // Reached only when opening the connection or the transaction fails; the error is
                 // rethrown with its stack trace kept.
-                _transacao.Rollback();
+                _transacao?.Rollback();
                 throw;
             }
             finally
@@ -152,7 +152,7 @@ namespace GENERIC.DAL
             }
             catch (Exception ex)
             {
-                _transacao.Rollback();
+                _transacao?.Rollback();
                 throw;
             }
             finally
