@@ -54,6 +54,12 @@ Public Class LoguinGenericTests
         Assert.True(Await bo.AlterarporQueryAsync("INSERT INTO KEY_PERMIS (CUsuario, CModulo, Chave, Status) VALUES (70, 1, 'VENDAS', True)"))
         Assert.True(bo.AlterarporQuery("INSERT INTO KEY_PERMIS (CUsuario, CModulo, Chave, Status) VALUES (70, 2, 'CAIXA', False)"))
         Assert.True(bo.AlterarporQuery("INSERT INTO KEY_PERMIS (CUsuario, CModulo, Chave, Status) VALUES (71, 1, 'VENDAS', True)"))
+        ' A database that cannot be opened: the caller gets the connection's own error.
+        Dim banco = StringDeConecao.LinhaDeConexao.Linha
+        StringDeConecao.LinhaDeConexao.Linha = "PROVIDER=MICROSOFT.JET.OLEDB.4.0;DATA SOURCE=" & IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName(), "BANCO.mdb")
+        Dim aoAbrir = Assert.ThrowsAny(Of Exception)(Sub() Conexao.Conectar())
+        Assert.Equal(aoAbrir.Message, Assert.Throws(Of Exception)(Function() bo.AlterarporQuery("DELETE FROM KEY_PERMIS")).Message)
+        StringDeConecao.LinhaDeConexao.Linha = banco
         Dim permissoes = New PermissaoDao().ObterPermissaoUsuario(70)
         Assert.Equal({"VENDAS", "CAIXA"}, permissoes.Rows.Cast(Of DataRow).Select(Function(r) r("Chave").ToString()))
         Assert.Equal({True, False}, permissoes.Rows.Cast(Of DataRow).Select(Function(r) CBool(r("Status"))))

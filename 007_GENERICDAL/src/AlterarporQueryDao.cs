@@ -56,8 +56,9 @@ namespace GENERIC.DAL
             catch (Exception ex)
             {
                 // If the connection or transaction could not be opened, the transaction is still
-                // null here and this call throws instead of the original error.
-                _transacao.Rollback();
+                // null here, so no rollback is attempted and the original error is rethrown.
+                if (_transacao != null)
+                    _transacao.Rollback();
                 throw new Exception(ex.Message);
             }
             finally
@@ -113,7 +114,8 @@ namespace GENERIC.DAL
             }
             catch (Exception ex)
             {
-                _transacao.Rollback();
+                if (_transacao != null)
+                    _transacao.Rollback();
                 throw new Exception(ex.Message);
             }
             finally
