@@ -228,7 +228,7 @@ Public Class AlterarProdutoDao
             Return r
         Catch ex As Exception
             ' Undoes the UPDATE before the error leaves the method.
-            _transacao.Rollback()
+            If _transacao IsNot Nothing Then _transacao.Rollback()
             ' Callers receive a plain Exception carrying only the message text. The original
             ' exception type is not passed on, so callers must catch Exception rather than a
             ' provider-specific type.
@@ -421,7 +421,7 @@ Public Class AlterarProdutoDao
         Catch ex As Exception
             ' Undoes the update. The caller's awaited Task then faults with a plain Exception
             ' carrying only the message.
-            _transacao.Rollback()
+            If _transacao IsNot Nothing Then _transacao.Rollback()
             Throw New Exception(ex.Message)
         Finally
             If Not _transacao Is Nothing Then

@@ -100,7 +100,7 @@ Public Class AdcionarSequenciaRemessaDao
 
             AdcionarSequenciaRemessa = True
         Catch ex As Exception
-            _transacao.Rollback()
+            If _transacao IsNot Nothing Then _transacao.Rollback()
             Throw New Exception(ex.Message)
         Finally
             If Not _transacao Is Nothing Then

@@ -95,7 +95,7 @@ Public Class AdicionarCX_CHEQUEDao
             Return True
 
         Catch ex As Exception
-            _transacao.Rollback()
+            If _transacao IsNot Nothing Then _transacao.Rollback()
             Throw New System.Exception(ex.Message)
         Finally
             If _transacao IsNot Nothing Then

@@ -158,7 +158,7 @@ Public Class AdicionarCX_COFREDao
             _retvalor = True
             Return True
         Catch ex As Exception
-            _transacao.Rollback()
+            If _transacao IsNot Nothing Then _transacao.Rollback()
             Throw New Exception(ex.Message)
         Finally
 
@@ -310,7 +310,7 @@ Public Class AdicionarCX_COFREDao
             _retvalor = True
             Return True
         Catch ex As Exception
-            _transacao.Rollback()
+            If _transacao IsNot Nothing Then _transacao.Rollback()
             Throw New Exception(ex.Message)
         Finally
             If _transacao IsNot Nothing Then

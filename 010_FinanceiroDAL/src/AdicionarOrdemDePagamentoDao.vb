@@ -99,7 +99,7 @@ Public Class AdicionarOrdemDePagamentoDao
             _retvalor = True
             AdicionarOrdemDePagamento = True
         Catch ex As Exception
-            _transacao.Rollback()
+            If _transacao IsNot Nothing Then _transacao.Rollback()
             Throw New Exception(ex.Message)
         Finally
             If _transacao IsNot Nothing Then

@@ -137,7 +137,7 @@ Public Class AdicionarPrevisaoPRDao
 
             AdicionarPrevisaoPR = True
         Catch ex As Exception
-            _transacao.Rollback()
+            If _transacao IsNot Nothing Then _transacao.Rollback()
             ' Callers get a plain Exception carrying only the message; the original type and stack
             ' are not passed on.
             Throw New Exception(ex.Message)

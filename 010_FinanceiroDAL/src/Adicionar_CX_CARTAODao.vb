@@ -183,7 +183,7 @@ Public Class Adicionar_CX_CARTAODao
             AdicionarCX_CARTAO = True
 
         Catch ex As Exception
-            _transacao.Rollback()
+            If _transacao IsNot Nothing Then _transacao.Rollback()
             Throw New Exception(ex.Message)
         Finally
             If Not _transacao Is Nothing Then

@@ -176,7 +176,7 @@ Public Class Adicionar_Custos_de_ProducaoDao
             _retvalor = True
             Adicionar_Custos_de_Producao = True
         Catch ex As Exception
-            _transacao.Rollback()
+            If _transacao IsNot Nothing Then _transacao.Rollback()
             ' Callers receive only the message text; the original exception type and stack are not
             ' passed on.
             Throw New Exception(ex.Message)

@@ -238,7 +238,7 @@ Public Class AlterarCX_BancoDao
             _transacao.Commit()
             Retorno = True
         Catch ex As Exception
-            _transacao.Rollback()
+            If _transacao IsNot Nothing Then _transacao.Rollback()
             ' Callers receive a plain Exception that carries only the original message.
             Throw New Exception(ex.Message)
         Finally

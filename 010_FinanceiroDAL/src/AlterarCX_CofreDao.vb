@@ -154,7 +154,7 @@ Public Class AlterarCX_CofreDao
             Retorno = True
         Catch ex As Exception
             ' Undoes the update. Callers get a new Exception that carries only the message.
-            _transacao.Rollback()
+            If _transacao IsNot Nothing Then _transacao.Rollback()
             Throw New Exception(ex.Message)
         Finally
             If _transacao IsNot Nothing Then

@@ -84,7 +84,7 @@ Public Class AlterarCX_PAGASDao
             _transacao.Commit()
             Retorno = True
         Catch ex As Exception
-            _transacao.Rollback()
+            If _transacao IsNot Nothing Then _transacao.Rollback()
             Throw New Exception(ex.Message)
         Finally
             If _transacao IsNot Nothing Then

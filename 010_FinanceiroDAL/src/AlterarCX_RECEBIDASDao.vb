@@ -87,7 +87,7 @@ Public Class AlterarCX_RECEBIDASDao
             Return (cerror)
         Catch ex As Exception
             ' Only the message is passed on; the original exception type and stack trace are not.
-            _transacao.Rollback()
+            If _transacao IsNot Nothing Then _transacao.Rollback()
             Throw New Exception(ex.Message)
         Finally
             If Not _transacao Is Nothing Then
@@ -377,7 +377,7 @@ Public Class AlterarCX_RECEBIDASDao
             cerror = True
             Return (cerror)
         Catch ex As Exception
-            _transacao.Rollback()
+            If _transacao IsNot Nothing Then _transacao.Rollback()
             Throw New Exception(ex.Message)
         Finally
             If Not _transacao Is Nothing Then

@@ -245,7 +245,7 @@ Public Class Alterar_CX_CHEQUEDao
 
             Return True
         Catch ex As Exception
-            _transacao.Rollback()
+            If _transacao IsNot Nothing Then _transacao.Rollback()
             'throw an exception
             Throw New Exception(ex.Message)
         Finally

@@ -227,7 +227,7 @@ Public Class Alterar_ReciboDao
             Return True
         Catch ex As Exception
             ' Callers get a new Exception holding only the original message.
-            _transacao.Rollback()
+            If _transacao IsNot Nothing Then _transacao.Rollback()
             'throw an exception
             Throw New Exception(ex.Message)
         Finally

@@ -114,7 +114,7 @@ Public Class ExcluirAReceberDao
             Return Retorno
 
         Catch ex As Exception
-            _transacao.Rollback()
+            If _transacao IsNot Nothing Then _transacao.Rollback()
             Throw New Exception(ex.Message)
         Finally
             If Not _transacao Is Nothing Then
@@ -231,7 +231,7 @@ Public Class ExcluirAReceberDao
             Return Retorno
 
         Catch ex As Exception
-            _transacao.Rollback()
+            If _transacao IsNot Nothing Then _transacao.Rollback()
             Throw New Exception(ex.Message)
         Finally
             If Not _transacao Is Nothing Then

@@ -117,7 +117,7 @@ Public Class ExcluirCX_BancoDao
             Return Retorno
 
         Catch ex As Exception
-            _transacao.Rollback()
+            If _transacao IsNot Nothing Then _transacao.Rollback()
             Throw New Exception(ex.Message)
         Finally
             If Not _transacao Is Nothing Then

@@ -103,7 +103,7 @@ Public Class ExcluirCX_RecebidasDao
             End With
             ExcluirCX_Recebidas = True
         Catch ex As Exception
-            _transacao.Rollback()
+            If _transacao IsNot Nothing Then _transacao.Rollback()
             Throw New Exception(ex.Message)
         Finally
             If Not _transacao Is Nothing Then

@@ -90,7 +90,7 @@ Public Class ExcluirCaixa_ChequeDao
             Return Retorno
 
         Catch ex As Exception
-            _transacao.Rollback()
+            If _transacao IsNot Nothing Then _transacao.Rollback()
             Throw New Exception(ex.Message)
         Finally
             If Not _transacao Is Nothing Then

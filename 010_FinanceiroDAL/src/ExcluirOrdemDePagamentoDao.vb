@@ -67,7 +67,7 @@ Public Class ExcluirOrdemDePagamentoDao
             ExcluirOrdemDePagamento = True
         Catch ex As Exception
             ' Callers get a new Exception carrying only the original message.
-            _transacao.Rollback()
+            If _transacao IsNot Nothing Then _transacao.Rollback()
             Throw New Exception(ex.Message)
         Finally
             If Not _transacao Is Nothing Then

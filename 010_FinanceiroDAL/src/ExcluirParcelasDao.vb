@@ -66,7 +66,7 @@ Public Class ExcluirParcelasDao
 
             ExcluirParcelas = True
         Catch ex As Exception
-            _transacao.Rollback()
+            If _transacao IsNot Nothing Then _transacao.Rollback()
             Throw New Exception(ex.Message)
         Finally
             If Not _transacao Is Nothing Then

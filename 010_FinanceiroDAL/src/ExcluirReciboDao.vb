@@ -67,7 +67,7 @@ Public Class ExcluirReciboDao
             ExcluirRecibo = True
         Catch ex As Exception
             ' Rollback undoes the delete. Callers get a new Exception with only the message.
-            _transacao.Rollback()
+            If _transacao IsNot Nothing Then _transacao.Rollback()
             Throw New Exception(ex.Message)
         Finally
             If Not _transacao Is Nothing Then

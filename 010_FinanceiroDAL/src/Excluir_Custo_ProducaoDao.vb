@@ -65,7 +65,7 @@ Public Class Excluir_Custo_ProducaoDao
 
             Excluir_Custo_Producao = True
         Catch ex As Exception
-            _transacao.Rollback()
+            If _transacao IsNot Nothing Then _transacao.Rollback()
             Throw New Exception(ex.Message)
         Finally
             If Not _transacao Is Nothing Then

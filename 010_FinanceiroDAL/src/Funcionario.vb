@@ -282,7 +282,7 @@ Public Class AlterarCX_VENDADao
             arguments = True
             Return arguments
         Catch ex As Exception
-            _transacao.Rollback()
+            If _transacao IsNot Nothing Then _transacao.Rollback()
             Throw New Exception(ex.Message)
         Finally
             If _transacao IsNot Nothing Then
@@ -391,7 +391,7 @@ Public Class AlterarOrdemDePagamentoDao
             arguments = True
             Return arguments
         Catch ex As Exception
-            _transacao.Rollback()
+            If _transacao IsNot Nothing Then _transacao.Rollback()
             Throw New Exception(ex.Message)
         Finally
             If _transacao IsNot Nothing Then
@@ -601,7 +601,7 @@ Public Class Alterar_Custo_de_ProducaoDao
             arguments = True
             Return arguments
         Catch ex As Exception
-            _transacao.Rollback()
+            If _transacao IsNot Nothing Then _transacao.Rollback()
             Throw New Exception(ex.Message)
         Finally
             If _transacao IsNot Nothing Then
