@@ -160,7 +160,7 @@ namespace Extencoes_Solar
 
                         if (ElGrid.Columns[ColStart].Visible == true && ElGrid.Columns[ColStart].HeaderText.CompareTo("#") != 0)
                         {
-                            wksh.Cells[(int)1, (int)(ColStart + 1)].Value = ElGrid.Columns[ColStart].HeaderText;
+                            wksh.Cells[1, ColStart + 1].Value = ElGrid.Columns[ColStart].HeaderText;
                         }
                         else
                         {

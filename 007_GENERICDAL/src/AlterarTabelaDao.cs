@@ -53,18 +53,15 @@ namespace GENERIC.DAL
                 _transacao = Conexao.connection.BeginTransaction(IsolationLevel.ReadCommitted);
                 Command.Connection = Conexao.connection;
                 {
-                    var _with1 = Command;
-
-                    var strQuery = query;
-                    _with1.CommandText = strQuery;
-                    _with1.Transaction = _transacao;
+                    Command.CommandText = query;
+                    Command.Transaction = _transacao;
 
                     // An execution error is swallowed after rollback and reported only as false,
                     // so callers cannot tell a bad statement from a skipped one.
                     try
                     {
-                        _with1.ExecuteNonQuery();
-                        _with1.Parameters.Clear();
+                        Command.ExecuteNonQuery();
+                        Command.Parameters.Clear();
                         _transacao.Commit();
                         Altreturn = true;
                     }
@@ -127,16 +124,13 @@ namespace GENERIC.DAL
                 Conexao.Conectar();
                 _transacao = Conexao.connection.BeginTransaction(IsolationLevel.ReadCommitted);
                 Command.Connection = Conexao.connection;
-                var _with1 = Command;
-
-                var strQuery = query;
-                _with1.CommandText = strQuery;
-                _with1.Transaction = _transacao;
+                Command.CommandText = query;
+                Command.Transaction = _transacao;
 
                 try
                 {
-                    await _with1.ExecuteNonQueryAsync();
-                    _with1.Parameters.Clear();
+                    await Command.ExecuteNonQueryAsync();
+                    Command.Parameters.Clear();
                     _transacao.Commit();
                     Altreturn = true;
                 }

@@ -28,8 +28,6 @@ namespace GENERIC.DAL
         /// </summary>
         public bool AlterarporQuery(string query)
         {
-            bool Altreturn = false;
-
             try
             {
                 Conexao.Conectar();
@@ -37,20 +35,17 @@ namespace GENERIC.DAL
                 // command on a connection with an open transaction needs it set.
                 _transacao = Conexao.connection.BeginTransaction(IsolationLevel.ReadCommitted);
                 Command.Connection = Conexao.connection;
-                var _with1 = Command;
 
                 //ADICIONADO PARA CADA COMANDO
-                _with1.Connection = Conexao.connection;
-                _with1.CommandType = CommandType.Text;
-                _with1.CommandText = query;
-                _with1.Transaction = _transacao;
+                Command.Connection = Conexao.connection;
+                Command.CommandType = CommandType.Text;
+                Command.CommandText = query;
+                Command.Transaction = _transacao;
 
-                _with1.ExecuteNonQuery();
-                _with1.Parameters.Clear();
-                _with1 = null;
+                Command.ExecuteNonQuery();
+                Command.Parameters.Clear();
                 _transacao.Commit();
-                Altreturn = true;
-                return Altreturn;
+                return true;
 
             }
             catch (Exception ex)
@@ -89,27 +84,22 @@ namespace GENERIC.DAL
         /// </summary>
         public async Task<bool> AlterarporQueryAsync(string query)
         {
-            bool Altreturn;
-
             try
             {
                 Conexao.Conectar();
                 _transacao = Conexao.connection.BeginTransaction(IsolationLevel.ReadCommitted);
                 Command.Connection = Conexao.connection;
-                var _with1 = Command;
 
                 //ADICIONADO PARA CADA COMANDO
-                _with1.Connection = Conexao.connection;
-                _with1.CommandType = CommandType.Text;
-                _with1.CommandText = query;
-                _with1.Transaction = _transacao;
+                Command.Connection = Conexao.connection;
+                Command.CommandType = CommandType.Text;
+                Command.CommandText = query;
+                Command.Transaction = _transacao;
 
-                await _with1.ExecuteNonQueryAsync();
-                _with1.Parameters.Clear();
-                _with1 = null;
+                await Command.ExecuteNonQueryAsync();
+                Command.Parameters.Clear();
                 _transacao.Commit();
-                Altreturn = true;
-                return Altreturn;
+                return true;
 
             }
             catch (Exception ex)
