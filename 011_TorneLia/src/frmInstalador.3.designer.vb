@@ -1,4 +1,0 @@
-Partial Class frmInstalador
-    Inherits MetroFramework.Forms.MetroForm
-
-End Class
