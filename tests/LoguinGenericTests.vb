@@ -57,9 +57,12 @@ Public Class LoguinGenericTests
         ' A database that cannot be opened: the caller gets the connection's own error.
         Dim banco = StringDeConecao.LinhaDeConexao.Linha
         StringDeConecao.LinhaDeConexao.Linha = "PROVIDER=MICROSOFT.JET.OLEDB.4.0;DATA SOURCE=" & IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName(), "BANCO.mdb")
-        Dim aoAbrir = Assert.ThrowsAny(Of Exception)(Sub() Conexao.Conectar())
-        Assert.Equal(aoAbrir.Message, Assert.Throws(Of Exception)(Function() bo.AlterarporQuery("DELETE FROM KEY_PERMIS")).Message)
-        StringDeConecao.LinhaDeConexao.Linha = banco
+        Try
+            Dim aoAbrir = Assert.ThrowsAny(Of Exception)(Sub() Conexao.Conectar())
+            Assert.Equal(aoAbrir.Message, Assert.Throws(Of Exception)(Function() bo.AlterarporQuery("DELETE FROM KEY_PERMIS")).Message)
+        Finally
+            StringDeConecao.LinhaDeConexao.Linha = banco
+        End Try
         Dim permissoes = New PermissaoDao().ObterPermissaoUsuario(70)
         Assert.Equal({"VENDAS", "CAIXA"}, permissoes.Rows.Cast(Of DataRow).Select(Function(r) r("Chave").ToString()))
         Assert.Equal({True, False}, permissoes.Rows.Cast(Of DataRow).Select(Function(r) CBool(r("Status"))))

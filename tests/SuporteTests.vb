@@ -54,6 +54,7 @@ Public Class SuporteTests
         Responder(DialogResult.No, arquivo, Sub() Call New Extencoes_Solar.clsExportExcel().ExportExcel(grade))
         Assert.False(doUsuario.HasExited)
         doUsuario.Kill()
+        Directory.Delete(Path.GetDirectoryName(excel), True)
         Using pasta As New XLWorkbook(arquivo)
             Dim folha = pasta.Worksheet(1)
             For linha = 0 To 2

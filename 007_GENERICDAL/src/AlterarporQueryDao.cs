@@ -34,7 +34,6 @@ namespace GENERIC.DAL
                 // The transaction must be attached to the command before executing, since a
                 // command on a connection with an open transaction needs it set.
                 _transacao = Conexao.connection.BeginTransaction(IsolationLevel.ReadCommitted);
-                Command.Connection = Conexao.connection;
 
                 //ADICIONADO PARA CADA COMANDO
                 Command.Connection = Conexao.connection;
@@ -88,7 +87,6 @@ namespace GENERIC.DAL
             {
                 Conexao.Conectar();
                 _transacao = Conexao.connection.BeginTransaction(IsolationLevel.ReadCommitted);
-                Command.Connection = Conexao.connection;
 
                 //ADICIONADO PARA CADA COMANDO
                 Command.Connection = Conexao.connection;
