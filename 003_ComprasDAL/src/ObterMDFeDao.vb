@@ -227,7 +227,7 @@ Public Class ObterMDFeDao
                     .Parameters.Add("@cgc", OleDbType.Char).Value = DadosEmpresaLogada.CGC & ""
                 End If
 
-                qParametros(14, 0) = "Serie Like "
+                qParametros(14, 0) = "DFe.Serie Like "
                 If nSerie.Trim <> "" Then
                     qParametros(14, 1) = "@nSerie"
                     .Parameters.Add("@nSerie", OleDbType.Char).Value = "%" & nSerie.Trim & "%"
