@@ -85,7 +85,8 @@ Public Class ObterRelacaoFaturaBo
     ''' </summary>
     Public Function ObterRelacaoFatura(Optional Tipo As TipoDoc = TipoDoc.Ambos, Optional TipoVenda As TipoVenda = Vendas.BLL.ObterRelacaoFaturaBo.TipoVenda.Venda, Optional VerCanceladas As Canceladas = Vendas.BLL.ObterRelacaoFaturaBo.Canceladas.Nao, Optional dInicio As Date? = Nothing, Optional dTFim As Date? = Nothing, Optional nVendedor As String = "", Optional Convertida As Convertidas = Vendas.BLL.ObterRelacaoFaturaBo.Convertidas.Todas, Optional oQue As oQueBuscar = Vendas.BLL.ObterRelacaoFaturaBo.oQueBuscar.NCLifor, Optional sParametro As String = "", Optional StatusNFe As String = "", Optional NFSe As Integer = 0, Optional CVend As Integer = 0, Optional GerouAreceberOuCaixa As Boolean? = Nothing, Optional _Class As String = "", Optional CCoi As Integer = 0, Optional NCOi As String = "", Optional likes As Boolean = True, Optional CClifor As Integer = 0, Optional OSA As Boolean = False, Optional naOrdemde As String = "") As DataTable
         ' The loop ends only by returning a table or by throwing. The retry cases below repeat
-        ' with no count and no pause.
+        ' at most three times, with no pause.
+        Dim tentativas As Integer = 0
         Do
             Try
                 _ObterRelacaoFatura = New ObterRelacaoFaturaDao
@@ -119,10 +120,16 @@ Public Class ObterRelacaoFaturaBo
                 Else
                     Return relacaoFatura
                 End If
+            Catch ex As ObterRelacaoFaturaExceptions
+                Throw
             Catch ex As Exception
                 ' These two HResult values, and any message containing "Referência", restart
-                ' the whole query with the same arguments. If sParametro was already replaced
-                ' above, it now holds the name.
+                ' the whole query with the same arguments, up to three times. If sParametro was
+                ' already replaced above, it now holds the name.
+                tentativas += 1
+                If tentativas > 3 Then
+                    Throw New ObterRelacaoFaturaExceptions(ex.Message)
+                End If
                 If ex.HResult = -2146233088 Then
                     Continue Do
                 End If
