@@ -415,6 +415,7 @@ Public Class FinanceiroTests
         Assert.True(New AdicionarCX_PAGASBo With {._CX_PAGAS = New CX_PAGAS With {.Doc = "P1", .DMov = Hoje, .Valor = 12, .Pago = 12, .CCusto = 3}}.AdicionarCX_PAGAS())
         Dim lista As New ObterRelacaoCX_CaixaBo
         Assert.Equal("P1", Docs(lista.ObterRelacaoCX_Caixa(Natu:="D", CCusto:=3, dtInicio:=Hoje, dtFim:=Hoje)))
+        Assert.Equal("P1", Docs(lista.ObterRelacaoCX_Caixa(Natu:="D", CCusto:=3)))
         Assert.Equal("P1", Docs(lista.ObterRelacaoCX_Caixa(CCusto:=3)))
         Assert.Equal("P1", Docs(lista.ObterRelacaoCX_Caixa(CCx:=5, diferenteAbertura:=True)))
         Assert.Equal("ABERTURA,P1", Docs(lista.ObterRelacaoCX_Caixa(_CaixaAberto:=True)))

@@ -29,9 +29,9 @@ Public Class ObterRelacaoCX_CaixaBo
                 Dim strindoInic As String = ""
                 ' The round trip through a short-date string drops the time of day, so the
                 ' range starts and ends at midnight.
-                Dim inic As Date = FormatDateTime(dtInicio, DateFormat.ShortDate)
+                Dim inic As Date = FormatDateTime(dtInicio.GetValueOrDefault(), DateFormat.ShortDate)
                 Dim strfim As String = ""
-                Dim fimm As Date = FormatDateTime(dtFim, DateFormat.ShortDate)
+                Dim fimm As Date = FormatDateTime(dtFim.GetValueOrDefault(), DateFormat.ShortDate)
                 ' The month comes first in these literals, so day 5 of month 3 is written
                 ' #03/05/ followed by the year.
                 strindoInic = "#" & inic.ToString("MM/dd/yyyy") & "#"
@@ -45,9 +45,9 @@ Public Class ObterRelacaoCX_CaixaBo
                 ' Natu are doubled, and CCusto is an Integer.
                 dadosResultado = ofc.ConsultaGenerica("Select DISTINCT CX_CAIXA.*,CLI.NCLIFOR,FUN.FANT FROM  (((CX_CAIXA LEFT JOIN CX_CONTA ON CX_CAIXA.CCONTA=CX_CONTA.CCONTA) " &
                                              " LEFT JOIN CLIFOR as CLI ON CX_CAIXA.CCLIFOR=CLI.CCLIFOR )  LEFT JOIN CLIFOR as FUN ON CX_CAIXA.CCLIFOR=FUN.CCLIFOR )" &
-                                             IIf(Natu = "D", " LEFT JOIN CX_PAGAS ON CX_CAIXA.DOC=CX_PAGAS.DOC", " LEFT JOIN CX_RECEBIDAS ON CX_CAIXA.DOC=CX_RECEBIDAS.DOC") &
-                                             " where CX_CAIXA.Natu = '" & Natu.Trim.Replace("'", "''") & "' and " & IIf(Natu = "D", " CX_PAGAS.CCusto =" & CCusto, " CX_RECEBIDAS.CCusto =" & CCusto) &
-                                             " and " & where & " order by CX_CAIXA.Dmov, CX_CAIXA.id")
+                                             IIf(Natu.Trim = "D", " LEFT JOIN CX_PAGAS ON CX_CAIXA.DOC=CX_PAGAS.DOC", " LEFT JOIN CX_RECEBIDAS ON CX_CAIXA.DOC=CX_RECEBIDAS.DOC") &
+                                             " where CX_CAIXA.Natu = '" & Natu.Trim.Replace("'", "''") & "' and " & IIf(Natu.Trim = "D", " CX_PAGAS.CCusto =" & CCusto, " CX_RECEBIDAS.CCusto =" & CCusto) &
+                                             IIf(dtInicio.HasValue AndAlso dtFim.HasValue, " and " & where, "") & " order by CX_CAIXA.Dmov, CX_CAIXA.id")
 
             Else
                 dadosResultado = _ObterRelacaoCX_Caixa.ObterRelacaoCX_Caixa(origem1, Doc, dtInicio, dtFim, CConta, NConta, Natu, Valor, CClifor, NClifor, OBS, ID, Status, CCx, CDestino, Forma, CUsuario, diferenteAbertura, diferenteEncerramento, _Tipo, _CaixaAberto, TUDOMESMO, _Banco, _cheque, porOnde, _VENDA, _hmovas, apenasaCONCILIAR, refinar, CCusto)
