@@ -44,7 +44,8 @@ Public Class ObterClientesVencidosDao
             ' DateDiff with 'd' counts day boundaries from DVenc to now, so it is positive when
             ' overdue and negative when not yet due, e.g. due yesterday gives 1.
             mysqlx = "Select Distinct TOP 1  DateDiff('d',[ARECEBER.DVenc], Now()) AS DiasVencido " _
-                                            & "From ARECEBER " & WHERE_
+                                            & "From ARECEBER " & WHERE_ _
+                                            & " ORDER BY DateDiff('d',[ARECEBER.DVenc], Now()) DESC"
 
             Command.CommandText = mysqlx
             Dim dr = Command.ExecuteReader()
