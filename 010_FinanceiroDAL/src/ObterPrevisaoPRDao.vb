@@ -69,7 +69,7 @@ Recomecar:
             sFiltro(2, 0) = "CCLifor= "
             If Val(CCLifor) > 0 Then
                 sFiltro(2, 1) = "@CCLifor"
-                Cmd.Parameters.Add("@CCLifor", OleDbType.Char).Value = CCLifor
+                Cmd.Parameters.Add("@CCLifor", OleDbType.Integer).Value = CCLifor
             Else
                 sFiltro(2, 1) = ""
             End If
