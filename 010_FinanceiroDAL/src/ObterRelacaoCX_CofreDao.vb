@@ -142,7 +142,7 @@ Public Class ObterRelacaoCX_CofreDao
                 End If
                 mCamposQuery(13, 0) = "CX_CAIXA.ID= "
                 If Val(IDCX) > 0 Then
-                    mCamposQuery(13, 1) = "@ID" : .Parameters.Add("@ID", OleDbType.Integer).Value = IDCX
+                    mCamposQuery(13, 1) = "@IDCX" : .Parameters.Add("@IDCX", OleDbType.Integer).Value = IDCX
                 Else
                     mCamposQuery(13, 1) = ""
                 End If
