@@ -291,8 +291,8 @@ Public Class ObterSaldoDisponivelGeralDao
 
             vencimento1a30 = "#" & data31.ToString("MM/dd/yyyy") & "#"
             ' From this band on, the upper bound is taken 31 days before the PrimeiroDiaMes value
-            ' of this band's own start date, not from AteAData or from the previous band.
-            vencimento30Fim = DateAdd("d", -31, ExtencaoSolar.PrimeiroDiaMes(CDate(de31dias)))
+            ' of AteAData, like the band's start.
+            vencimento30Fim = DateAdd("d", -31, ExtencaoSolar.PrimeiroDiaMes(CDate(AteAData)))
             vencimento30Fim = FormatDateTime(CDate(vencimento30Fim), DateFormat.ShortDate)
             datat30 = DateValue(vencimento30Fim)
             vencimento31a60 = "#" & datat30.ToString("MM/dd/yyyy") & "#"
@@ -313,9 +313,9 @@ Public Class ObterSaldoDisponivelGeralDao
             Dim data61 As Date = DateValue(de61dias)
 
             vencimento1a30 = "#" & data61.ToString("MM/dd/yyyy") & "#"
-            ' The upper bound follows the same rule as the 31 to 60 band, 61 days back from this
-            ' band's own start.
-            vencimento30Fim = DateAdd("d", (-61), ExtencaoSolar.PrimeiroDiaMes(CDate(de61dias)))
+            ' The upper bound follows the same rule as the 31 to 60 band, 61 days back from the
+            ' PrimeiroDiaMes value of AteAData.
+            vencimento30Fim = DateAdd("d", (-61), ExtencaoSolar.PrimeiroDiaMes(CDate(AteAData)))
             vencimento30Fim = FormatDateTime(CDate(vencimento30Fim), DateFormat.ShortDate)
             datat30 = DateValue(vencimento30Fim)
             vencimento31a60 = "#" & datat30.ToString("MM/dd/yyyy") & "#"
@@ -336,8 +336,9 @@ Public Class ObterSaldoDisponivelGeralDao
             Dim data91 As Date = DateValue(de91dias)
 
             vencimento1a30 = "#" & data91.ToString("MM/dd/yyyy") & "#"
-            ' The upper bound follows the same rule, 91 days back from this band's own start.
-            vencimento30Fim = DateAdd("d", -91, ExtencaoSolar.PrimeiroDiaMes(CDate(de91dias)))
+            ' The upper bound follows the same rule, 91 days back from the PrimeiroDiaMes value of
+            ' AteAData.
+            vencimento30Fim = DateAdd("d", -91, ExtencaoSolar.PrimeiroDiaMes(CDate(AteAData)))
             vencimento30Fim = FormatDateTime(CDate(vencimento30Fim), DateFormat.ShortDate)
             datat30 = DateValue(vencimento30Fim)
             vencimento31a60 = "#" & datat30.ToString("MM/dd/yyyy") & "#"
