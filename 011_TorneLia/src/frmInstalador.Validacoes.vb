@@ -191,12 +191,13 @@ Partial Public Class frmInstalador
 
             Dim PossuiEmpresa As Boolean = False
             Dim CNPJ = CompanyCode.Trim()
-            ' Both tests are plain substring searches on the whole file using the trimmed trade
-            ' name as typed. The stored Nome has gone through ToUpper and UnderlinenoeEspacos.
+            Dim NomeRegistro = System.Security.SecurityElement.Escape(ExtencaoSolar.UnderlinenoeEspacos(txtxFant.Text.Trim().ToUpper()))
+            ' Both tests are plain substring searches on the whole file using the trade name in
+            ' its stored form, after ToUpper, UnderlinenoeEspacos and XML escaping.
             If IO.File.Exists(caminhoConfiguracao) Then
                 strXmlCompleto = ExtencaoSolar.ObterStringdeXML(caminhoConfiguracao)
                 If strXmlCompleto.Contains(CNPJ) Then
-                    If strXmlCompleto.Contains(txtxFant.Text.Trim) Then
+                    If strXmlCompleto.Contains(NomeRegistro) Then
                         PossuiEmpresa = True
                     End If
                 End If
@@ -222,7 +223,7 @@ Partial Public Class frmInstalador
                 ' If the file did not exist, strXmlCompleto is still "", so the file ends up
                 ' holding only this record.
                 Dim NovoRegistro As String = ""
-                NovoRegistro = strXmlCompleto + "<Registro CNPJ=""" + CNPJ + """ Servico=""10""><Nome>" + ExtencaoSolar.UnderlinenoeEspacos(txtxFant.Text.Trim().ToUpper()) + "</Nome></Registro>"
+                NovoRegistro = strXmlCompleto + "<Registro CNPJ=""" + CNPJ + """ Servico=""10""><Nome>" + NomeRegistro + "</Nome></Registro>"
                 Dim objESCRITA_DE_ARQUIVO3 As StreamWriter = New StreamWriter(caminhoConfiguracao, True)
                 objESCRITA_DE_ARQUIVO3.WriteLine("<Empresa>")
                 objESCRITA_DE_ARQUIVO3.WriteLine(NovoRegistro)
@@ -236,9 +237,11 @@ Partial Public Class frmInstalador
             bolRETORNO = True
 
         Catch ex As Exception
-            ' Nothing converted to Boolean is False, so any exception here, including a failed
-            ' file write or an unset CompanyCode, ends validation as False with no message shown.
-            Return Nothing
+            ' Any exception here, including a failed file write or an unset CompanyCode, is
+            ' shown to the user and ends validation as False.
+            frmModalGlobal = New MetroMessageBox("Erro Inesperado.", ex.Message, 2, 0, "", "", False, False, "")
+            frmModalGlobal.ShowDialog()
+            Return False
         End Try
 
 
