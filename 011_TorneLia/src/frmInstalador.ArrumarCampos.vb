@@ -214,7 +214,7 @@ Partial Public Class frmInstalador
             Try
                 alte = New GENERIC.BLL.AlterarTabelaBo
 
-                ' APAGAR.Doc is set again to TEXT(20) near the end of the method. When that later
+                ' APAGAR.Doc is set again to TEXT(240) near the end of the method. When that later
                 ' step succeeds, its size is the one that stays.
                 Dim addcolum As String = "ALTER TABLE APAGAR ALTER COLUMN  Doc Text(240)"
                 alte.AlterarTabela(addcolum, False)
@@ -879,9 +879,9 @@ Partial Public Class frmInstalador
 
                 addcolunms = "ALTER TABLE ARECEBER ADD COLUMN IGPM BIT "
                 alte.AlterarTabela(addcolunms, True, "IGPM", "ARECEBER")
-                ' Sets APAGAR.DOC to TEXT(20) after the earlier Text(240) widening. This later
+                ' Sets APAGAR.DOC to TEXT(240), the same size as the earlier widening. This later
                 ' size is the one that stays when it succeeds.
-                addcolunms = "ALTER TABLE APAGAR ALTER COLUMN DOC TEXT(20) "
+                addcolunms = "ALTER TABLE APAGAR ALTER COLUMN DOC TEXT(240) "
                 alte.AlterarTabela(addcolunms, False, "DOC", "APAGAR")
 
 
