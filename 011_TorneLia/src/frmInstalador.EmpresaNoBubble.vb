@@ -70,8 +70,8 @@ Partial Public Class frmInstalador
             cBuscaChaveBuscarIPMySQLRemoto = Nothing
 
             Dim sCHAVE_ As String
-            Dim sPortaMySQL As String
-            Dim sIPMySQLRemoto As String
+            Dim sPortaMySQL As String = ""
+            Dim sIPMySQLRemoto As String = ""
 
             sCHAVE_ = "CHAVE = 1209"
             Dim dvsBusca As New DataView(dtTelaChaveSistemaBuscar)
@@ -171,61 +171,65 @@ Partial Public Class frmInstalador
                             Dim codUF As String = meuCUF(Extencoes_Solar.Solar.Extencao.ExtencaoSolar.Left(StateComboBox.Text.Trim, 2)).ToString
                             Dim SwWriter As StreamWriter
                             SwWriter = New StreamWriter("C:\Unimake\UniNFe\" & CompanyCode & "\UniNfeConfig.xml", True)
+                            Try
 
-                            If A3CheckBox.Checked Then
+                                If A3CheckBox.Checked Then
 
-                                If SERIALCERTIFICADO.Trim Is Nothing Then
-                                    SERIALCERTIFICADO = ""
-                                    If txtCertificadoDigitalThumbPrint.Text = "" Then
-                                        txtCertificadoDigitalThumbPrint.Text = ""
+                                    If SERIALCERTIFICADO Is Nothing Then
+                                        SERIALCERTIFICADO = ""
+                                        If txtCertificadoDigitalThumbPrint.Text = "" Then
+                                            txtCertificadoDigitalThumbPrint.Text = ""
+                                        End If
+
+                                        If txtCertificadoDigital.Text = "" Then
+                                            txtCertificadoDigital.Text = ""
+                                        End If
                                     End If
 
-                                    If txtCertificadoDigital.Text = "" Then
-                                        txtCertificadoDigital.Text = ""
+                                    ' Each Replace matches the template text literally. If the
+                                    ' template tag differs even slightly, the replacement silently
+                                    ' does nothing and the placeholder stays in the file.
+                                    arquivocomoA3 = arquivocomoA3.Replace("<Certificado>CN=EMPRESA EXEMPLO LTDA:12345678000195, OU=VIDEOCONFERENCIA, OU=11111111000111, OU=AC SERASA RFB v5, OU=RFB e-CNPJ A3, OU=Secretaria da Receita Federal do Brasil - RFB, OU=000000000000000, O=ICP-Brasil, L=CIDADE EXEMPLO, S=MT, C=BR</Certificado>", "<Certificado>" & txtCertificadoDigital.Text.Trim & "</Certificado>")
+                                    arquivocomoA3 = arquivocomoA3.Replace("12345678000195", CompanyCode)
+                                    arquivocomoA3 = arquivocomoA3.Replace("<CertificadoSerial>1A2B3C4D5E6F7081</CertificadoSerial>", "<CertificadoSerial>" & SERIALCERTIFICADO.Trim & "</CertificadoSerial>")
+
+                                    ' Unlike the A1 branch, the trade name goes in here without
+                                    ' passing through UnderlinenoeEspacos.
+                                    arquivocomoA3 = arquivocomoA3.Replace("<Nome>EMPRESAEXEMPLO</Nome>", "<Nome>" & System.Security.SecurityElement.Escape(txtxFant.Text.Trim) & "</Nome>")
+                                    arquivocomoA3 = arquivocomoA3.Replace("<UnidadeFederativaCodigo>51</UnidadeFederativaCodigo>", "<UnidadeFederativaCodigo>" & codUF & "</UnidadeFederativaCodigo>")
+                                    arquivocomoA3 = arquivocomoA3.Replace("<CertificadoDigitalThumbPrint>A1B2C3D4E5F60718293A4B5C6D7E8F9012345678</CertificadoDigitalThumbPrint>", "<CertificadoDigitalThumbPrint>" & txtCertificadoDigitalThumbPrint.Text.Trim & "</CertificadoDigitalThumbPrint>")
+                                    SwWriter.WriteLine(arquivocomoA3)
+                                Else
+                                    ' When no serial was read, the A1 config still gets written, using
+                                    ' placeholder PIN and file-name text.
+                                    If SERIALCERTIFICADO Is Nothing Then
+                                        SERIALCERTIFICADO = ""
+                                        txtCertificadoPIN.Text = "1234"
+                                        txtCertificadoArquivo.Text = "SEM ARQUIVO"
                                     End If
+
+                                    arquivocomA1 = "<?xml version=""1.0"" encoding=""UTF-8""?><Empresa xmlns:xsi=""http://www.w3.org/2001/XMLSchema-instance"" xmlns:xsd=""http://www.w3.org/2001/XMLSchema""><PastaXmlEnvio>C:\JOIN\FISCAL\98765432000198\ENVIO</PastaXmlEnvio><PastaXmlRetorno>C:\JOIN\FISCAL\98765432000198\RETORNO</PastaXmlRetorno><PastaXmlEnviado>C:\JOIN\FISCAL\98765432000198\ENVIADO</PastaXmlEnviado><PastaXmlErro>C:\JOIN\FISCAL\98765432000198\ERRO</PastaXmlErro><PastaBackup>C:\JOIN\FISCAL\98765432000198\BACKUP</PastaBackup><PastaXmlEmLote>C:\JOIN\FISCAL\98765432000198\ENVIOEMLOTE</PastaXmlEmLote><PastaValidar>C:\JOIN\FISCAL\98765432000198\VALIDAR</PastaValidar><PastaDanfeMon/><PastaDownloadNFeDest>C:\JOIN\FISCAL\98765432000198\DOWNLOADNFE</PastaDownloadNFeDest><CNPJ>98765432000198</CNPJ><Nome>EMPRESA</Nome><UnidadeFederativaCodigo>51</UnidadeFederativaCodigo><AmbienteCodigo>1</AmbienteCodigo><tpEmis>1</tpEmis><UsaCertificado>true</UsaCertificado><CertificadoSerial>0F1E2D3C4B5A6978</CertificadoSerial><CertificadoInstalado>false</CertificadoInstalado><CertificadoArquivo>C:\CERTIFICADOS\CERTIFICADO 1234 .PFX</CertificadoArquivo><CertificadoSenha>SENHA_CRIPTOGRAFADA</CertificadoSenha><CertificadoPIN/><Certificado/><CertificadoDigitalThumbPrint/><GravarRetornoTXTNFe>false</GravarRetornoTXTNFe><DiasLimpeza>5</DiasLimpeza><TempoConsulta>2</TempoConsulta><UsuarioWS/><SenhaWS/><Servico>Todos</Servico><CriaPastasAutomaticamente>true</CriaPastasAutomaticamente><GravarEventosNaPastaEnviadosNFe>false</GravarEventosNaPastaEnviadosNFe><GravarEventosCancelamentoNaPastaEnviadosNFe>false</GravarEventosCancelamentoNaPastaEnviadosNFe><GravarEventosDeTerceiros>false</GravarEventosDeTerceiros><CompactarNfe>false</CompactarNfe><IndSinc>true</IndSinc><PastaExeUniDanfe>C:\UNIMAKE\UNINFE\</PastaExeUniDanfe><PastaConfigUniDanfe/><ConfiguracaoDanfe/><ConfiguracaoCCe/><XMLDanfeMonNFe>false</XMLDanfeMonNFe><XMLDanfeMonProcNFe>false</XMLDanfeMonProcNFe><XMLDanfeMonDenegadaNFe>false</XMLDanfeMonDenegadaNFe><EmailDanfe/><AdicionaEmailDanfe>true</AdicionaEmailDanfe><IdentificadorCSC></IdentificadorCSC><TokenCSC></TokenCSC><diretorioSalvarComo>MA</diretorioSalvarComo><FTPPastaAutorizados/><FTPPastaRetornos/><FTPNomeDoServidor/><FTPNomeDoUsuario/><FTPSenha/><FTPPorta>21</FTPPorta><FTPAtivo>false</FTPAtivo><FTPPassivo>false</FTPPassivo><FTPGravaXMLPastaUnica>false</FTPGravaXMLPastaUnica><UtilizaConversaoCFe>false</UtilizaConversaoCFe><NumeroCaixa>001</NumeroCaixa><RegTribISSQNSAT>MicroEmpresaMunicipal</RegTribISSQNSAT><IndRatISSQNSAT>S</IndRatISSQNSAT><TermicaNFCe>false</TermicaNFCe><IndSincNFCe>true</IndSincNFCe></Empresa>"
+                                    ' This single Replace swaps the company code into every folder
+                                    ' path and into the CNPJ tag. None of the later Replace calls
+                                    ' contains that number, so their order is free.
+                                    arquivocomA1 = arquivocomA1.Replace("98765432000198", CompanyCode)
+                                    arquivocomA1 = arquivocomA1.Replace("<CertificadoArquivo>C:\CERTIFICADOS\CERTIFICADO 1234 .PFX</CertificadoArquivo>", "<CertificadoArquivo>" & txtCertificadoArquivo.Text.Trim & "</CertificadoArquivo>")
+                                    arquivocomA1 = arquivocomA1.Replace("<CertificadoSerial>0F1E2D3C4B5A6978</CertificadoSerial>", "<CertificadoSerial>" & SERIALCERTIFICADO.Trim & "</CertificadoSerial>")
+                                    arquivocomA1 = arquivocomA1.Replace("<Nome>EMPRESA</Nome>", "<Nome>" & System.Security.SecurityElement.Escape(UnderlinenoeEspacos(txtxFant.Text.Trim)) & "</Nome>")
+                                    arquivocomA1 = arquivocomA1.Replace("<UnidadeFederativaCodigo>51</UnidadeFederativaCodigo>", "<UnidadeFederativaCodigo>" & codUF & "</UnidadeFederativaCodigo>")
+                                    ' The PIN is stored only in the form returned by
+                                    ' Criptografia.criptografaSenha, never as typed.
+                                    arquivocomA1 = arquivocomA1.Replace("<CertificadoSenha>SENHA_CRIPTOGRAFADA</CertificadoSenha>", "<CertificadoSenha>" & Criptografia.criptografaSenha(txtCertificadoPIN.Text.Trim) & "</CertificadoSenha>")
+                                    SwWriter.WriteLine(arquivocomA1)
                                 End If
 
-                                ' Each Replace matches the template text literally. If the
-                                ' template tag differs even slightly, the replacement silently
-                                ' does nothing and the placeholder stays in the file.
-                                arquivocomoA3 = arquivocomoA3.Replace("12345678000195", CompanyCode)
-                                arquivocomoA3 = arquivocomoA3.Replace("<Certificado>CN=EMPRESA EXEMPLO LTDA:12345678000195, OU=VIDEOCONFERENCIA, OU=11111111000111, OU=AC SERASA RFB v5, OU=RFB e-CNPJ A3, OU=Secretaria da Receita Federal do Brasil - RFB, OU=000000000000000, O=ICP-Brasil, L=CIDADE EXEMPLO, S=MT, C=BR</Certificado>", "<Certificado>" & txtCertificadoDigital.Text.Trim & "</Certificado>")
-                                arquivocomoA3 = arquivocomoA3.Replace("<CertificadoSerial>1A2B3C4D5E6F7081</CertificadoSerial>", "<CertificadoSerial>" & SERIALCERTIFICADO.Trim & "</CertificadoSerial>")
-
-                                ' Unlike the A1 branch, the trade name goes in here without
-                                ' passing through UnderlinenoeEspacos.
-                                arquivocomoA3 = arquivocomoA3.Replace("<Nome>EMPRESAEXEMPLO</Nome>", "<Nome>" & txtxFant.Text.Trim & "</Nome>")
-                                arquivocomoA3 = arquivocomoA3.Replace("<UnidadeFederativaCodigo>51</UnidadeFederativaCodigo>", "<UnidadeFederativaCodigo>" & codUF & "</UnidadeFederativaCodigo>")
-                                arquivocomoA3 = arquivocomoA3.Replace("<CertificadoDigitalThumbPrint>A1B2C3D4E5F60718293A4B5C6D7E8F9012345678</CertificadoDigitalThumbPrint>", "<CertificadoDigitalThumbPrint>" & txtCertificadoDigitalThumbPrint.Text.Trim & "</CertificadoDigitalThumbPrint>")
-                                SwWriter.WriteLine(arquivocomoA3)
-                            Else
-                                ' When no serial was read, the A1 config still gets written, using
-                                ' placeholder PIN and file-name text.
-                                If SERIALCERTIFICADO Is Nothing Then
-                                    SERIALCERTIFICADO = ""
-                                    txtCertificadoPIN.Text = "1234"
-                                    txtCertificadoArquivo.Text = "SEM ARQUIVO"
-                                End If
-
-                                arquivocomA1 = "<?xml version=""1.0"" encoding=""UTF-8""?><Empresa xmlns:xsi=""http://www.w3.org/2001/XMLSchema-instance"" xmlns:xsd=""http://www.w3.org/2001/XMLSchema""><PastaXmlEnvio>C:\JOIN\FISCAL\98765432000198\ENVIO</PastaXmlEnvio><PastaXmlRetorno>C:\JOIN\FISCAL\98765432000198\RETORNO</PastaXmlRetorno><PastaXmlEnviado>C:\JOIN\FISCAL\98765432000198\ENVIADO</PastaXmlEnviado><PastaXmlErro>C:\JOIN\FISCAL\98765432000198\ERRO</PastaXmlErro><PastaBackup>C:\JOIN\FISCAL\98765432000198\BACKUP</PastaBackup><PastaXmlEmLote>C:\JOIN\FISCAL\98765432000198\ENVIOEMLOTE</PastaXmlEmLote><PastaValidar>C:\JOIN\FISCAL\98765432000198\VALIDAR</PastaValidar><PastaDanfeMon/><PastaDownloadNFeDest>C:\JOIN\FISCAL\98765432000198\DOWNLOADNFE</PastaDownloadNFeDest><CNPJ>98765432000198</CNPJ><Nome>EMPRESA</Nome><UnidadeFederativaCodigo>51</UnidadeFederativaCodigo><AmbienteCodigo>1</AmbienteCodigo><tpEmis>1</tpEmis><UsaCertificado>true</UsaCertificado><CertificadoSerial>0F1E2D3C4B5A6978</CertificadoSerial><CertificadoInstalado>false</CertificadoInstalado><CertificadoArquivo>C:\CERTIFICADOS\CERTIFICADO 1234 .PFX</CertificadoArquivo><CertificadoSenha>SENHA_CRIPTOGRAFADA</CertificadoSenha><CertificadoPIN/><Certificado/><CertificadoDigitalThumbPrint/><GravarRetornoTXTNFe>false</GravarRetornoTXTNFe><DiasLimpeza>5</DiasLimpeza><TempoConsulta>2</TempoConsulta><UsuarioWS/><SenhaWS/><Servico>Todos</Servico><CriaPastasAutomaticamente>true</CriaPastasAutomaticamente><GravarEventosNaPastaEnviadosNFe>false</GravarEventosNaPastaEnviadosNFe><GravarEventosCancelamentoNaPastaEnviadosNFe>false</GravarEventosCancelamentoNaPastaEnviadosNFe><GravarEventosDeTerceiros>false</GravarEventosDeTerceiros><CompactarNfe>false</CompactarNfe><IndSinc>true</IndSinc><PastaExeUniDanfe>C:\UNIMAKE\UNINFE\</PastaExeUniDanfe><PastaConfigUniDanfe/><ConfiguracaoDanfe/><ConfiguracaoCCe/><XMLDanfeMonNFe>false</XMLDanfeMonNFe><XMLDanfeMonProcNFe>false</XMLDanfeMonProcNFe><XMLDanfeMonDenegadaNFe>false</XMLDanfeMonDenegadaNFe><EmailDanfe/><AdicionaEmailDanfe>true</AdicionaEmailDanfe><IdentificadorCSC></IdentificadorCSC><TokenCSC></TokenCSC><diretorioSalvarComo>MA</diretorioSalvarComo><FTPPastaAutorizados/><FTPPastaRetornos/><FTPNomeDoServidor/><FTPNomeDoUsuario/><FTPSenha/><FTPPorta>21</FTPPorta><FTPAtivo>false</FTPAtivo><FTPPassivo>false</FTPPassivo><FTPGravaXMLPastaUnica>false</FTPGravaXMLPastaUnica><UtilizaConversaoCFe>false</UtilizaConversaoCFe><NumeroCaixa>001</NumeroCaixa><RegTribISSQNSAT>MicroEmpresaMunicipal</RegTribISSQNSAT><IndRatISSQNSAT>S</IndRatISSQNSAT><TermicaNFCe>false</TermicaNFCe><IndSincNFCe>true</IndSincNFCe></Empresa>"
-                                ' This single Replace swaps the company code into every folder
-                                ' path and into the CNPJ tag. None of the later Replace calls
-                                ' contains that number, so their order is free.
-                                arquivocomA1 = arquivocomA1.Replace("98765432000198", CompanyCode)
-                                arquivocomA1 = arquivocomA1.Replace("<CertificadoArquivo>C:\CERTIFICADOS\CERTIFICADO 1234 .PFX</CertificadoArquivo>", "<CertificadoArquivo>" & txtCertificadoArquivo.Text.Trim & "</CertificadoArquivo>")
-                                arquivocomA1 = arquivocomA1.Replace("<CertificadoSerial>0F1E2D3C4B5A6978</CertificadoSerial>", "<CertificadoSerial>" & SERIALCERTIFICADO.Trim & "</CertificadoSerial>")
-                                arquivocomA1 = arquivocomA1.Replace("<Nome>EMPRESA</Nome>", "<Nome>" & UnderlinenoeEspacos(txtxFant.Text.Trim) & "</Nome>")
-                                arquivocomA1 = arquivocomA1.Replace("<UnidadeFederativaCodigo>51</UnidadeFederativaCodigo>", "<UnidadeFederativaCodigo>" & codUF & "</UnidadeFederativaCodigo>")
-                                ' The PIN is stored only in the form returned by
-                                ' Criptografia.criptografaSenha, never as typed.
-                                arquivocomA1 = arquivocomA1.Replace("<CertificadoSenha>SENHA_CRIPTOGRAFADA</CertificadoSenha>", "<CertificadoSenha>" & Criptografia.criptografaSenha(txtCertificadoPIN.Text.Trim) & "</CertificadoSenha>")
-                                SwWriter.WriteLine(arquivocomA1)
-                            End If
-
-                            ' The file is closed before the e-mail and shortcut steps, so it is
-                            ' complete on disk even if those steps fail.
-                            SwWriter.Close()
-                            SwWriter.Dispose()
+                                ' The file is closed before the e-mail and shortcut steps, so it is
+                                ' complete on disk even if those steps fail.
+                                SwWriter.Close()
+                                SwWriter.Dispose()
+                            Finally
+                                SwWriter.Dispose()
+                            End Try
                         Else
                             Wait.BLL.Wait.Close()
                             Throw New Exception("Contacte o Suporte  (11) 5555-0100 / 9 5555-0101.")
