@@ -90,6 +90,7 @@ Partial Public Class frmInstalador
             SmtpServer.EnableSsl = True
             SmtpServer.Host = My.Settings.SmtpHost
 
+            mail.Dispose()
             mail = New MailMessage()
             mail.From = New MailAddress("contato@empresa.example")
             mail.To.Add("novocliente@empresa.example")
@@ -106,7 +107,8 @@ Partial Public Class frmInstalador
             frmModalGlobal.ShowDialog()
             Exit Sub
         Finally
-
+            mail.Dispose()
+            SmtpServer.Dispose()
         End Try
 
     End Sub
@@ -150,15 +152,15 @@ Partial Public Class frmInstalador
         Try
             ' Entry for an appended database. For example, a database name of LOJA gives DATA
             ' SOURCE=C:\JOIN\DADOS\LOJA.MDB. The alias is the trade name after
-            ' UnderlinenoeEspacos.
-            Dim StringConexao As String = "<Banco><nBanco>2</nBanco><ativo>False</ativo><StringDeConexao>PROVIDER=MICROSOFT.JET.OLEDB.4.0;DATA SOURCE=C:\JOIN\DADOS\" + txtNomeDaBasedeDados.Text.Trim + ".MDB</StringDeConexao><AliasConexao>" + UnderlinenoeEspacos(txtxFant.Text.Trim) + "</AliasConexao><Uninfe>C:\UNIMAKE\UNINFE</Uninfe><UF>" + StateComboBox.Text.Trim + "</UF></Banco>"
+            ' UnderlinenoeEspacos, escaped for XML.
+            Dim StringConexao As String = "<Banco><nBanco>2</nBanco><ativo>False</ativo><StringDeConexao>PROVIDER=MICROSOFT.JET.OLEDB.4.0;DATA SOURCE=C:\JOIN\DADOS\" + txtNomeDaBasedeDados.Text.Trim + ".MDB</StringDeConexao><AliasConexao>" + System.Security.SecurityElement.Escape(UnderlinenoeEspacos(txtxFant.Text.Trim)) + "</AliasConexao><Uninfe>C:\UNIMAKE\UNINFE</Uninfe><UF>" + StateComboBox.Text.Trim + "</UF></Banco>"
             Dim cUF As String = meuCUF(ExtencaoSolar.Left(StateComboBox.Text.Trim, 2)).ToString
             ' Creating the file needs the folder C:\JOIN\DEBUG to exist already. Otherwise the
             ' exception lands in the Catch below.
             If File.Exists("C:\JOIN\DEBUG\Conexao.xml") = False Then
 
                 Dim sw As New StreamWriter("C:\JOIN\DEBUG\Conexao.xml", True)
-                sw.WriteLine("<?xml version=""1.0"" encoding=""UTF-8""?><Conexoes><strConectadoEm/><Cfg_Conectar><ConnectionsString><Banco><nBanco>1</nBanco><ativo>True</ativo><StringDeConexao>PROVIDER=MICROSOFT.JET.OLEDB.4.0;DATA SOURCE=C:\JOIN\DADOS\" + txtNomeDaBasedeDados.Text.Trim + ".MDB</StringDeConexao><AliasConexao>" + UnderlinenoeEspacos(txtxFant.Text.Trim) + "</AliasConexao><Uninfe>C:\UNIMAKE\UNINFE</Uninfe><UF>" + StateComboBox.Text.Trim + "</UF></Banco></ConnectionsString></Cfg_Conectar></Conexoes>")
+                sw.WriteLine("<?xml version=""1.0"" encoding=""UTF-8""?><Conexoes><strConectadoEm/><Cfg_Conectar><ConnectionsString><Banco><nBanco>1</nBanco><ativo>True</ativo><StringDeConexao>PROVIDER=MICROSOFT.JET.OLEDB.4.0;DATA SOURCE=C:\JOIN\DADOS\" + txtNomeDaBasedeDados.Text.Trim + ".MDB</StringDeConexao><AliasConexao>" + System.Security.SecurityElement.Escape(UnderlinenoeEspacos(txtxFant.Text.Trim)) + "</AliasConexao><Uninfe>C:\UNIMAKE\UNINFE</Uninfe><UF>" + StateComboBox.Text.Trim + "</UF></Banco></ConnectionsString></Cfg_Conectar></Conexoes>")
                 sw.Close()
                 sw.Dispose()
             Else
