@@ -32,6 +32,7 @@ Partial Public Class Sinc
                 temInternet = Await CheckForInternetConnectionAsync()
                 If temInternet = False Then
                     retorno = False
+                    tonomeiodeumaconversacombubble = False
                     Exit Function
                 End If
             End If
@@ -51,6 +52,9 @@ Partial Public Class Sinc
                             ' lookup fails, codigoApp stays empty.
                             codigoApp = desSerealizaenderecos_cliente.response.results(0)._id
                         End If
+                    End If
+                    If codigoApp = "" Then
+                        Continue For
                     End If
 
                     Dim raizVersao As String = ""
@@ -166,6 +170,7 @@ Partial Public Class Sinc
                 temInternet = Await CheckForInternetConnectionAsync()
                 If temInternet = False Then
                     retorno = False
+                    tonomeiodeumaconversacombubble = False
                     Exit Function
                 End If
             End If
