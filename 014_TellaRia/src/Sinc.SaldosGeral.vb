@@ -34,7 +34,12 @@ Partial Public Class Sinc
         ' lookup, no record was found, and a new one is created below.
         If idSaldoGeral = "" Then
 
-            Await ObtemIDSaldosFluxo_BubbleAsync()
+            Dim idObtido As Boolean = Await ObtemIDSaldosFluxo_BubbleAsync()
+            tonomeiodeumaconversacombubble = True
+            If Not idObtido Then
+                tonomeiodeumaconversacombubble = False
+                Exit Sub
+            End If
 
         End If
 
@@ -114,8 +119,8 @@ Partial Public Class Sinc
 
             SD = Nothing
 
-            ' This branch depends on the lookup above. An empty id also results when the lookup
-            ' ran offline or failed.
+            ' This branch depends on the lookup above. The lookup succeeded, so an empty id means
+            ' no record exists yet.
             If idSaldoGeral = "" Then
 
                 Try
@@ -175,12 +180,14 @@ Partial Public Class Sinc
 
                 _log = Nothing
             Catch ex2 As Exception
-                _log = New KeyLog()
-                Wait.BLL.Wait.Close()
-                Dim CurrentClass As String = "Erros SaldosGeral SINC"
-                msgLog = "Erro no processo " + vbNewLine + ex.Message + vbNewLine + ex.StackTrace + "|" & System.Environment.UserName & "|" & FormatDateTime(DateTime.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
-                _log.Log("C:\JOIN\LOG\", msgLog, CurrentClass)
-
+                Try
+                    _log = New KeyLog()
+                    Wait.BLL.Wait.Close()
+                    Dim CurrentClass As String = "Erros SaldosGeral SINC"
+                    msgLog = "Erro no processo " + vbNewLine + ex.Message + vbNewLine + ex.StackTrace + "|" & System.Environment.UserName & "|" & FormatDateTime(DateTime.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
+                    _log.Log("C:\JOIN\LOG\", msgLog, CurrentClass)
+                Catch
+                End Try
                 _log = Nothing
             End Try
 
@@ -192,8 +199,8 @@ Partial Public Class Sinc
 
     ''' <summary>
     ''' Stores the id of the company's first balance record in idSaldoGeral. Returns False when
-    ''' offline or on an exception. Returns True once the request completes, even with a non-OK
-    ''' status or no results.
+    ''' offline, on an exception or on a non-OK status. Returns True once an OK response is read,
+    ''' even with no results.
     ''' </summary>
     Async Function ObtemIDSaldosFluxo_BubbleAsync() As Task(Of Boolean)
 
@@ -215,6 +222,7 @@ Partial Public Class Sinc
                 Dim temConexao As Boolean = Await CheckForInternetConnectionAsync()
                 If Not temConexao Then
                     Sincronizado = False
+                    tonomeiodeumaconversacombubble = False
                     Exit Function
                 End If
             End If
@@ -258,12 +266,12 @@ Partial Public Class Sinc
 
                     End If
 
+                    Sincronizado = True
+
                 End If
             End If
 
             Console.WriteLine(response.Content)
-
-            Sincronizado = True
 
         Catch ex As Exception
 
@@ -284,7 +292,8 @@ Partial Public Class Sinc
 
     ''' <summary>
     ''' Fills deSerealizaContas with the company's accounts. On a non-OK status the previous value
-    ''' is left in place. The return value follows the same rules as ObtemIDSaldosFluxo_BubbleAsync.
+    ''' is left in place. Returns False when offline or on an exception, and True once the request
+    ''' completes.
     ''' </summary>
     Async Function ObtemContas_BubbleAsync() As Task(Of Boolean)
 
@@ -303,6 +312,7 @@ Partial Public Class Sinc
                 Dim temConexao As Boolean = Await CheckForInternetConnectionAsync()
                 If Not temConexao Then
                     Sincronizado = False
+                    tonomeiodeumaconversacombubble = False
                     Exit Function
                 End If
             End If
