@@ -30,6 +30,10 @@ Partial Public Class Sinc
 
                     Dim conta As String = ""
 
+                    saldoinicial = "0"
+                    SOMADEDEBITO = "0"
+                    SOMADECREDITO = "0"
+
                     conta = row.Item("CCor").ToString + "-" + row.Item("digCC").ToString
 
                     Dim conexao As Integer = Val(row.Item("CBco").ToString)
@@ -101,13 +105,16 @@ Partial Public Class Sinc
                 _log.Log("C:\JOIN\LOG\", msgLog, tituloX)
                 _log = Nothing
             Catch ex2 As Exception
-                _log = New Key.LOG.KeyLog
-                Wait.BLL.Wait.Close()
-                Dim tituloX As String = "Erros SaldosGeral SINC"
+                Try
+                    _log = New Key.LOG.KeyLog
+                    Wait.BLL.Wait.Close()
+                    Dim tituloX As String = "Erros SaldosGeral SINC"
 
-                msgLog = "Erro no processo " + vbNewLine + ex.Message + vbNewLine + ex.StackTrace + "|" + Environment.UserName + "|" + FormatDateTime(Date.Now, DateFormat.GeneralDate)
+                    msgLog = "Erro no processo " + vbNewLine + ex.Message + vbNewLine + ex.StackTrace + "|" + Environment.UserName + "|" + FormatDateTime(Date.Now, DateFormat.GeneralDate)
 
-                _log.Log("C:\JOIN\LOG\", msgLog, tituloX)
+                    _log.Log("C:\JOIN\LOG\", msgLog, tituloX)
+                Catch
+                End Try
                 _log = Nothing
             End Try
 
