@@ -37,6 +37,7 @@ Partial Public Class Sinc
                 Dim temInternet As Boolean = resultadoconnection
                 If Not temInternet Then
                     retorno = False
+                    tonomeiodeumaconversacombubble = False
                     Exit Function
                 End If
             End If
@@ -212,6 +213,7 @@ Partial Public Class Sinc
                 Dim temInternet As Boolean = resultadoconnection
                 If Not temInternet Then
                     retorno = False
+                    tonomeiodeumaconversacombubble = False
                     Exit Function
                 End If
             End If
