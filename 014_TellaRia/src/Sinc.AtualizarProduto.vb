@@ -38,6 +38,7 @@ Partial Public Class Sinc
                 Dim bolRetorno = Await CheckForInternetConnectionAsync()
                 If Not bolRetorno Then
                     retorno = False
+                    tonomeiodeumaconversacombubble = False
                     Exit Function
                 End If
             End If
@@ -58,6 +59,7 @@ Partial Public Class Sinc
                         End If
 
                     End If
+                    If idjoin = "" Then Continue For
 
                     Dim versaoString = ""
                     If versaoTeste Then versaoString = "version-test"
@@ -170,8 +172,13 @@ Partial Public Class Sinc
 
                     End Try
 
-                    ' Only exceptions reach the log. The response status is not read.
+                    ' Exceptions and unsuccessful responses reach the log.
                     Dim response = Await client.ExecuteAsync(request)
+                    If Not response.IsSuccessful Then
+                        _log = New KeyLog
+                        _log.Log("C:\ERPCLIENT\LOG\", "Erro no processo " & vbNewLine & CInt(response.StatusCode).ToString & vbNewLine & response.Content & "|" & Environment.UserName & "|" & FormatDateTime(DateTime.Now, Microsoft.VisualBasic.DateFormat.GeneralDate), "Erros AtualizarProduto SINC")
+                        _log = Nothing
+                    End If
 
                     Await Task.Delay(1)
 
