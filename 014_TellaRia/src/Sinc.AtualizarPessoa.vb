@@ -24,6 +24,7 @@ Partial Public Class Sinc
                 Dim b_Inter = Await Me.CheckForInternetConnectionAsync()
                 If b_Inter = False Then
                     Me.retorno = False
+                    tonomeiodeumaconversacombubble = False
                     Exit Function
                 End If
             End If
@@ -87,15 +88,16 @@ Partial Public Class Sinc
                 Dim b_Inter = Await Me.CheckForInternetConnectionAsync()
                 If b_Inter = False Then
                     Me.retorno = False
+                    tonomeiodeumaconversacombubble = False
                     Exit Function
                 End If
             End If
 
             For Each oDadosAtualizar As DataRow In dtDadosAtualizar.Rows
 
-                ' A non-numeric or empty cclifor makes CInt throw, which ends the whole loop
-                ' through the outer Catch. Rows with no code and no name are skipped.
-                If CInt(oDadosAtualizar("cclifor").ToString) > 0 OrElse oDadosAtualizar("Nclifor").ToString <> "" Then
+                ' A non-numeric or empty cclifor counts as 0. Rows with no code and no name are
+                ' skipped.
+                If Val(oDadosAtualizar("cclifor").ToString) > 0 OrElse oDadosAtualizar("Nclifor").ToString <> "" Then
 
                     Dim idPessoa As String = ""
                     '// Get the id for the data you want to update
@@ -103,7 +105,7 @@ Partial Public Class Sinc
                     If idPessoa = "" Then
                         ' The lookup tries the code first, then the name with code 0. Either way,
                         ' the first match is taken.
-                        Await Me.ConsultaPessoas_PorCClifor_e_EMPRESA(oDadosAtualizar("cclifor").ToString, "")
+                        Await Me.ConsultaPessoas_PorCClifor_e_EMPRESA(Val(oDadosAtualizar("cclifor").ToString), "")
                         If Me.retorno = True Then
                             idPessoa = Me.desSerealizaPessoas.response.results(0)._id
                         Else
@@ -213,20 +215,15 @@ Partial Public Class Sinc
                         End Try
 
 
-                        Try
-                            postUserRequest.AddParameter("ultima_negociacao", oDadosAtualizar("ultima_negociacao").ToString, True)
-                        Catch ex As Exception
-                        End Try
-
-
                         Dim postUserResponse As RestResponse = Await userClient.ExecuteAsync(postUserRequest)
+                        userClient.Dispose()
                         ' Keeps requests at least one second apart, so N rows take at least N
                         ' seconds.
                         Await Task.Delay(1000)
 
                     Else
-                        ' The first row that cannot be matched stops every row after it.
-                        Exit For
+                        ' A row that cannot be matched is skipped.
+                        Continue For
                     End If
 
 
