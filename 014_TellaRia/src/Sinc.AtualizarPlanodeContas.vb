@@ -1,4 +1,5 @@
 Imports System.Data.SqlClient
+Imports System.Linq
 Imports System.Net
 Imports System.Net.Http
 Imports System.Net.Http.Headers
@@ -37,12 +38,12 @@ Partial Public Class Sinc
                     Dim id As String = ""
                     If id = "" Then
                         Await Me.ConsultaPlanoDeContas_PorCConta_e_EMPRESA(CInt(rowDados("cconta").ToString))
-                        If retorno Then
-                            ' Takes the first match only; an empty result list throws and stops
-                            ' the remaining rows.
+                        If retorno AndAlso desSerealizaPlanodeContas.response.results.Any() Then
+                            ' Takes the first match only; an empty result list leaves the id empty.
                             id = desSerealizaPlanodeContas.response.results(0)._id
                         End If 'If retorno Then
                     End If 'If id = "" Then
+                    If id = "" Then Continue For
 
                     Dim tipoAmbiente As String = ""
                     If versaoTeste Then
@@ -72,6 +73,7 @@ Partial Public Class Sinc
                     End Try
 
                     Dim response As RestResponse = Await client.ExecuteAsync(request)
+                    client.Dispose()
                     ' Waits one second between accounts, so the total time grows with the row
                     ' count.
                     Await Task.Delay(1000)
