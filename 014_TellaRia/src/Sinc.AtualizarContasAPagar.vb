@@ -116,14 +116,21 @@ Partial Public Class Sinc
                                 If _id_buubble_cadastrado_que_veio_do_sinc.Trim <> "" Then
                                     idFInanceiro = desSerealizaApagar.response.results(0)._id
                                 Else
-                                    ' If this retry also returns no results, results(0) throws
-                                    ' outside any inner Try. Control then jumps to the logging
-                                    ' catch and the remaining rows are not processed.
+                                    ' If this retry also returns no results, the id stays as it
+                                    ' was and the row is skipped below.
                                     Await ConsultaApagar_PorID_e_EMPRESA(0, _doc, _id_federal, False)
-                                    idFInanceiro = desSerealizaApagar.response.results(0)._id
+                                    Try
+                                        idFInanceiro = desSerealizaApagar.response.results(0)._id
+                                    Catch ex As Exception
+
+                                    End Try
                                 End If
                             End If
 
+                        End If
+
+                        If String.IsNullOrWhiteSpace(idFInanceiro) Then
+                            Continue For
                         End If
 
                         Dim pasta As String = ""
@@ -255,6 +262,7 @@ Partial Public Class Sinc
                         End Try
 
                         Dim response = Await client.ExecuteAsync(request)
+                        client.Dispose()
 
                         Await TestCorrect()
 
