@@ -305,7 +305,7 @@ Partial Public Class Sinc
 
                     ' Valor, desc and juros are passed as text rounded to two decimals.
                     BaixarContasAP(linha.Item("id_areceber"), linha.Item("forma_rec").ToString.Trim, linha.Item("data").ToString, inicio, formar, orig, datos_app, FormatNumber(Extencao.ExtencaoSolar.isNumero(linha.Item("valor").ToString), 2), FormatNumber(Extencao.ExtencaoSolar.isNumero(linha.Item("desc").ToString), 2), FormatNumber(Extencao.ExtencaoSolar.isNumero(linha.Item("juros").ToString), 2))
-                    tonomeiodeumaconversacombubble = False
+                    tonomeiodeumaconversacombubble = True
 
                 End If
 
