@@ -42,6 +42,7 @@ Partial Public Class Sinc
 
         ' Cleared first so the public result only shows success that this call itself set.
         retorno = False
+        baixoucontaapagar = False
         '========================== BAIXAS DE ÁREceber ============================
         tonomeiodeumaconversacombubble = True
         Try
@@ -138,40 +139,43 @@ Partial Public Class Sinc
             End If
             '*************** ADICIONA AOS MOVIMENTOS DE CAIXA****************
             Dim retorno As Boolean
-            ' The pending lists are cleared only after every item posts. If a posting throws, the
+            ' Each item leaves its pending list as soon as it posts. If a posting throws, the
             ' remaining items stay queued for the next call.
             If dtCaixa.Count > 0 Then
-                For Each _it In dtCaixa
+                For Each _it In dtCaixa.ToArray()
                     Dim it As New CX_CAIXA
                     it = _it
                     retorno = AdicionarMovimentoCaixa(it, _it.Doc)
                     If retorno = False Then
                         Throw New Exception("Não foi possível efetuar lançamento em Caixa Do Documento : " & _it.Doc & ", do fornecedor : " & _it.CCliFor & vbNewLine & "Contacte o Suporte e informe o erro.")
                     End If
+                    dtCaixa.Remove(_it)
                 Next
                 dtCaixa.Clear()
             End If
             '*************** ADICIONA AOS MOVIMENTOS DE COFRE****************
             If dtCofre.Count > 0 Then
-                For Each _it In dtCofre
+                For Each _it In dtCofre.ToArray()
                     Dim it As New CX_COFRE
                     it = _it
                     retorno = AdicionarMovimentoCofre(it, _it.Origem2)
                     If retorno = False Then
                         Throw New Exception("Não foi possível efetuar lançamento em Cofre do Documento : " & _it.Origem2 & ", do fornecedor : " & _it.CCLifor & vbNewLine & "Contacte o Suporte e informe o erro.")
                     End If
+                    dtCofre.Remove(_it)
                 Next
                 dtCofre.Clear()
             End If
             '*************** ADICIONA AOS MOVIMENTOS DE BOLETO****************
             If dtBanco.Count > 0 Then
-                For Each _it In dtBanco
+                For Each _it In dtBanco.ToArray()
                     Dim it As New CX_BANCO
                     it = _it
                     retorno = AdicionarMovimentoBoleto(it, _it.Doc)
                     If retorno = False Then
                         Throw New Exception("Não foi possível efetuar lançamento em Boleto do Documento : " & _it.Doc & ", do fornecedor : " & _it.CDestino & vbNewLine & "Contacte o Suporte e informe o erro.")
                     End If
+                    dtBanco.Remove(_it)
                 Next
                 dtBanco.Clear()
             End If
@@ -238,6 +242,7 @@ Partial Public Class Sinc
             ' A payment equal to or above the balance settles the payable in full. For example,
             ' paying 100 against a balance of 100 is a full settlement, while paying 60 against
             ' 100 is partial.
+            retorno = False
             If valor_pagando >= valor_saldo Then
                 Try
                     retorno = BaixaIntegralAP(Val(dtResultado.Rows(0).Item("ID").ToString), dtResultado.Rows(0).Item("Doc").ToString, Val(dtResultado.Rows(0).Item("apagar.CCLifor").ToString), tipo, id_Bubble, datos_app)
