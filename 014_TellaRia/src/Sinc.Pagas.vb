@@ -6,6 +6,7 @@ Imports Unimake
 Imports System.Net
 Imports Newtonsoft.Json
 Imports RestSharp
+Imports System.Linq
 
 Partial Public Class Sinc
 
@@ -36,9 +37,11 @@ Partial Public Class Sinc
             ' an empty table, an empty entity is returned.
             If (deseriolizado Is Nothing) Then
                 If dtResultado Is Nothing Then
+                    tonomeiodeumaconversacombubble = False
                     Return _cx_Pagas
                 End If
                 If dtResultado.Rows.Count = 0 Then
+                    tonomeiodeumaconversacombubble = False
                     Return _cx_Pagas
                 End If
                 _cx_Pagas.Origem2 = agrup
@@ -336,23 +339,37 @@ Partial Public Class Sinc
             Dim oConn As OleDbConnection = New OleDbConnection(sConnStr)
             Dim sSQL As String = "SELECT <field1>, <field2> and so on FROM <table>" & TableName
             Dim oDa As New OleDbDataAdapter(sSQL, oConn)
-            Dim objCB As OleDbCommandBuilder = New OleDbCommandBuilder()
+            Dim objCB As OleDbCommandBuilder = New OleDbCommandBuilder(oDa)
             oDa.InsertCommand = objCB.GetInsertCommand
             oDa.UpdateCommand = objCB.GetUpdateCommand
             ' Working on a copy leaves the caller's row states unchanged.
             Dim newtable As DataTable = dt.Copy
             For Each row As DataRow In newtable.Rows
-                If (row.RowState = DataRowState.Added Or DataRowState.Modified) Then
+                If (row.RowState = DataRowState.Unchanged) Then
                     row.SetAdded()
                 End If
             Next
 
             oDa.Update(newtable)
         Catch ex As Exception
-
+            Throw
         End Try
 
     End Sub
+
+    ''' <summary>
+    ''' The serialized array as the bulk endpoints take it: one object per line instead of a JSON
+    ''' array. For example, [{"a":1},{"a":2}] becomes {"a":1} and {"a":2} on separate lines.
+    ''' Each element is written out whole, so brackets inside values are kept.
+    ''' </summary>
+    Private Shared Function UmObjetoPorLinha(dados As Object) As String
+        Dim body As String = JsonConvert.SerializeObject(dados)
+        Dim tok = Newtonsoft.Json.Linq.JToken.Parse(body)
+        If tok.Type = Newtonsoft.Json.Linq.JTokenType.Array Then
+            body = String.Join(vbNewLine, tok.Children().Select(Function(t) t.ToString(Formatting.None)))
+        End If
+        Return body
+    End Function
 
     Sub Adiciona_Produtos_BULK_SIC(bodystr As Object)
         retornoBulk = False
@@ -387,12 +404,7 @@ Partial Public Class Sinc
             Dim request = New RestRequest(My.Settings.Url_app_sistema & urlx & "api/1.1/obj/produto/bulk", Method.Post)
             request.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken)
             request.AddHeader("Content-Type", "text/plain")
-            Dim body As String = JsonConvert.SerializeObject(bodystr)
-
-            ' The serialized array is sent as one object per line instead of a JSON array. For
-            ' example, [{"a":1},{"a":2}] becomes {"a":1} and {"a":2} on separate lines. Every
-            ' bracket in the text is removed, including any inside string values.
-            body = body.Replace("[", "").Replace("]", "").Replace("},{", "}" & vbNewLine & "{")
+            Dim body As String = UmObjetoPorLinha(bodystr)
             request.AddParameter("text/plain", body, ParameterType.RequestBody)
             sreponsea = client2.Execute(request)
             strResponse = sreponsea.Content

@@ -22,7 +22,11 @@ Public Class OleDbCommand
         Dim c As New SqliteCommand(JetSql.Traduzir(CommandText), Connection.Banco)
         If Transaction IsNot Nothing AndAlso Transaction.Banco.Connection IsNot Nothing Then c.Transaction = Transaction.Banco
         For i = 0 To Parameters.Count - 1
-            c.Parameters.AddWithValue("@p" & i, JetSql.DataDeTexto(Parameters(i).Value))
+            With c.Parameters.AddWithValue("@p" & i, JetSql.DataDeTexto(Parameters(i).Value))
+                .SourceColumn = Parameters(i).SourceColumn
+                .SourceVersion = Parameters(i).SourceVersion
+                .SourceColumnNullMapping = Parameters(i).SourceColumnNullMapping
+            End With
         Next
         Return c
     End Function

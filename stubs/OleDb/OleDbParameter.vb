@@ -12,6 +12,9 @@ Public Class OleDbParameter
     Public Property ParameterName As String
     Public Property OleDbType As OleDbType
     Public Property Value As Object
+    Public Property SourceColumn As String
+    Public Property SourceVersion As DataRowVersion = DataRowVersion.Current
+    Public Property SourceColumnNullMapping As Boolean
 End Class
 
 Public Class OleDbParameterCollection
