@@ -150,6 +150,7 @@ Partial Public Class Sinc
         ' so the flag is always cleared before returning.
         tonomeiodeumaconversacombubble = True
         retorno = False
+        Dim s As Task(Of Boolean) = Nothing
         Try
             _ConsultaGenericaBo = New GENERIC.BLL.ConsultaGenericaBo
             Dim tx As System.Data.DataTable = Nothing
@@ -167,7 +168,7 @@ Partial Public Class Sinc
         Catch ex As Exception
             ' Reaching here means the count query failed. That failure is taken as the column
             ' being absent, so the add statement from the caller runs.
-            Dim s As Task(Of Boolean) = CriarCampoSinc(cria)
+            s = CriarCampoSinc(cria)
             _log = New Key.LOG.KeyLog
             Wait.BLL.Wait.Close()
             Dim txcat = "Erros VerificaCampoSinc SINC"
@@ -175,6 +176,8 @@ Partial Public Class Sinc
             _log.Log("C:\JOIN\LOG\", msgLog, txcat)
             _log = Nothing
         End Try
+        ' The add statement finishes before the flag is cleared.
+        If s IsNot Nothing Then Await s
         tonomeiodeumaconversacombubble = False
         Return retorno
     End Function
