@@ -24,6 +24,7 @@ Partial Public Class Sinc
         ' This is a shared flag, so every instance sees it as True while a movement is being
         ' recorded.
         tonomeiodeumaconversacombubble = True
+        retorno = False
         Try
             _AdicionarCX_BancoBO = New AdicionarCX_BancoBO()
             _CX_BANCO = _mCX_BANCO
@@ -53,6 +54,7 @@ Partial Public Class Sinc
             End If
             _AdicionarCX_BancoBO = Nothing
             _CX_BANCO = Nothing
+            tonomeiodeumaconversacombubble = False
         End Try
         tonomeiodeumaconversacombubble = False
         Return retorno
@@ -237,11 +239,16 @@ Partial Public Class Sinc
             End Try
             _CX_BANCO.Doc = Doc
             _CX_BANCO.DMov = CDate(FormatDateTime(Emissao, DateFormat.ShortDate))
-            ' From here on dtResultado is read unconditionally, so it must hold at least one row
+            ' Outside custom mode dtResultado is read from here on, so it must hold at least one row
             ' with DEmis and DVenc. Otherwise the outer Catch logs and returns the partial
             ' movement.
-            _CX_BANCO.DEmis = CDate(FormatDateTime(CDate(dtResultado.Rows(0)("DEmis").ToString), DateFormat.ShortDate))
-            _CX_BANCO.DVenc = CDate(FormatDateTime(CDate(dtResultado.Rows(0)("DVenc").ToString), DateFormat.ShortDate))
+            If isCCustom = False Then
+                _CX_BANCO.DEmis = CDate(FormatDateTime(CDate(dtResultado.Rows(0)("DEmis").ToString), DateFormat.ShortDate))
+                _CX_BANCO.DVenc = CDate(FormatDateTime(CDate(dtResultado.Rows(0)("DVenc").ToString), DateFormat.ShortDate))
+            Else
+                _CX_BANCO.DEmis = CDate(FormatDateTime(_CX_BANCO.DMov, DateFormat.ShortDate))
+                _CX_BANCO.DVenc = CDate(FormatDateTime(_CX_BANCO.DMov, DateFormat.ShortDate))
+            End If
             _CX_BANCO.CConta = CConta
 
             ' ap marks a payable being paid. It flips the movement to debit and swaps origin and
