@@ -86,7 +86,7 @@ Public Class SupabaseHttpClient
 
     Public Async Function RegistroExiste(tabela As String, campo As String, valor As String) As Threading.Tasks.Task(Of Boolean)
         Try
-            Dim url = $"{_baseUrl}/rest/v1/{tabela}?{campo}=eq.{valor}&select=id,versao_app_cliente&limit=1"
+            Dim url = $"{_baseUrl}/rest/v1/{tabela}?{campo}=eq.{Uri.EscapeDataString(valor)}&select=id,versao_app_cliente&limit=1"
 
 
             Dim response = Await _httpClient.GetAsync(url)
