@@ -23,8 +23,8 @@ Partial Public Class Sinc
             ' These settings are process-wide, so every later ServicePointManager connection in
             ' this process also uses TLS 1.2.
             ServicePointManager.Expect100Continue = True
-            ' Set for the whole run and reset only after the inner Try. The early exit for no
-            ' connection leaves it True.
+            ' Set for the whole run and reset after the inner Try, or at the early exit for no
+            ' connection.
             tonomeiodeumaconversacombubble = True
             ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
 
@@ -36,6 +36,7 @@ Partial Public Class Sinc
                     Dim temConexao = Await CheckForInternetConnectionAsync()
                     If Not temConexao Then
                         retorno = False
+                        tonomeiodeumaconversacombubble = False
                         Exit Function
                     End If
                 End If

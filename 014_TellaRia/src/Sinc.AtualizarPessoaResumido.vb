@@ -34,6 +34,7 @@ Partial Public Class Sinc
                 Dim ConectouComInternet As Boolean = Await CheckForInternetConnectionAsync()
                 If ConectouComInternet = False Then
                     retorno = False
+                    tonomeiodeumaconversacombubble = False
                     Exit Function
                 End If
             End If
@@ -92,6 +93,7 @@ Partial Public Class Sinc
                 Dim ConectouComInternet As Boolean = Await CheckForInternetConnectionAsync()
                 If ConectouComInternet = False Then
                     retorno = False
+                    tonomeiodeumaconversacombubble = False
                     Exit Function
                 End If
             End If
@@ -144,6 +146,7 @@ Partial Public Class Sinc
                 Dim ConectouComInternet As Boolean = Await CheckForInternetConnectionAsync()
                 If ConectouComInternet = False Then
                     retorno = False
+                    tonomeiodeumaconversacombubble = False
                     Exit Sub
                 End If
             End If

@@ -23,6 +23,7 @@ Partial Public Class Sinc
                 bRetur = Await CheckForInternetConnectionAsync()
                 If Not bRetur Then
                     retorno = False
+                    tonomeiodeumaconversacombubble = False
                     Exit Function
 
                 End If 'Verificação de internet	

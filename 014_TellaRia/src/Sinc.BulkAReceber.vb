@@ -21,6 +21,7 @@ Partial Public Class Sinc
                 Dim conectado As Boolean = Await CheckForInternetConnectionAsync()
                 If conectado = False Then
                     retorno = False
+                    tonomeiodeumaconversacombubble = False
                     Exit Function
                 End If
             End If
@@ -81,6 +82,7 @@ Partial Public Class Sinc
                 Dim conectado As Boolean = Await CheckForInternetConnectionAsync()
                 If conectado = False Then
                     retorno = False
+                    tonomeiodeumaconversacombubble = False
                     Exit Function
                 End If
             End If
@@ -143,6 +145,7 @@ Partial Public Class Sinc
                 Dim conectado As Boolean = Await CheckForInternetConnectionAsync()
                 If conectado = False Then
                     retorno = False
+                    tonomeiodeumaconversacombubble = False
                     Exit Function
                 End If
             End If

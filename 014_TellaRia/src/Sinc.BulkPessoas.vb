@@ -25,6 +25,7 @@ Partial Public Class Sinc
                 Dim conectado As Boolean = Await CheckForInternetConnectionAsync()
                 If Not conectado Then
                     retorno = False
+                    tonomeiodeumaconversacombubble = False
                     Exit Function
                 End If
             End If
@@ -106,6 +107,7 @@ Partial Public Class Sinc
                 Dim conectado As Boolean = Await CheckForInternetConnectionAsync()
                 If Not conectado Then
                     retorno = False
+                    tonomeiodeumaconversacombubble = False
                     Exit Function
                 End If
             End If
@@ -172,6 +174,7 @@ Partial Public Class Sinc
                 Dim conectado As Boolean = Await CheckForInternetConnectionAsync()
                 If Not conectado Then
                     retorno = False
+                    tonomeiodeumaconversacombubble = False
                     Exit Function
                 End If
             End If

@@ -34,6 +34,7 @@ Partial Public Class Sinc
 
                     Me.retorno = False
 
+                    tonomeiodeumaconversacombubble = False
                     Exit Function
 
                 End If
@@ -144,6 +145,7 @@ Partial Public Class Sinc
 
                     Me.retorno = False
 
+                    tonomeiodeumaconversacombubble = False
                     Exit Function
 
                 End If
@@ -239,6 +241,7 @@ Partial Public Class Sinc
 
                     Me.retorno = False
 
+                    tonomeiodeumaconversacombubble = False
                     Exit Function
 
                 End If

@@ -26,6 +26,7 @@ Partial Public Class Sinc
                 Dim resultInt As Boolean = Await CheckForInternetConnectionAsync()
                 If resultInt = False Then
                     retorno = False
+                    tonomeiodeumaconversacombubble = False
                     Exit Function
                 End If
             End If
@@ -99,6 +100,7 @@ Partial Public Class Sinc
                 Dim resultInt As Boolean = Await CheckForInternetConnectionAsync()
                 If resultInt = False Then
                     retorno = False
+                    tonomeiodeumaconversacombubble = False
                     Exit Function
                 End If
             End If
@@ -159,6 +161,7 @@ Partial Public Class Sinc
                 Dim resultInt As Boolean = Await CheckForInternetConnectionAsync()
                 If resultInt = False Then
                     retorno = False
+                    tonomeiodeumaconversacombubble = False
                     Exit Function
                 End If
             End If

@@ -16,6 +16,7 @@ Partial Public Class Sinc
                 Dim temConexao As Boolean = Await CheckForInternetConnectionAsync()
                 If Not temConexao Then
                     retorno = False
+                    tonomeiodeumaconversacombubble = False
                     Exit Function
                 End If
             End If
@@ -62,6 +63,7 @@ Partial Public Class Sinc
                 Dim temConexao As Boolean = Await CheckForInternetConnectionAsync()
                 If Not temConexao Then
                     retorno = False
+                    tonomeiodeumaconversacombubble = False
                     Exit Function
                 End If
             End If
@@ -128,6 +130,7 @@ Partial Public Class Sinc
                 Dim temConexao As Boolean = Await CheckForInternetConnectionAsync()
                 If Not temConexao Then
                     retorno = False
+                    tonomeiodeumaconversacombubble = False
                     Exit Function
                 End If
             End If

@@ -34,6 +34,7 @@ Partial Public Class Sinc
                 Dim temInternet2 As Boolean = Await CheckForInternetConnectionAsync()
                 If temInternet2 = False Then
                     retorno = False
+                    tonomeiodeumaconversacombubble = False
                     Exit Function
                 End If
             End If
@@ -124,6 +125,7 @@ Partial Public Class Sinc
                 Dim temInternet2 As Boolean = Await CheckForInternetConnectionAsync()
                 If temInternet2 = False Then
                     retorno = False
+                    tonomeiodeumaconversacombubble = False
                     Exit Function
                 End If
             End If
@@ -194,6 +196,7 @@ Partial Public Class Sinc
                 Dim temInternet2 As Boolean = Await CheckForInternetConnectionAsync()
                 If temInternet2 = False Then
                     retorno = False
+                    tonomeiodeumaconversacombubble = False
                     Exit Function
                 End If
             End If

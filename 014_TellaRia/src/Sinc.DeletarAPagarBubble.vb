@@ -30,6 +30,7 @@ Partial Public Class Sinc
                 Dim ret As Boolean = Await Me.CheckForInternetConnectionAsync
                 If ret = False Then
                     retorno = False 'Infelizmente, você não está conectado à Internet. 
+                    tonomeiodeumaconversacombubble = False
                     Exit Function
                 End If
             End If
@@ -185,6 +186,7 @@ Partial Public Class Sinc
                 If ret = False Then
                     retorno = False 'Infelizmente, você não está conectado à Internet. 
 
+                    tonomeiodeumaconversacombubble = False
                     Exit Function
                 End If
             End If

@@ -21,6 +21,7 @@ Partial Public Class Sinc
                 Dim resp As Boolean = Await CheckForInternetConnectionAsync()
                 If resp = False Then
                     retorno = False
+                    tonomeiodeumaconversacombubble = False
                     Exit Function
                 End If
             End If
@@ -110,6 +111,7 @@ testar:
                 Dim resp As Boolean = Await CheckForInternetConnectionAsync()
                 If resp = False Then
                     retorno = False
+                    tonomeiodeumaconversacombubble = False
                     Exit Function
                 End If
             End If

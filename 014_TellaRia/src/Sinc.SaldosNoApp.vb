@@ -22,8 +22,8 @@ Partial Public Class Sinc
                 If Not Await CheckForInternetConnectionAsync() Then
                     retorno = False
                     ' Exiting here skips the reset at the end of the Sub, because that reset sits
-                    ' outside the Try. tonomeiodeumaconversacombubble therefore stays True when
-                    ' there is no connection.
+                    ' outside the Try, so tonomeiodeumaconversacombubble is cleared first.
+                    tonomeiodeumaconversacombubble = False
                     Exit Sub
                 End If
             End If
@@ -77,6 +77,7 @@ Partial Public Class Sinc
             If Not temInternet Then
                 If Not Await CheckForInternetConnectionAsync() Then
                     retorno = False
+                    tonomeiodeumaconversacombubble = False
                     Exit Sub
                 End If
             End If
@@ -132,6 +133,7 @@ Partial Public Class Sinc
             If Not temInternet Then
                 If Not Await CheckForInternetConnectionAsync() Then
                     retorno = False
+                    tonomeiodeumaconversacombubble = False
                     Exit Sub
                 End If
             End If

@@ -36,6 +36,7 @@ Partial Public Class Sinc
                 If Not internet Then
 
                     retorno = False
+                    tonomeiodeumaconversacombubble = False
                     Return retorno
 
                 End If

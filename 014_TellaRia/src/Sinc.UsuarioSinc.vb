@@ -29,6 +29,7 @@ Partial Public Class Sinc
             If temInternet = False Then
                 If Await CheckForInternetConnectionAsync() = False Then
                     retorno = False
+                    tonomeiodeumaconversacombubble = False
                     Exit Function
                 End If
             End If
@@ -98,6 +99,7 @@ Partial Public Class Sinc
                 If Await CheckForInternetConnectionAsync() = False Then
                     pode = False
                     ' Exit Function here returns the default False.
+                    tonomeiodeumaconversacombubble = False
                     Exit Function
                 End If
             End If
