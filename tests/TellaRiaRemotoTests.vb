@@ -234,7 +234,7 @@ Public Class TellaRiaRemotoTests
             Local("INSERT INTO CX_CONTA (CConta, NConta, Natu, SINC) VALUES (1, 'VENDAS', 'C', False)")
             Local("INSERT INTO CLIFOR (CCliFor, NCliFor, Fant, CGC, CPF, SINC) VALUES (1, 'ANA', 'ANA', '" & cnpj & "', '', False)")
             For Each doc In {"V1", "V2"}
-                Local("INSERT INTO ARECEBER (CCliFor, NCliFor, CConta, Doc, TDoc, Forma, DEmis, DMov, DVenc, Valor, Saldo, SINC) VALUES (1, 'ANA', 1, '" & doc & "', 'BOL', 160, #06/01/2030#, #06/01/2030#, #06/30/2030#, 100, 100, False)")
+                Local("INSERT INTO ARECEBER (CCliFor, NCliFor, CConta, Doc, TDoc, Forma, DEmis, DMov, DVenc, Valor, Saldo, SINC) VALUES (1, 'ANA [" & doc & "]', 1, '" & doc & "', 'BOL', 160, #06/01/2030#, #06/01/2030#, #06/30/2030#, 100, 100, False)")
             Next
             Dim v1 = Local("SELECT ID FROM ARECEBER WHERE Doc = 'V1'").Rows(0)("ID")
             Mysql("INSERT INTO sinc_areceber_baixa (empresa, id_bubble, id_areceber, forma_rec, data, valor, `desc`, juros) VALUES (@p0, 'baixa1', @p1, 'CAIXA', NOW(), 100, 0, 0)", empresa, v1)
@@ -252,7 +252,7 @@ Public Class TellaRiaRemotoTests
             Assert.Equal(1, Mysql("SELECT * FROM plano_de_contas WHERE empresa = @p0", cnpj).Rows.Count)
             Assert.Equal(1, Mysql("SELECT * FROM pessoas WHERE empresa = @p0", cnpj).Rows.Count)
             Assert.Equal(0, Local("SELECT CProd FROM PRODUTO WHERE SINC = False").Rows.Count)
-            Assert.Contains(DoApp("areceber_erp"), Function(o) o("documento").ToString = "V2")
+            Assert.Contains(DoApp("areceber_erp"), Function(o) o("documento").ToString = "V2" AndAlso o("nome_cliente").ToString = "ANA [V2]")
             Assert.Equal(1, Local("SELECT CCliFor FROM CLIFOR WHERE NCliFor = 'BIA'").Rows.Count)
             Assert.Equal(75.4, CDbl(Local("SELECT Valor FROM ARECEBER WHERE Doc = 'APP1'").Rows(0)("Valor")))
             Assert.Equal(30.25, CDbl(Local("SELECT Saldo FROM APAGAR WHERE Doc = 'APP2'").Rows(0)("Saldo")))

@@ -54,14 +54,9 @@ Partial Public Class Sinc
             Dim requestex = New RestRequest(My.Settings.Url_app_sincapi & versao & "api/1.1/obj/apagar_erp/bulk", Method.Post)
             requestex.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken2)
             requestex.AddHeader("Content-Type", "text/plain")
-            ' The bulk endpoint takes one JSON object per line instead of a JSON array. The array
-            ' brackets are stripped and each object goes on its own line, so [{"a":1},{"b":2}]
-            ' becomes {"a":1} and {"b":2} on two lines. Every "[" and "]" is removed, so field
-            ' values must not contain them.
-            Dim body = JsonConvert.SerializeObject(bodystr)
-            body = body.Replace("[", "")
-            body = body.Replace("]", "")
-            body = body.Replace("},{", "}" & vbCrLf & "{")
+            ' The bulk endpoint takes one JSON object per line instead of a JSON array, so
+            ' [{"a":1},{"b":2}] becomes {"a":1} and {"b":2} on two lines.
+            Dim body = UmObjetoPorLinha(bodystr)
 
             requestex.AddParameter("text/plain", body, ParameterType.RequestBody)
             Me.sreponsea = Await clientex.ExecuteAsync(requestex)
@@ -128,10 +123,7 @@ Partial Public Class Sinc
             Dim requestex = New RestRequest(My.Settings.Url_app_sincapi & versao & "api/1.1/obj/pagas_erp/bulk", Method.Post)
             requestex.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken2)
             requestex.AddHeader("Content-Type", "text/plain")
-            Dim body = JsonConvert.SerializeObject(bodystr)
-            body = body.Replace("[", "")
-            body = body.Replace("]", "")
-            body = body.Replace("},{", "}" & vbCrLf & "{")
+            Dim body = UmObjetoPorLinha(bodystr)
 
             requestex.AddParameter("text/plain", body, ParameterType.RequestBody)
             Me.sreponsea = Await clientex.ExecuteAsync(requestex)
@@ -199,10 +191,7 @@ Partial Public Class Sinc
             Dim requestex = New RestRequest(My.Settings.Url_app_sincapi & versao & "api/1.1/obj/enderecos_cliente/bulk", Method.Post)
             requestex.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken2)
             requestex.AddHeader("Content-Type", "text/plain")
-            Dim body = JsonConvert.SerializeObject(bodystr)
-            body = body.Replace("[", "")
-            body = body.Replace("]", "")
-            body = body.Replace("},{", "}" & vbCrLf & "{")
+            Dim body = UmObjetoPorLinha(bodystr)
 
             requestex.AddParameter("text/plain", body, ParameterType.RequestBody)
             Me.sreponsea = Await clientex.ExecuteAsync(requestex)

@@ -39,7 +39,7 @@ Partial Public Class Sinc
             request.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken)
             request.AddHeader("Content-Type", "text/plain")
 
-            request.AddParameter("text/plain", JsonConvert.SerializeObject(bodystr).Replace("[", "").Replace("]", "").Replace("},{", "}" & vbNewLine & "{"), ParameterType.RequestBody)
+            request.AddParameter("text/plain", UmObjetoPorLinha(bodystr), ParameterType.RequestBody)
 
             sreponsea = Await client.ExecuteAsync(request)
 
@@ -100,7 +100,7 @@ Partial Public Class Sinc
             request.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken)
             request.AddHeader("Content-Type", "text/plain")
 
-            request.AddParameter("text/plain", JsonConvert.SerializeObject(bodystr).Replace("[", "").Replace("]", "").Replace("},{", "}" & vbNewLine & "{"), ParameterType.RequestBody)
+            request.AddParameter("text/plain", UmObjetoPorLinha(bodystr), ParameterType.RequestBody)
 
             sreponsea = Await client.ExecuteAsync(request)
             Me.strResponse = Me.sreponsea.Content
@@ -163,7 +163,7 @@ Partial Public Class Sinc
             request.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken)
             request.AddHeader("Content-Type", "text/plain")
 
-            request.AddParameter("text/plain", JsonConvert.SerializeObject(bodystr).Replace("[", "").Replace("]", "").Replace("},{", "}" & vbNewLine & "{"), ParameterType.RequestBody)
+            request.AddParameter("text/plain", UmObjetoPorLinha(bodystr), ParameterType.RequestBody)
 
             sreponsea = Await client.ExecuteAsync(request)
             Me.strResponse = Me.sreponsea.Content

@@ -42,11 +42,11 @@ Partial Public Class Sinc
             request.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken)
             request.AddHeader("Content-Type", "text/plain")
 
-            ' Serializing the list gives a JSON array. Dropping the brackets and splitting objects
-            ' onto their own lines turns it into one object per line, which is what this
+            ' Serializing the list gives a JSON array. Writing each element on its own line
+            ' turns it into one object per line, which is what this
             ' text/plain bulk body carries. For example, [{"a":1},{"b":2}] becomes {"a":1} and
             ' {"b":2} on two lines.
-            Dim body = JsonConvert.SerializeObject(bodystr).Replace("[", "").Replace("]", "").Replace("},{", "}" & vbNewLine & "{")
+            Dim body = UmObjetoPorLinha(bodystr)
 
             request.AddParameter("text/plain", body, ParameterType.RequestBody)
             sreponsea = Await client.ExecuteAsync(request)
@@ -124,7 +124,7 @@ Partial Public Class Sinc
             request.AddHeader("Authorization", "Bearer " & My.Settings.ApiToken)
             request.AddHeader("Content-Type", "text/plain")
 
-            Dim body = JsonConvert.SerializeObject(bodystr).Replace("[", "").Replace("]", "").Replace("},{", "}" & vbNewLine & "{")
+            Dim body = UmObjetoPorLinha(bodystr)
 
             request.AddParameter("text/plain", body, ParameterType.RequestBody)
             sreponsea = Await client.ExecuteAsync(request)
