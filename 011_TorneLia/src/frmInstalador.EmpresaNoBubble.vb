@@ -226,7 +226,6 @@ Partial Public Class frmInstalador
                                 ' The file is closed before the e-mail and shortcut steps, so it is
                                 ' complete on disk even if those steps fail.
                                 SwWriter.Close()
-                                SwWriter.Dispose()
                             Finally
                                 SwWriter.Dispose()
                             End Try

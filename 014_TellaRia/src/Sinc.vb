@@ -56,7 +56,6 @@ Partial Public Class Sinc
             _CX_BANCO = Nothing
             tonomeiodeumaconversacombubble = False
         End Try
-        tonomeiodeumaconversacombubble = False
         Return retorno
     End Function
 
