@@ -90,8 +90,6 @@ Partial Public Class frmInstalador
             SmtpServer.EnableSsl = True
             SmtpServer.Host = My.Settings.SmtpHost
 
-            mail.Dispose()
-            mail = New MailMessage()
             mail.From = New MailAddress("contato@empresa.example")
             mail.To.Add("novocliente@empresa.example")
             mail.Subject = "NOVO CLIENTE, URGENTE GERE CONTAS A RECEBER PARA QUE ELE TENHA ACESSO AO SISTEMA."

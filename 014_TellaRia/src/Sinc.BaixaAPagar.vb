@@ -151,7 +151,6 @@ Partial Public Class Sinc
                     End If
                     dtCaixa.Remove(_it)
                 Next
-                dtCaixa.Clear()
             End If
             '*************** ADICIONA AOS MOVIMENTOS DE COFRE****************
             If dtCofre.Count > 0 Then
@@ -164,7 +163,6 @@ Partial Public Class Sinc
                     End If
                     dtCofre.Remove(_it)
                 Next
-                dtCofre.Clear()
             End If
             '*************** ADICIONA AOS MOVIMENTOS DE BOLETO****************
             If dtBanco.Count > 0 Then
@@ -177,7 +175,6 @@ Partial Public Class Sinc
                     End If
                     dtBanco.Remove(_it)
                 Next
-                dtBanco.Clear()
             End If
 
 

@@ -34,12 +34,10 @@ Partial Public Class Sinc
         ' lookup, no record was found, and a new one is created below.
         If idSaldoGeral = "" Then
 
-            Dim idObtido As Boolean = Await ObtemIDSaldosFluxo_BubbleAsync()
+            ' The lookup clears the flag when it ends. A failed lookup ends SaldosGeral too, so
+            ' no second record is created.
+            If Not Await ObtemIDSaldosFluxo_BubbleAsync() Then Exit Sub
             tonomeiodeumaconversacombubble = True
-            If Not idObtido Then
-                tonomeiodeumaconversacombubble = False
-                Exit Sub
-            End If
 
         End If
 
