@@ -286,42 +286,41 @@ Partial Public Class Sinc
             If dtCaixa.Count > 0 Then
                 ' Queued movements are posted in a fixed order: caixa, then cofre, then banco. A
                 ' failed post throws, which skips the remaining lists, the receipt and the
-                ' settlement.
-                For Each itemCaixa As CX_CAIXA In dtCaixa
+                ' settlement. Each item leaves its list as soon as it posts, so only the items
+                ' not yet posted stay queued for the next call.
+                For Each itemCaixa As CX_CAIXA In dtCaixa.ToArray()
                     Dim oMovimento As New CX_CAIXA()
                     oMovimento = itemCaixa
                     Dim resposta = AdicionarMovimentoCaixa(oMovimento, itemCaixa.Doc)
                     If resposta = False Then
                         Throw New Exception("Não foi possível efetuar lançamento em Caixa Do Documento : " & itemCaixa.Doc & ", do cliente : " & itemCaixa.CCliFor & vbCrLf & "Contacte o Suporte e informe o erro.")
                     End If
+                    dtCaixa.Remove(itemCaixa)
                 Next
-                ' Each list is cleared only after every item in it posts. An exception leaves the
-                ' list filled in this field for the next call.
-                dtCaixa.Clear()
             End If
             'FLUXO DE CAIXA ---  COFRE ---  INCLUSAO DO MOVIMENTO(ES)
             If dtCofre.Count > 0 Then
-                For Each itemCofre As CX_COFRE In dtCofre
+                For Each itemCofre As CX_COFRE In dtCofre.ToArray()
                     Dim oMovimento As New CX_COFRE()
                     oMovimento = itemCofre
                     Dim resposta = AdicionarMovimentoCofre(oMovimento, itemCofre.Origem2)
                     If resposta = False Then
                         Throw New Exception("Não foi possível efetuar lançamento em Cofre do Documento : " & itemCofre.Origem2 & ", do cliente : " & itemCofre.CCLifor & vbCrLf & "Contacte o Suporte e informe o erro.")
                     End If
+                    dtCofre.Remove(itemCofre)
                 Next
-                dtCofre.Clear()
             End If
             'FLUXO DE CAIXA ---  BANCO ---  INCLUSAO DO MOVIMENTO(ES)
             If dtBanco.Count > 0 Then
-                For Each itemBanco As CX_BANCO In dtBanco
+                For Each itemBanco As CX_BANCO In dtBanco.ToArray()
                     Dim oMovimento As New CX_BANCO()
                     oMovimento = itemBanco
                     Dim resposta = AdicionarMovimentoBoleto(oMovimento, itemBanco.Doc)
                     If resposta = False Then
                         Throw New Exception("Não foi possível efetuar lançamento em Boleto do Documento : " & itemBanco.Doc & ", do cliente : " & itemBanco.COrigem & vbCrLf & "Contacte o Suporte e informe o erro.")
                     End If
+                    dtBanco.Remove(itemBanco)
                 Next
-                dtBanco.Clear()
             End If
 
 

@@ -785,36 +785,36 @@ incluirapagar:
                         dtBanco.Add(AddBoleto(0, desSerealizaPagas.response.results(0).documento.ToString, CInt(Val(desSerealizaPagas.response.results(0).codigo_cliente.ToString)), CDate(desSerealizaPagas.response.results(0).pagamento.ToString), CDbl(FormatNumber(desSerealizaPagas.response.results(0).valor.ToString, 2)), CInt(Val(desSerealizaPagas.response.results(0).codigo_contagerencial.ToString)), CDate(desSerealizaPagas.response.results(0).pagamento.ToString), tipoBoleto, If(tipoBoleto <> "", False, True), Nothing, desSerealizaPagas.response.results(0).documento.ToString, formaPagamento, True, Nothing))
                 End Select
 
+                ' Each item leaves its list as soon as it posts. The first failure throws, and only
+                ' the items not yet posted stay queued.
                 If dtCaixa.Count > 0 Then
-                    For Each itemCaixa In dtCaixa
+                    For Each itemCaixa In dtCaixa.ToArray()
                         Dim caixa As New CX_CAIXA
                         caixa = itemCaixa
                         Dim resultCaixa As Boolean = AdicionarMovimentoCaixa(caixa, itemCaixa.Doc)
                         If Not resultCaixa Then Throw New Exception("Não foi possível efetuar lançamento em Caixa Do Documento : " & itemCaixa.Doc & ", do cliente : " & itemCaixa.CCliFor & vbCrLf & "Contacte o Suporte e informe o erro.")
+                        dtCaixa.Remove(itemCaixa)
                     Next
-                    ' The list is cleared only after every item has posted. The first failure
-                    ' throws before this line.
-                    dtCaixa.Clear()
                 End If
 
                 If dtCofre.Count > 0 Then
-                    For Each itemCofre In dtCofre
+                    For Each itemCofre In dtCofre.ToArray()
                         Dim cofre As New CX_COFRE
                         cofre = itemCofre
                         Dim resultCofre As Boolean = AdicionarMovimentoCofre(cofre, itemCofre.Origem2)
                         If Not resultCofre Then Throw New Exception("Não foi possível efetuar lançamento em Cofre do Documento : " & itemCofre.Origem2 & ", do cliente : " & itemCofre.CCLifor & vbCrLf & "Contacte o Suporte e informe o erro.")
+                        dtCofre.Remove(itemCofre)
                     Next
-                    dtCofre.Clear()
                 End If
 
                 If dtBanco.Count > 0 Then
-                    For Each itemBanco In dtBanco
+                    For Each itemBanco In dtBanco.ToArray()
                         Dim banco As New CX_BANCO
                         banco = itemBanco
                         Dim resultBanco As Boolean = AdicionarMovimentoBoleto(banco, itemBanco.Doc)
                         If Not resultBanco Then Throw New Exception("Não foi possível efetuar lançamento em Boleto do Documento : " & itemBanco.Doc & ", do cliente : " & itemBanco.COrigem & vbCrLf & "Contacte o Suporte e informe o erro.")
+                        dtBanco.Remove(itemBanco)
                     Next
-                    dtBanco.Clear()
                 End If
 
                 ' The remote record is deleted only after the baixa and every movement have posted
