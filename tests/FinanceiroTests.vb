@@ -136,6 +136,7 @@ Public Class FinanceiroTests
         Assert.Equal("CLIENTE 7", Docs(New ObterRelacaoRecibosBo().ObterRelacaoRecibos(Doc:="1"), "NClifor"))
         Assert.True(New ExcluirReciboBo().ExcluirRecibo("1"))
         Assert.Equal(0, New ObterRelacaoRecibosBo().ObterRelacaoRecibos().Rows.Count)
+        Assert.True(New Adicionar_ReciboDao().Adicionar_Recibo("", "R", FormatDateTime(Hoje, DateFormat.ShortDate), "7", "CLIENTE 7", "", "", "", "", "", "", "", "SEM VALOR"))
     End Sub
 
     <Fact>

@@ -27,8 +27,8 @@ Public Class AdicionarAPagarDao
                 .CommandType = CommandType.Text
                 Dim str As String = ""
                 ' Each row holds a column name in slot 0 and "?" or "" in slot 1. The bound 27
-                ' gives rows 0 to 27. Row 27 is never filled, so its Nothing marker compares equal
-                ' to "" and is skipped.
+                ' gives rows 0 to 27. Rows 21 and 27 are never filled, so their Nothing markers
+                ' compare equal to "" and are skipped.
                 Dim AA(,) As Object = New Object(27, 1) {}
                 Dim i As Integer = 0
                 Dim StrFieldS As Object = ""
@@ -215,13 +215,6 @@ Public Class AdicionarAPagarDao
                     AA(20, 1) = ""
                 End If
 
-                AA(21, 0) = "COutro"
-                If _Apagar.COutro > 0 Then
-                    AA(21, 1) = "?"
-                    .Parameters.AddWithValue("?", _Apagar.COutro)
-                Else
-                    AA(21, 1) = ""
-                End If
                 ' DESC is an SQL keyword, so the column name is bracketed.
                 AA(22, 0) = "[DEsc]"
                 If _Apagar.Desc > 0 Then

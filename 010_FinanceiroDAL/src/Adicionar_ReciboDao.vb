@@ -176,9 +176,9 @@ Public Class Adicionar_ReciboDao
                     Arr(11, 1) = ""
                 End If
                 Arr(12, 0) = "Valor"
-                ' Valor is text compared as a number, so only values above zero are written. The
-                ' string itself is sent.
-                If Valor > 0 Then
+                ' Valor is text compared as a number, so only numeric values above zero are
+                ' written; blank or other text leaves the column out. The string itself is sent.
+                If IsNumeric(Valor) AndAlso Valor > 0 Then
                     Arr(12, 1) = "?"
                     .Parameters.AddWithValue("?", Valor)
                 Else

@@ -151,9 +151,9 @@ Public Class Alterar_ReciboDao
                     End If
                     Loop1 = Loop1 + 1
                     ArrPar(Loop1, 0) = "Valor="
-                    ' Valor is a String. Comparing it with 0 converts it to a number, so
-                    ' non-numeric text throws and rolls back. The string itself is what gets sent.
-                    If Valor > 0 Then
+                    ' Valor is a String compared with 0 as a number; blank or non-numeric text
+                    ' leaves the column unchanged. The string itself is what gets sent.
+                    If IsNumeric(Valor) AndAlso Valor > 0 Then
                         ArrPar(Loop1, 1) = "?"
                         .Parameters.AddWithValue("?", Valor)
                     Else

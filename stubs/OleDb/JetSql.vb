@@ -46,6 +46,9 @@ Friend Module JetSql
         Dim top = Regex.Match(s, "^SELECT\s+(DISTINCT\s+)?TOP\s+(\d+)\s", RegexOptions.IgnoreCase)
         If top.Success Then s = "SELECT " & top.Groups(1).Value & s.Substring(top.Length) & " LIMIT " & top.Groups(2).Value
         If Regex.IsMatch(s, "^(CREATE|ALTER)\s+TABLE\b", RegexOptions.IgnoreCase) Then s = Ddl(s)
+        ' Jet refuses an INSERT that names a column twice; SQLite would keep the first value.
+        Dim colunas = Regex.Match(s, "^INSERT\s+INTO\s+\S+\s*\(([^)]*)\)", RegexOptions.IgnoreCase).Groups(1).Value.Split(","c).Select(Function(c) c.Trim(" "c, "["c, "]"c).ToUpper())
+        If colunas.Distinct().Count() < colunas.Count() Then Throw New InvalidOperationException("Duplicate output destination.")
         Return s
     End Function
 
