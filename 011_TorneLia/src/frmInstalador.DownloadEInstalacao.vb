@@ -94,7 +94,7 @@ Partial Public Class frmInstalador
             myKillProcess.StartInfo.UseShellExecute = False
             myKillProcess.StartInfo.Verb = "runas"
 
-            myKillProcess.StartInfo.Arguments = "/c taskkill" & ChrW(160) & "/f" & ChrW(160) & "/im" & ChrW(160) & "join.exe"
+            myKillProcess.StartInfo.Arguments = "/c taskkill /f /im join.exe"
             myKillProcess.Start()
             myKillProcess.WaitForExit()
 
@@ -104,7 +104,7 @@ Partial Public Class frmInstalador
             myKillProcess2.StartInfo.UseShellExecute = False
             myKillProcess2.StartInfo.Verb = "runas"
 
-            myKillProcess2.StartInfo.Arguments = "/c taskkill" & ChrW(160) & "/f" & ChrW(160) & "/im" & ChrW(160) & "apidominio.exe"
+            myKillProcess2.StartInfo.Arguments = "/c taskkill /f /im apidominio.exe"
             myKillProcess2.Start()
             myKillProcess2.WaitForExit()
 
@@ -113,7 +113,7 @@ Partial Public Class frmInstalador
             myKillProcess3.StartInfo.FileName = "cmd.exe"
             myKillProcess3.StartInfo.UseShellExecute = False
             myKillProcess3.StartInfo.Verb = "runas"
-            myKillProcess3.StartInfo.Arguments = "/c taskkill" & ChrW(160) & "/f" & ChrW(160) & "/im" & ChrW(160) & "View.Libera.exe"
+            myKillProcess3.StartInfo.Arguments = "/c taskkill /f /im View.Libera.exe"
             myKillProcess3.Start()
             myKillProcess3.WaitForExit()
 

@@ -23,7 +23,7 @@ Partial Public Class frmInstalador
 
     ''' <summary>
     ''' Creates the company on the cloud service with the plan fixed to erp_basico and
-    ''' integrado_join set to true. Exceptions stop here, so the caller gets no failure signal.
+    ''' integrado_join set to true. retornoBulk tells the caller whether the service accepted it.
     ''' </summary>
     Public Async Function AdicionarEmpresa(Empresa As Empresa.Result) As Task
 
@@ -51,6 +51,7 @@ Partial Public Class frmInstalador
                 request.AddParameter("plano", "erp_basico")
                 request.AddParameter("telefone", Empresa.telefone)
                 Dim response = Await client.ExecuteAsync(request)
+                retornoBulk = response.IsSuccessful
                 If response IsNot Nothing Then
                     Dim teste As String = JsonConvert.SerializeObject(response.Content)
                     ' The content string is serialised to a JSON literal, so newlines arrive
@@ -68,7 +69,7 @@ Partial Public Class frmInstalador
                 retornoBulk = False
             End If
         Catch ex As Exception
-
+            retornoBulk = False
         End Try
 
     End Function
@@ -132,9 +133,8 @@ Partial Public Class frmInstalador
                                     dados.telefone = DadosEmpresaLogada.Fone
                                     dados.fantasia = DadosEmpresaLogada.Fant
                                     Await AdicionarEmpresa(dados)
-                                    ' AdicionarEmpresa reports no outcome, so True means the
-                                    ' registration call returned.
-                                    retorno = True
+                                    ' True only when the service accepted the registration.
+                                    retorno = retornoBulk
                                 Else
                                     dados.ativa = True
                                     dados.cidade = dtDadosAtualizar.Rows(0).Item("cidade").ToString.Trim
@@ -146,7 +146,7 @@ Partial Public Class frmInstalador
                                     dados.fantasia = dtDadosAtualizar.Rows(0).Item("fantasia").ToString.Trim
 
                                     Await AdicionarEmpresa(dados)
-                                    retorno = True
+                                    retorno = retornoBulk
                                 End If
 
                             Else

@@ -82,7 +82,7 @@ Partial Public Class frmInstalador
         Dim mail = New MailMessage()
         Try
             SmtpServer.UseDefaultCredentials = False
-            SmtpServer.Credentials = New Net.NetworkCredential("contato@empresa.example", "SMTP_PASSWORD_PLACEHOLDER")
+            SmtpServer.Credentials = New Net.NetworkCredential("contato@empresa.example", My.Settings.SmtpSenha)
 
             ' SmtpClient with EnableSsl on port 587 upgrades the connection with STARTTLS rather
             ' than opening it as TLS.

@@ -44,6 +44,15 @@ Namespace My
             End Get
         End Property
 
+        ''' <summary>Password of the new-client notice's mail account.</summary>
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),
+         Global.System.Configuration.DefaultSettingValueAttribute("SMTP_PASSWORD_PLACEHOLDER")>
+        Public ReadOnly Property SmtpSenha() As String
+            Get
+                Return CType(Me("SmtpSenha"), String)
+            End Get
+        End Property
+
         ''' <summary>The vendor's app data API.</summary>
         <Global.System.Configuration.ApplicationScopedSettingAttribute(),
          Global.System.Configuration.DefaultSettingValueAttribute("https://app.vendor.example/")>
