@@ -127,6 +127,9 @@ Public Class TellaRiaRemotoTests
     <Fact>
     Async Function EmpresaNovaECadastradaNoApp() As Task
         sinc.DadosEmpresaLogada = New Key_Empresa With {.CGC = cnpj, .UF = "MT", .NEmpr = "Loja Nova", .Fant = "Loja", .Cid = "Cuiaba", .email = "loja@cliente.example", .Fone = "65999990000"}
+        TellaRia.My.MySettings.Default("Url_app_obralin") = Api & "fora/"  ' the app refuses the new company
+        Assert.False(Await sinc.VerificaEmpresa_ExxisteAsync(cnpj))
+        TellaRia.My.MySettings.Default("Url_app_obralin") = Api
         Assert.True(Await sinc.VerificaEmpresa_ExxisteAsync(cnpj))
         Dim criada = DoApp("empresa", "cnpj_cpf", cnpj)
         Assert.Single(criada)
@@ -274,6 +277,21 @@ Public Class TellaRiaRemotoTests
 
             Assert.Equal(0, Mysql("SELECT * FROM sinc_areceber_baixa WHERE empresa = @p0", empresa).Rows.Count)
             Assert.Equal(2, Local("SELECT ID FROM CX_RECEBIDAS").Rows.Count)
+
+            ' The queue's cleanup after the server was down once, and with a local lookup that fails
+            Dim fila As New DataTable
+            fila.Columns.Add("id_areceber", GetType(Integer)) : fila.Columns.Add("id_bubble")
+            fila.Rows.Add(99, NoApp("areceber_erp", New With {.id_areceber = 99, .empresa = empresa}))
+            Sinc.portansql = "1"
+            Await sinc.Deletar_AreceberBubbleMysql(fila)
+            Assert.False(sinc.tonomeiodeumaconversacombubble)
+            Sinc.portansql = Env("STUB_MYSQL_PORT", "13306")
+            Await sinc.Deletar_AreceberBubbleMysql(fila)
+            Assert.Null(Objeto("areceber_erp", fila.Rows(0)("id_bubble")))
+            fila.Rows(0)("id_bubble") = NoApp("areceber_erp", New With {.id_areceber = 99, .empresa = empresa})
+            Local("DROP TABLE ARECEBER")
+            Await sinc.Deletar_AreceberBubbleMysql(fila)
+            Assert.NotNull(Objeto("areceber_erp", fila.Rows(0)("id_bubble")))
         End Using
     End Function
 

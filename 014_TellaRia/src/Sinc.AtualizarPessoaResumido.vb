@@ -155,19 +155,20 @@ Partial Public Class Sinc
             Dim con As New MySqlConnection("server=" & Sinc.ipservidorMYSQL & ";Port=" & Sinc.portansql & ";Database=" & nomeBancodeDados & ";Uid=" & usuarioBancodeDados & ";Pwd=" & senhaBancodeDados & ";AllowUserVariables=True;connection timeout=" & tempoparaEsperarConexaoMysql)
             Try
                 con.Open()
+                tosemConexaoComServidorMysql = False
             Catch ex As Exception
                 tosemConexaoComServidorMysql = True
                 retorno = False
+                tonomeiodeumaconversacombubble = False
                 GoTo msgErro
             End Try
-            ' A True value left by an earlier call also stops here, even after Open succeeds.
+            ' A True value left by an earlier call was cleared by the successful open above.
             If tosemConexaoComServidorMysql = True Then
                 GoTo msgErro
             End If
             Dim rel As New ObterRelacaoContasAReceberBo
             Dim _temqueatualizar As Boolean = False
-            ' Lookup errors are swallowed and leave _temqueatualizar False, which leads to the
-            ' DELETE branch.
+            ' A lookup error is rethrown to the outer Catch, so neither record is deleted.
             Try
                 Dim dadosDoAReceber As New DataTable
                 dadosDoAReceber = rel.ObterContasAReceBer(id_areceber)
@@ -179,6 +180,7 @@ Partial Public Class Sinc
 
                 End If
             Catch ex As Exception
+                Throw
             End Try
 
             Dim tipoAmbiente As String = ""
@@ -202,7 +204,7 @@ Partial Public Class Sinc
             options.MaxTimeout = -1
             Dim idDoBubbleS As String = id_bubble
 
-            ' When the local receivable lookup returned no rows, or threw, the remote record is
+            ' When the local receivable lookup returned no rows, the remote record is
             ' deleted. Otherwise it is kept and patched with sinc set to False.
             If _temqueatualizar = False Then
                 Dim client As New RestClient(options)
@@ -235,8 +237,7 @@ Partial Public Class Sinc
             _log = Nothing
         End Try
         Sinc.tonomeiodeumaconversacombubble = False
-' GoTo msgErro lands here when MySQL cannot be opened, so the flag reset above is not run on that
-' path.
+' GoTo msgErro lands here when MySQL cannot be opened; that path clears the flag before the jump.
 msgErro:
     End Sub
 

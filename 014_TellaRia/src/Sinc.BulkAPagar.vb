@@ -36,6 +36,7 @@ Partial Public Class Sinc
                     ' retornoBulk is already False here, so with no connection nothing is sent or
                     ' marked.
                     retorno = False
+                    tonomeiodeumaconversacombubble = False
                     Return
                 End If
             End If
@@ -107,6 +108,7 @@ Partial Public Class Sinc
                 Dim ret = Await CheckForInternetConnectionAsync()
                 If ret = False Then
                     retorno = False
+                    tonomeiodeumaconversacombubble = False
                     Return
                 End If
             End If
@@ -175,6 +177,7 @@ Partial Public Class Sinc
                 Dim ret = Await CheckForInternetConnectionAsync()
                 If ret = False Then
                     retorno = False
+                    tonomeiodeumaconversacombubble = False
                     Return
                 End If
             End If

@@ -201,6 +201,7 @@ Partial Public Class Sinc
             request.AddParameter("telefone", Empresa.telefone)
 
             Dim response = Await client.ExecuteAsync(request)
+            retorno = response.IsSuccessful
 
             strResponse = response.Content
             If response IsNot Nothing Then
@@ -216,6 +217,7 @@ Partial Public Class Sinc
         Catch ex As Exception
             _log = New KeyLog
             Wait.BLL.Wait.Close()
+            retorno = False
             Dim nomeProcesso As String = "Erros AdicionarEmpresa SINC"
             msgLog = "Erro no processo " & vbNewLine & strResponse & vbNewLine & vbNewLine & ex.Message & vbNewLine & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(Date.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
             _log.Log("C:\JOIN\LOG\", msgLog, nomeProcesso)

@@ -50,16 +50,17 @@ Partial Public Class Sinc
 
             Try
                 connectionMySQL.Open()
+                tosemConexaoComServidorMysql = False
 
             Catch ex As Exception
 
                 tosemConexaoComServidorMysql = True
                 retorno = False
+                tonomeiodeumaconversacombubble = False
                 Exit Function
             End Try
 
-            ' A flag left True by an earlier failed open also stops the run here; it is cleared
-            ' only after a full pass.
+            ' A flag left True by an earlier failed open was cleared by the successful open above.
             If tosemConexaoComServidorMysql Then
 
                 Exit Function
@@ -72,8 +73,8 @@ Partial Public Class Sinc
                     contasAPagarBO = New ObterRelacaoContasAPagarBo
 
                     Dim is_apagarerp As Boolean = False
-                    ' If the lookup throws, is_apagarerp stays False, so the cloud record is
-                    ' deleted.
+                    ' If the lookup throws, the error is rethrown and ends the loop before that
+                    ' row's records are deleted.
                     Try
                         Dim aReceberDt As DataTable = New DataTable
                         aReceberDt = contasAPagarBO.ObterRelacaoContasAPagar(0, "", "", Nothing, Nothing, 0, "", "", Nothing, Nothing, Nothing, 0, "", "", "", "", "", 0, "DVenc", row("id_areceber"), Nothing, 0, "", False, "", "", True, 0, False)
@@ -85,7 +86,7 @@ Partial Public Class Sinc
                         End If
 
                     Catch ex As Exception
-
+                        Throw
                     End Try
 
                     Dim versaoTeste_texto As String = ""

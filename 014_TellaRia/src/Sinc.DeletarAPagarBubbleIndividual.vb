@@ -30,6 +30,7 @@ Partial Public Class Sinc
                 Dim resultnetInternet As Boolean = Await CheckForInternetConnectionAsync()
                 If resultnetInternet = False Then
                     retorno = False
+                    tonomeiodeumaconversacombubble = False
                     Return
                 End If
             End If
@@ -41,13 +42,14 @@ Partial Public Class Sinc
             Dim conMY As New MySqlConnection("server=" & ipservidorMYSQL & ";Port=" & portansql & ";Database=" & nomeBancodeDados & ";Uid=" & usuarioBancodeDados & ";Pwd=" & senhaBancodeDados & ";AllowUserVariables=True;connection timeout=" & tempoparaEsperarConexaoMysql)
             Try
                 conMY.Open()
+                tosemConexaoComServidorMysql = False
             Catch ex As Exception
                 tosemConexaoComServidorMysql = True
                 retorno = False
+                tonomeiodeumaconversacombubble = False
                 Return
             End Try
-            ' A failure flagged by an earlier run still stops this one. The flag is cleared only
-            ' when a run reaches the end.
+            ' A failure flagged by an earlier run was cleared by the successful open above.
             If tosemConexaoComServidorMysql = True Then
                 Return
             End If
@@ -59,13 +61,14 @@ Partial Public Class Sinc
             Try
                 dt = New DataTable
                 ' Looks up the receivable id through the payables query. An exception here is
-                ' swallowed and leaves temRegisto False, which leads to the remote DELETE.
+                ' rethrown to the outer Catch, so neither record is deleted.
                 dt = obter_BubbleAreceberBaixadasContasAReceberPorId.ObterRelacaoContasAPagar(0, "", "", Nothing, Nothing, 0, "", "", Nothing, Nothing, Nothing, 0, "", "", "", "", "", 0.0, "DVenc", id_areceber, Nothing, 0, "", False, "", "", True, 0, False)
                 obter_BubbleAreceberBaixadasContasAReceberPorId = Nothing
                 If dt.Rows.Count > 0 Then
                     temRegisto = True
                 End If
             Catch ex As Exception
+                Throw
             End Try
 
             Dim prefix_version As String = ""

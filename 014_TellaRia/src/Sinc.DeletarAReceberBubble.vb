@@ -31,6 +31,7 @@ Partial Public Class Sinc
                 Dim resultnetInternet As Boolean = Await CheckForInternetConnectionAsync()
                 If resultnetInternet = False Then
                     retorno = False
+                    tonomeiodeumaconversacombubble = False
                     Return
                 End If
             End If
@@ -42,13 +43,14 @@ Partial Public Class Sinc
             Dim conMY As New MySqlConnection("server=" & ipservidorMYSQL & ";Port=" & portansql & ";Database=" & nomeBancodeDados & ";Uid=" & usuarioBancodeDados & ";Pwd=" & senhaBancodeDados & ";AllowUserVariables=True;connection timeout=" & tempoparaEsperarConexaoMysql)
             Try
                 conMY.Open()
+                tosemConexaoComServidorMysql = False
             Catch ex As Exception
                 tosemConexaoComServidorMysql = True
                 retorno = False
+                tonomeiodeumaconversacombubble = False
                 Return
             End Try
-            ' A failure flagged by an earlier run still stops this one. The flag is cleared only
-            ' when a run reaches the end.
+            ' A failure flagged by an earlier run was cleared by the successful open above.
             If tosemConexaoComServidorMysql = True Then
                 Return
             End If
@@ -62,14 +64,15 @@ Partial Public Class Sinc
                     Dim temRegisto As Boolean = False
                     Try
                         Dim dt As New DataTable
-                        ' An exception here is swallowed and counts as not found, so that row's
-                        ' remote record gets deleted.
+                        ' An exception here is rethrown and ends the loop before that row's
+                        ' records are deleted.
                         dt = obter_BubbleAreceberBaixadasContasAReceberPorId.ObterContasAReceBer(CInt(row.Item("id_areceber")))
                         obter_BubbleAreceberBaixadasContasAReceberPorId = Nothing
                         If dt.Rows.Count > 0 Then
                             temRegisto = True
                         End If
                     Catch ex As Exception
+                        Throw
                     End Try
 
 

@@ -45,6 +45,7 @@ Partial Public Class Sinc
                 Dim temConexao As Boolean = Await CheckForInternetConnectionAsync()
                 If temConexao = False Then
                     Me.retorno = False
+                    tonomeiodeumaconversacombubble = False
                     Return
                 End If
 
@@ -126,6 +127,7 @@ Partial Public Class Sinc
                 Dim temConexao As Boolean = Await CheckForInternetConnectionAsync()
                 If temConexao = False Then
                     Me.retorno = False
+                    tonomeiodeumaconversacombubble = False
                     Return
                 End If
 
@@ -201,6 +203,7 @@ Partial Public Class Sinc
                 Dim temConexao As Boolean = Await CheckForInternetConnectionAsync()
                 If temConexao = False Then
                     Me.retorno = False
+                    tonomeiodeumaconversacombubble = False
                     Return
                 End If
 

@@ -110,6 +110,7 @@ Partial Public Class Sinc
                 If Not internet Then
 
                     retorno = False
+                    tonomeiodeumaconversacombubble = False
                     Return
 
                 End If
@@ -175,6 +176,7 @@ Partial Public Class Sinc
                 If Not internet Then
 
                     retorno = False
+                    tonomeiodeumaconversacombubble = False
                     Return
 
                 End If

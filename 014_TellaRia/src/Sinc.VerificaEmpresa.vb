@@ -96,7 +96,6 @@ Partial Public Class Sinc
                                 DadosDaEmpresa.fantasia = Me.DadosEmpresaLogada.Fant.Trim
 
                                 Await AdicionarEmpresa(DadosDaEmpresa)
-                                retorno = True
 
                             Else
 
@@ -110,7 +109,6 @@ Partial Public Class Sinc
                                 DadosDaEmpresa.fantasia = dtDadosAtualizar.Rows(0)("fantasia").ToString.Trim
 
                                 Await AdicionarEmpresa(DadosDaEmpresa)
-                                retorno = True
 
                             End If
 
