@@ -162,10 +162,6 @@ Partial Public Class Sinc
                 tonomeiodeumaconversacombubble = False
                 GoTo msgErro
             End Try
-            ' A True value left by an earlier call was cleared by the successful open above.
-            If tosemConexaoComServidorMysql = True Then
-                GoTo msgErro
-            End If
             Dim rel As New ObterRelacaoContasAReceberBo
             Dim _temqueatualizar As Boolean = False
             ' A lookup error is rethrown to the outer Catch, so neither record is deleted.

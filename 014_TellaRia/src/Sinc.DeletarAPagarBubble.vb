@@ -60,12 +60,6 @@ Partial Public Class Sinc
                 Exit Function
             End Try
 
-            ' A flag left True by an earlier failed open was cleared by the successful open above.
-            If tosemConexaoComServidorMysql Then
-
-                Exit Function
-            End If
-
             For Each row As DataRow In datos_app.Rows
 
                 ' Rows with id_areceber of zero or less get no local delete and no cloud call.

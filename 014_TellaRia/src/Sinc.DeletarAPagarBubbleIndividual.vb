@@ -49,10 +49,6 @@ Partial Public Class Sinc
                 tonomeiodeumaconversacombubble = False
                 Return
             End Try
-            ' A failure flagged by an earlier run was cleared by the successful open above.
-            If tosemConexaoComServidorMysql = True Then
-                Return
-            End If
             Dim retornoQuery As Integer
             Dim dt As DataTable
 

@@ -50,10 +50,6 @@ Partial Public Class Sinc
                 tonomeiodeumaconversacombubble = False
                 Return
             End Try
-            ' A failure flagged by an earlier run was cleared by the successful open above.
-            If tosemConexaoComServidorMysql = True Then
-                Return
-            End If
             Dim retornoQuery As Integer
 
             For Each row As DataRow In datos_app.Rows
