@@ -48,7 +48,13 @@ Public Class TellaRiaLocalTests
     <Fact>
     Sub ReceivablePaidInCashIsSettledInFull()
         Titulo("ARECEBER", 1, 150)
+        ' A settlement that fails (here on a blank date) stops the batch, so its queue is kept.
+        Dim falha = Baixas({1, "CAIXA", "150"})
+        falha.Rows(0)("data") = ""
+        sinc.Baixar_Contas_AReceber(falha)
+        Assert.False(sinc.chegouaoFimdoFluxo)
         sinc.Baixar_Contas_AReceber(Baixas({1, "CAIXA", "150"}))
+        Assert.True(sinc.chegouaoFimdoFluxo)
         Assert.True(sinc.baixoucontaareceber)
         Assert.Equal(0, Ler("SELECT * FROM ARECEBER").Rows.Count)
         Dim rec = Um("SELECT Doc, Recebido, CCliFor, TDoc FROM CX_RECEBIDAS")
@@ -106,6 +112,10 @@ Public Class TellaRiaLocalTests
     <Fact>
     Sub PayablePaidInCashIsSettledInFull()
         Titulo("APAGAR", 7, 80)
+        Dim falha = Baixas({7, "CAIXA", "80"})
+        falha.Rows(0)("data") = ""
+        sinc.Baixar_Contas_Apagar(falha)
+        Assert.False(sinc.chegouaoFimdoFluxo)
         sinc.Baixar_Contas_Apagar(Baixas({7, "CAIXA", "80"}))
         Assert.True(sinc.baixoucontaapagar)
         Assert.Equal(0, Ler("SELECT * FROM APAGAR").Rows.Count)
@@ -151,6 +161,9 @@ Public Class TellaRiaLocalTests
         Assert.Equal(250.0, cx("Credito"))
         sinc.AddMovBanc("TR-2", t, 1)
         Assert.Equal(250.0, Um("SELECT Debito FROM CX_BANCO WHERE Doc = 'TR-2'")("Debito"))
+        ' A bank movement that can't be saved gives no movement back.
+        Gravar("DROP TABLE CX_BANCO")
+        Assert.Null(sinc.AddMovBanc("TR-3", t, 0))
     End Sub
 
     <Fact>
@@ -199,5 +212,8 @@ Public Class TellaRiaLocalTests
         Assert.Equal("D", cx("Natu"))
         Assert.Equal(40.0, cx("Debito"))
         Assert.StartsWith("Pagametno AVULSO", cx("OBS").ToString)
+        ' When its cash movement can't be saved, no safe record is handed back to be posted.
+        Gravar("DROP TABLE CX_CAIXA")
+        Assert.ThrowsAny(Of Exception)(Function() sinc.addCofre(0, "AV-2", 5, #3/5/2024#, 40, 10, #3/5/2024#, #3/5/2024#, Nothing, "AV-2", "DINHEIRO COFRE", True))
     End Sub
 End Class

@@ -262,6 +262,14 @@ Public Class TellaRiaRemotoTests
             Assert.Equal(0, Local("SELECT ID FROM ARECEBER WHERE Doc = 'V1'").Rows.Count)
             Assert.Equal(1, Local("SELECT ID FROM CX_RECEBIDAS WHERE Doc = 'V1'").Rows.Count)
             Assert.True(Espera(Function() Mysql("SELECT * FROM sinc_areceber_baixa WHERE empresa = @p0", empresa).Rows.Count = 0))
+
+            ' A payable that was not in the batch sent stays unsynchronized.
+            For Each doc In {"P1", "P2"}
+                Local("INSERT INTO APAGAR (DVenc, DEmis, DMov, CCliFor, CConta, Doc, Valor, Saldo, Sinc) VALUES (#06/30/2030#, #06/01/2030#, #06/01/2030#, 1, 1, '" & doc & "', 10, 10, False)")
+            Next
+            Await sinc.Adiciona_APagar_BULK(Local("SELECT ID AS id_areceber, Doc AS documento FROM APAGAR WHERE Doc = 'P1'"))
+            Assert.True(sinc.retornoBulk)
+            Assert.Equal({"P2"}, Local("SELECT Doc FROM APAGAR WHERE Sinc = False").Rows.Cast(Of DataRow).Select(Function(r) r("Doc").ToString))
         End Using
     End Function
 

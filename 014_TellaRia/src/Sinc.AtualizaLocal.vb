@@ -204,5 +204,23 @@ Partial Public Class Sinc
 
 #End Region
 
+    ''' <summary>
+    ''' Marks as synchronized the rows of tabela whose chave is among the coluna values of the rows
+    ''' that were sent, 200 per statement, so a row added or changed while they were in flight stays
+    ''' unsynchronized. Errors are logged and give False.
+    ''' </summary>
+    Public Function MarcaEnviadosSINC(tabela As String, chave As String, enviados As DataTable, coluna As String) As Boolean
+        Try
+            Dim ids = enviados.Rows.Cast(Of DataRow)().Select(Function(r) r(coluna)).ToArray()
+            For i = 0 To ids.Length - 1 Step 200
+                Dim lote = ids.Skip(i).Take(200).ToArray()
+                Loguin.DAL.ComandoSimples.Executar("UPDATE " & tabela & " SET SINC = True WHERE " & chave & " IN (" & String.Join(",", lote.Select(Function(v, n) "@p" & n)) & ")", lote)
+            Next
+            Return True
+        Catch ex As Exception
+            RegistraErro("MarcaEnviadosSINC", ex)
+            Return False
+        End Try
+    End Function
 
 End Class

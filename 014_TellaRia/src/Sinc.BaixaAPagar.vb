@@ -202,8 +202,8 @@ Partial Public Class Sinc
 
         Catch ex As Exception
 
-            ' Errors are only logged to C:\JOIN\LOG\ and are not rethrown. Callers learn the
-            ' outcome only through baixoucontaapagar and retorno.
+            ' Errors are logged to C:\JOIN\LOG\ and rethrown, so the batch stops and its queue is
+            ' kept. baixoucontaapagar and retorno stay False.
             _log = New KeyLog
             Wait.BLL.Wait.Close()
 
@@ -211,6 +211,7 @@ Partial Public Class Sinc
             msgLog = "Erro no processo " & vbNewLine & ex.Message & vbNewLine & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(Date.Now, vbGeneralDate)
             _log.Log("C:\JOIN\LOG\", msgLog, tipoErro)
             _log = Nothing
+            Throw
         End Try
 
         tonomeiodeumaconversacombubble = False
@@ -268,6 +269,7 @@ Partial Public Class Sinc
             msgLog = "Erro no processo " & vbNewLine & ex.Message & vbNewLine & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(Date.Now, vbGeneralDate)
             _log.Log("C:\JOIN\LOG\", msgLog, tipoErro)
             _log = Nothing
+            Throw
         End Try
         tonomeiodeumaconversacombubble = False
     End Function

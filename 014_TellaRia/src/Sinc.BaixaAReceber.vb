@@ -119,16 +119,18 @@ Partial Public Class Sinc
             ' This posts only the caixa-side movement. The returned CX_COFRE is posted later by
             ' BaixarContas through AdicionarMovimentoCofre.
             Dim resposta = AdicionarMovimentoCaixa(oCaixa, Doc)
+            If resposta = False Then Throw New Exception("Não foi possível efetuar lançamento em Caixa Do Documento : " & Doc & ", do cliente : " & CClifor & vbCrLf & "Contacte o Suporte e informe o erro.")
 
         Catch ex As Exception
-            ' Errors are written to C:\JOIN\LOG\ and not rethrown, so the partly filled record is
-            ' still returned.
+            ' Errors are written to C:\JOIN\LOG\ and rethrown, so no partly filled record is
+            ' queued or posted.
             _log = New KeyLog()
             Wait.BLL.Wait.Close
             Dim sCorpoError As String = "Erros addCofre SINC"
             msgLog = "Erro no processo " & vbNewLine & ex.Message & vbNewLine & ex.StackTrace + "|" + Environment.UserName + "|" + FormatDateTime(DateTime.Now, DateFormat.GeneralDate)
             _log.Log("C:\JOIN\LOG\", msgLog, sCorpoError)
             _log = Nothing
+            Throw
         End Try
         Sinc.tonomeiodeumaconversacombubble = False
         Return oDesdobramento
@@ -347,13 +349,14 @@ Partial Public Class Sinc
             Me.AddBaixaGrid(formaTermosQueSelecionaCOMOFORMAPG_REF_VALORESdoAREceber, dtResultado, CStr(CDate(data)), agrup, id_Bubble, datos_app)
 
         Catch ex As Exception
-            ' Errors are logged and not rethrown, so the caller cannot tell this payment failed.
+            ' Errors are logged and rethrown, so the batch stops and its queue is kept.
             _log = New KeyLog()
             Wait.BLL.Wait.Close
             Dim sCorpoError As String = "Erros BaixarContas SINC"
             msgLog = "Erro no processo " & vbNewLine & ex.Message & vbNewLine & ex.StackTrace + "|" + Environment.UserName + "|" + FormatDateTime(DateTime.Now, DateFormat.GeneralDate)
             _log.Log("C:\JOIN\LOG\", msgLog, sCorpoError)
             _log = Nothing
+            Throw
         End Try
         Sinc.tonomeiodeumaconversacombubble = False
     End Sub
@@ -413,6 +416,7 @@ Partial Public Class Sinc
             msgLog = "Erro no processo " & vbNewLine & ex.Message & vbNewLine & ex.StackTrace + "|" + Environment.UserName + "|" + FormatDateTime(DateTime.Now, DateFormat.GeneralDate)
             _log.Log("C:\JOIN\LOG\", msgLog, sCorpoError)
             _log = Nothing
+            Throw
         End Try
         Sinc.tonomeiodeumaconversacombubble = False
     End Function

@@ -72,10 +72,8 @@ Partial Public Class Sinc
                         Me.retornoBulk = False
                     Else
                         Me.retornoBulk = True
-                        ' This marks the first 200 unsynchronized payables by ascending ID, using
-                        ' the same filter as the batch. It only matches what was sent if bodystr
-                        ' came from that same query and no rows changed in between.
-                        Dim atualizou = Await AtualizaAreceberSINC("UPDATE(SELECT TOP 200 Apagar.SINC ,Apagar.ID From Apagar Where (Apagar.Sinc = False and Apagar.CClifor > 0 and isdate(Apagar.dvenc) =true and isdate(Apagar.dmov) =true and Apagar.valor >0) Order By Apagar.ID ASC) As a SET a.SINC = true")
+                        ' Only the payables that were sent, by their id_areceber, are marked.
+                        Dim atualizou = MarcaEnviadosSINC("Apagar", "ID", bodystr, "id_areceber")
 
                     End If
                 End If
@@ -142,9 +140,8 @@ Partial Public Class Sinc
                         Me.retornoBulk = False
                     Else
                         Me.retornoBulk = True
-                        ' This marks the first 200 unsynchronized paid entries by ascending ID.
-                        ' bodystr must have been built from the same filter and order.
-                        Dim atualizou = Await AtualizaRecebidasSINC("UPDATE(SELECT TOP 200 CX_PAGAS.SINC ,CX_PAGAS.ID From CX_PAGAS Where (CX_PAGAS.Sinc = False and CX_PAGAS.CCLifor > 0 and IsDate(CX_PAGAS.dVenc)=true and isdate(CX_PAGAS.dmov) =true and CX_PAGAS.valor >0) Order By CX_PAGAS.ID ASC) As a SET a.SINC = true")
+                        ' Only the paid entries that were sent, by their id_recebidas, are marked.
+                        Dim atualizou = MarcaEnviadosSINC("CX_PAGAS", "ID", bodystr, "id_recebidas")
 
                     End If
                 End If
@@ -206,9 +203,8 @@ Partial Public Class Sinc
                         Me.retornoBulk = False
                     Else
                         Me.retornoBulk = True
-                        ' Addresses are taken in clocal order with no filter except Sinc, so the
-                        ' batch must have been built the same way.
-                        Dim atualizou = Await AtualizaCli_LocalSINC("UPDATE(SELECT TOP 200 cli_local.SINC ,cli_local.clocal From cli_local Where cli_local.Sinc = False  Order By cli_local.clocal ASC) As a SET a.SINC = true")
+                        ' Only the addresses that were sent, by their clocal, are marked.
+                        Dim atualizou = MarcaEnviadosSINC("cli_local", "clocal", bodystr, "clocal")
 
                     End If
                 End If

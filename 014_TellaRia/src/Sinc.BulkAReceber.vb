@@ -52,7 +52,7 @@ Partial Public Class Sinc
                     Else
                         retornoBulk = True
 
-                        Dim ret2 = Await AtualizaProdutosSINC("UPDATE(SELECT TOP 200 SINC ,Cprod From PRODUTO Where Sinc = False  Order By CProd ASC) As a SET a.SINC = true")
+                        Dim ret2 = MarcaEnviadosSINC("PRODUTO", "Cprod", bodystr, "codigo")
                     End If
                 End If
 
@@ -113,7 +113,7 @@ Partial Public Class Sinc
                     Else
                         retornoBulk = True
 
-                        Dim ret2 = Await AtualizaAreceberSINC("UPDATE(SELECT TOP 200 Areceber.SINC ,Areceber.ID From Areceber Where (Areceber.Sinc = False  and Areceber.CClifor > 0 and isdate(ARECEBER.dvenc)=true and isdate(ARECEBER.dmov)=true and ARECEBER.valor >0) Order By Areceber.ID ASC) As a SET a.SINC = true")
+                        Dim ret2 = MarcaEnviadosSINC("Areceber", "ID", bodystr, "id_areceber")
                     End If
                 End If
 
@@ -176,7 +176,7 @@ Partial Public Class Sinc
                     Else
                         retornoBulk = True
 
-                        Dim ret2 = Await AtualizaRecebidasSINC("UPDATE(SELECT TOP 200 CX_RECEBIDAS.SINC ,CX_RECEBIDAS.ID From CX_RECEBIDAS Where (CX_RECEBIDAS.Sinc = False and CX_RECEBIDAS.CCLifor > 0 and isdate(CX_RECEBIDAS.dvenc) =true and isdate(CX_RECEBIDAS.dmov) = true and CX_RECEBIDAS.valor >0) Order By CX_RECEBIDAS.ID ASC) As a SET a.SINC = true")
+                        Dim ret2 = MarcaEnviadosSINC("CX_RECEBIDAS", "ID", bodystr, "id_recebidas")
                     End If
                 End If
 

@@ -67,10 +67,8 @@ Partial Public Class Sinc
                         retornoBulk = True
 
 
-                        ' Flags the first 200 unsynced rows by cclifor, not the rows actually
-                        ' sent. The caller must have built bodystr from exactly that set, or other
-                        ' rows get marked as synced.
-                        Dim ok = Await AtualizaPessoasSINC("UPDATE(SELECT TOP 200 CLifor.SINC ,CLifor.cclifor From CLifor Where CLifor.Sinc = False  Order By CLifor.cclifor ASC) As a SET a.SINC = true")
+                        ' Flags the rows actually sent, by their cclifor.
+                        Dim ok = MarcaEnviadosSINC("CLifor", "cclifor", bodystr, "cclifor")
 
 
                     End If
@@ -141,9 +139,8 @@ Partial Public Class Sinc
                         retornoBulk = True
 
 
-                        ' Same rule as for people: the first 200 unsynced accounts by CConta must
-                        ' match what was sent.
-                        Dim ok = Await AtualizaPlanodeContasSINC("UPDATE(SELECT TOP 200 CX_CONTA.SINC ,CX_CONTA.CConta From CX_CONTA Where CX_CONTA.Sinc = False  Order By CX_CONTA.CCOnta ASC) As a SET a.SINC = true")
+                        ' Same rule as for people: the accounts sent, by their cconta.
+                        Dim ok = MarcaEnviadosSINC("CX_CONTA", "CConta", bodystr, "cconta")
 
                     End If
                 End If

@@ -46,6 +46,7 @@ Partial Public Class Sinc
             oCaixa.CCOnta = CConta
         Catch ex As Exception
             RegistrarErro("AddCaixa", ex)
+            Throw
         End Try
         Sinc.tonomeiodeumaconversacombubble = False
         Return oCaixa

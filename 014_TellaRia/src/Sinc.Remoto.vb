@@ -221,7 +221,8 @@ Partial Public Class Sinc
     ''' Posts to the local bank ledger the company's transfers between accounts made in the app (type
     ''' movimenta_saldo: dtcpmp, valor, conta_sair, conta_entrar): the debit of the account left and the
     ''' credit of the account entered, under one document number; each transfer posted is then
-    ''' deleted in the app. Errors are logged.
+    ''' deleted in the app. Errors are logged; a transfer whose movement fails stops the run and
+    ''' stays in the app.
     ''' </summary>
     Public Async Function Movimenta_saldo_Entre_contas(empresa As String) As Task
         Try
@@ -232,8 +233,8 @@ Partial Public Class Sinc
                 Next
                 dt.Rows.Add(mov("dtcpmp")?.ToString, mov("valor")?.ToString, mov("conta_sair")?.ToString, mov("conta_entrar")?.ToString)
                 Dim documento = New Financeiro.BLL.VerificarSeoNumeroOrigemEstaUsadoBo().ObterNumeroRandonico("CX_CAIXA")
-                If dt.Rows(0)("conta_sair").ToString.Trim <> "" Then AddMovBanc(documento, dt, 1)
-                If dt.Rows(0)("conta_entrar").ToString.Trim <> "" Then AddMovBanc(documento, dt, 0)
+                If dt.Rows(0)("conta_sair").ToString.Trim <> "" AndAlso AddMovBanc(documento, dt, 1) Is Nothing Then Throw New Exception("Transferência " & mov("_id").ToString & " não lançada.")
+                If dt.Rows(0)("conta_entrar").ToString.Trim <> "" AndAlso AddMovBanc(documento, dt, 0) Is Nothing Then Throw New Exception("Transferência " & mov("_id").ToString & " não lançada.")
                 Using cliente As New HttpClient, pedido As New HttpRequestMessage(HttpMethod.Delete, My.Settings.Url_app_sincservice & If(versaoTeste, "version-test/", "") & "api/1.1/obj/movimenta_saldo/" & mov("_id").ToString)
                     pedido.Headers.Add("Authorization", "Bearer " & My.Settings.ApiToken)
                     Dim apagado = Await cliente.SendAsync(pedido)

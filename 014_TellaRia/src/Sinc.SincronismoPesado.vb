@@ -111,8 +111,8 @@ Partial Public Class Sinc
                             End If
                             ' This runs after the bulk write whatever the warning count, so rows
                             ' that came back with warnings are still marked as sent and are not
-                            ' offered again. The UPDATE filters only on Sinc=False.
-                            Dim atualizasinc As Boolean = Await AtualizaProdutosSINC("UPDATE(SELECT Produto.SINC ,Produto.Cprod From Produto Where Produto.Sinc = False  Order By Produto.Cprod ASC) As a SET a.SINC = true")
+                            ' offered again. Only the rows written are marked.
+                            Dim atualizasinc As Boolean = MarcaEnviadosSINC("Produto", "Cprod", Carregaprodutos, "codigo")
 
                             ConexaoComServidorMysql.Close()
                         Catch ex As Exception
@@ -181,7 +181,7 @@ Partial Public Class Sinc
                             If retornoplano_de_contas.Warnings.Count = 0 Then
                                 retornoBulk = True
                             End If
-                            Dim atualizasinc As Boolean = Await AtualizaProdutosSINC("UPDATE(SELECT CX_CONTA.SINC ,CX_CONTA.CConta From CX_CONTA Where CX_CONTA.Sinc = False  Order By CX_CONTA.cconta ASC) As a SET a.SINC = true")
+                            Dim atualizasinc As Boolean = MarcaEnviadosSINC("CX_CONTA", "CConta", CarregaPlanodeContas, "cconta")
 
                             ConexaoComServidorMysql.Close()
                         Catch ex As Exception
@@ -297,7 +297,7 @@ incluirCLI_LOCAL:
                                 retornoBulk = True
                             End If
 
-                            Dim atualizasinc As Boolean = Await AtualizaPessoasSINC("UPDATE(SELECT CLifor.SINC ,CLifor.cclifor From CLifor Where CLifor.Sinc = False  Order By CLifor.cclifor ASC) As a SET a.SINC = true")
+                            Dim atualizasinc As Boolean = MarcaEnviadosSINC("CLifor", "cclifor", Carregapessoas, "cclifor")
 
                             ConexaoComServidorMysql.Close()
 

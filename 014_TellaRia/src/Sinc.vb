@@ -172,7 +172,7 @@ Partial Public Class Sinc
             Dim teste As Boolean = AdicionarMovimentoCaixa(_CX_CAIXA, nns)
             ' AdicionarMovimentoBoleto sets the shared flag back to False when it returns, so the
             ' flag is already cleared before AddMovBanc reaches its own reset.
-            AdicionarMovimentoBoleto(_CX_BANCO, nns)
+            If Not AdicionarMovimentoBoleto(_CX_BANCO, nns) Then Throw New Exception("Não foi possível efetuar lançamento em Banco do Documento : " & nns & vbCrLf & "Contacte o Suporte e informe o erro.")
         Catch ex As Exception
             _log = New Key.LOG.KeyLog()
             Wait.BLL.Wait.Close()
@@ -180,10 +180,10 @@ Partial Public Class Sinc
             msgLog = "Erro no processo " & vbNewLine & ex.Message & vbNewLine & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(Date.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
             _log.Log("C:\JOIN\LOG\", msgLog, eHoraLog)
             _log = Nothing
+            _CX_BANCO = Nothing
         End Try
         tonomeiodeumaconversacombubble = False
-        ' The movement is returned even when the Catch ran, so a returned object does not prove
-        ' anything was saved.
+        ' Nothing is returned when the Catch ran, so a returned movement was saved.
         Return _CX_BANCO
     End Function
 
@@ -339,6 +339,7 @@ Partial Public Class Sinc
             _CX_CAIXA.DVenc = CDate(FormatDateTime(_CX_BANCO.DVenc, DateFormat.ShortDate))
             _CX_CAIXA.CCOnta = CConta
             Dim teste As Boolean = AdicionarMovimentoCaixa(_CX_CAIXA, Doc)
+            If teste = False Then Throw New Exception("Não foi possível efetuar lançamento em Caixa Do Documento : " & Doc & ", do cliente : " & CClifor & vbCrLf & "Contacte o Suporte e informe o erro.")
         Catch ex As Exception
             _log = New Key.LOG.KeyLog()
             Wait.BLL.Wait.Close()
@@ -346,6 +347,7 @@ Partial Public Class Sinc
             msgLog = "Erro no processo " & vbNewLine & ex.Message & vbNewLine & ex.StackTrace & "|" & Environment.UserName & "|" & FormatDateTime(Date.Now, Microsoft.VisualBasic.DateFormat.GeneralDate)
             _log.Log("C:\JOIN\LOG\", msgLog, eHoraLog)
             _log = Nothing
+            Throw
         End Try
         tonomeiodeumaconversacombubble = False
         Return _CX_BANCO
