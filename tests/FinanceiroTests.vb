@@ -298,6 +298,8 @@ Public Class FinanceiroTests
         Baixas(Hoje)
         Dim lista As New ObterrelacaoContasPagasBo
         Assert.Equal("P1,P2", Docs(lista.ObterrelacaoContasPagas(dInicio:=Hoje, dTFim:=Hoje, porOnde:="DMov")))
+        ' An alteration with no date and no bank leaves the entries as they are.
+        Assert.True(New AlterarCX_PAGASDao().AlterarCX_PAGAS(0, Nothing, "P2"))
         Assert.True(New Excluircx_PagasBo With {._CX_Pagas = New CX_PAGAS With {.Doc = "P1"}}.ExcluirCX_Pagas())
         Assert.False(New Excluircx_PagasBo With {._CX_Pagas = New CX_PAGAS With {.Doc = "P9"}}.ExcluirCX_Pagas())
         Assert.Equal("P2", Docs(lista.ObterrelacaoContasPagas()))

@@ -65,6 +65,16 @@ Public Class TorneLiaTests
             Assert.True(File.Exists("C:\JOIN\DEBUG\join.exe"))
             Assert.False(File.Exists("C:\JOIN\Join.zip"))
         End Using
+        ' A download that fails does not offer to continue.
+        TorneLia.My.MySettings.Default("UrlDownloads") = $"http://127.0.0.1:{Env("STUB_DOWNLOADS_PORT", "18081")}/fora/"
+        Using f = Abrir()
+            f.chkAtualizacao.Checked = True
+            f.btnIniciar.PerformClick()
+            Dim ate = Now.AddSeconds(3)
+            Esperar(Function() Now > ate)
+            Assert.Contains("Join.zip", f.tb_warnings.Text)
+            Assert.False(f.btnInstalorAtual.Enabled)
+        End Using
     End Sub
 
     <Fact>
@@ -79,6 +89,13 @@ Public Class TorneLiaTests
             f.chkAtualizacao.Checked = False
             f.chkMigrando.Checked = True
             f.btnIniciar.PerformClick()
+            ' A copy that fails (a file stands where the data folder goes) is shown, not reported as a
+            ' finished migration; a second try works.
+            File.WriteAllText("C:\JOIN\DADOS\", "")
+            f.MetroButton1.PerformClick()
+            Esperar(Function() avisos.Any(Function(a) a.Contains("Erro inesperado!.")))
+            Assert.NotEqual("Migração concluída.", f.MetroLabel4.Text)
+            File.Delete("C:\JOIN\DADOS\")
             f.MetroButton1.PerformClick()
             Esperar(Function() f.MetroLabel4.Text = "Migração concluída.")
             Assert.Equal(Cnpj, f.txtCNPJJa.Text)

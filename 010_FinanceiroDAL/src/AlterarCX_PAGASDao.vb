@@ -77,7 +77,8 @@ Public Class AlterarCX_PAGASDao
                 .Parameters.AddWithValue("?", If(Doc, ""))
                 .CommandText = strSql
                 .Transaction = _transacao
-                .ExecuteNonQuery()
+                ' With no date and no bank there is nothing to set, so no statement is sent.
+                If SqlTOT <> "" Then .ExecuteNonQuery()
                 .Parameters.Clear()
 
             End With

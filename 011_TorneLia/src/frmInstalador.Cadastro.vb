@@ -118,14 +118,22 @@ Partial Public Class frmInstalador
 
             End If
         Catch ex As Exception
-
+            ' Handed to RunWorkerCompleted as e.Error, so a failed step is not reported as done.
+            Throw
         End Try
     End Sub
     ''' <summary>
     ''' Runs on the UI thread after DoWork. The panels are set here from the flags the worker left,
-    ''' and ArrumarCampos then runs on the copied database.
+    ''' and ArrumarCampos then runs on the copied database. When the worker failed, the error is
+    ''' shown and the folder can be pointed at again, as when the file choice fails.
     ''' </summary>
     Private Sub BackgroundWorker2_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorker2.RunWorkerCompleted
+        If e.Error IsNot Nothing Then
+            MetroTile1.Text = $"Aponte o local da pasta{vbNewLine}do SOLAR"
+            Dim nova As New MetroMessageBox("Erro inesperado!.", e.Error.Message, 6, 0, "", "", False, False, "")
+            nova.ShowDialog()
+            Exit Sub
+        End If
         metroTile1.Refresh()
         Me.PictureBox13.Image = My.Resources._93874_workingg
         mensagemWorker = "Arrumando campos das tabelas."
@@ -147,8 +155,7 @@ Partial Public Class frmInstalador
             pnUninfe.Visible = False
         End If
 
-        ' diretorioJoin and nomearquivo were set by the worker. If it failed before setting them,
-        ' this path is incomplete.
+        ' diretorioJoin and nomearquivo were set by the worker, which got through to its end.
         Me.ArrumarCampos(diretorioJoin & nomearquivo)
 
         If arrumadados Then

@@ -305,10 +305,12 @@ Partial Public Class frmInstalador
         ServicePointManager.Expect100Continue = True
         ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
 
+        ' A cancelled or failed download stops here, so continuing is not offered on a missing or
+        ' partial file.
         If e.Cancelled Then
-
+            Return
         ElseIf e.Error IsNot Nothing Then
-
+            Return
         ElseIf downloads.Count > 0 Then
             DownloadFile(downloads.Dequeue)
             Return
