@@ -206,8 +206,8 @@ Partial Public Class Sinc
 
     ''' <summary>
     ''' Marks as synchronized the rows of tabela whose chave is among the coluna values of the rows
-    ''' that were sent, 200 per statement, so a row added or changed while they were in flight stays
-    ''' unsynchronized. Errors are logged and give False.
+    ''' that were sent, 200 per statement, so a row that was not sent, even one added or changed
+    ''' while the batch was in flight, stays unsynchronized. Errors are logged and give False.
     ''' </summary>
     Public Function MarcaEnviadosSINC(tabela As String, chave As String, enviados As DataTable, coluna As String) As Boolean
         Try
